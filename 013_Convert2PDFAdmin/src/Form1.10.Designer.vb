@@ -1,0 +1,56 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txbPicBitonalTreshhold As TextBox
+    Friend WithEvents chbPicConvertTo8BppGrayScaleAdv As CheckBox
+    Friend WithEvents Label165 As Label
+    Friend WithEvents lblEnt4 As Label
+    Friend WithEvents lblExtractTextAsMetafilePageSeperator As Label
+    Friend WithEvents txbExtractTextAsMetafilePageSeperator As TextBox
+    Friend WithEvents chbExtractTextAsMetafile As CheckBox
+    Friend WithEvents DeactivateSecurityForLoopsToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents DeleteLogfileDailyAt1amToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents lblLDAPserver5 As Label
+    Friend WithEvents txbLDAPserver5 As TextBox
+    Friend WithEvents lblLDAPserver4 As Label
+    Friend WithEvents txbLDAPserver4 As TextBox
+    Friend WithEvents lblLDAPserver3 As Label
+    Friend WithEvents txbLDAPserver3 As TextBox
+    Friend WithEvents lblLDAPserver2 As Label
+    Friend WithEvents txbLDAPserver2 As TextBox
+    Friend WithEvents lblLDAPserver As Label
+    Friend WithEvents txbLDAPserver As TextBox
+    Friend WithEvents lblLDAPRoot5 As Label
+    Friend WithEvents txbLDAProot5 As TextBox
+    Friend WithEvents lblLDAPRoot4 As Label
+    Friend WithEvents txbLDAProot4 As TextBox
+    Friend WithEvents lblLDAPRoot3 As Label
+    Friend WithEvents txbLDAProot3 As TextBox
+    Friend WithEvents lblLDAPRoot2 As Label
+    Friend WithEvents txbLDAProot2 As TextBox
+    Friend WithEvents lblLDAPping As Label
+    Friend WithEvents CheckForUpdatesInternetConnectionRequiredToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents LoadBalancingToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ThisIsAMasterServerToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ThisIsASlaveServerToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents pnlSlave As Panel
+    Friend WithEvents Label174 As Label
+    Friend WithEvents Label175 As Label
+    Friend WithEvents lblmaster As Label
+    Friend WithEvents TabControl3 As TabControl
+    Friend WithEvents TabPage9 As TabPage
+    Friend WithEvents chbFixedPageRotation As CheckBox
+    Friend WithEvents grpPDFSettings As GroupBox
+    Friend WithEvents txbPDFStichwoerter As TextBox
+    Friend WithEvents ddlPDFStichwoerterVariables As ComboBox
+    Friend WithEvents txbPDFThema As TextBox
+    Friend WithEvents ddlPDFThemaVariables As ComboBox
+    Friend WithEvents txbPDFVerfasser As TextBox
+    Friend WithEvents ddlPDFVerfasserVariables As ComboBox
+    Friend WithEvents txbPDFTitel As TextBox
+    Friend WithEvents ddlPDFTitelVariables As ComboBox
+    Friend WithEvents Label58 As Label
+    Friend WithEvents Label57 As Label
+    Friend WithEvents Label56 As Label
+    Friend WithEvents Label55 As Label
+End Class

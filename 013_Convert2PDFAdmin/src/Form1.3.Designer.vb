@@ -1,0 +1,55 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ddlMetaFileTextVariables As ComboBox
+    Friend WithEvents txbMetafileText As TextBox
+    Friend WithEvents chbCreateMetafile As CheckBox
+    Friend WithEvents balken11 As PictureBox
+    Friend WithEvents PictureBox11 As PictureBox
+    Friend WithEvents txbScanlogPfad As TextBox
+    Friend WithEvents llbScanlog1 As Label
+    Friend WithEvents ddlScanlogVariables As ComboBox
+    Friend WithEvents chbScanlog As CheckBox
+    Friend WithEvents txbScanlogVariables As TextBox
+    Friend WithEvents btnBackupSelectPath As Button
+    Friend WithEvents txbBackup As TextBox
+    Friend WithEvents lblBackup1 As Label
+    Friend WithEvents chbBackup As CheckBox
+    Friend WithEvents fbdBackup As FolderBrowserDialog
+    Friend WithEvents lblBackup2 As Label
+    Friend WithEvents btnScanlog As Button
+    Friend WithEvents txbScanlogFilename As TextBox
+    Friend WithEvents llbScanlog2 As Label
+    Friend WithEvents fbdScanlog As FolderBrowserDialog
+    Friend WithEvents lblScanlog3 As Label
+    Friend WithEvents Label8 As Label
+    Friend WithEvents lblMainCounterDigitsExample As Label
+    Friend WithEvents lblFolderCounterDigitsExample As Label
+    Friend WithEvents Label54 As Label
+    Friend WithEvents Label53 As Label
+    Friend WithEvents Label50 As Label
+    Friend WithEvents Label49 As Label
+    Friend WithEvents txbTotalpageCounterDigits As TextBox
+    Friend WithEvents Label39 As Label
+    Friend WithEvents txbMainCounterDigits As TextBox
+    Friend WithEvents Label24 As Label
+    Friend WithEvents txbFolderCounterDigits As TextBox
+    Friend WithEvents Label22 As Label
+    Friend WithEvents btnSetFolderCounterValue As Button
+    Friend WithEvents HilfeToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents IchHabeEineFrageRufenSieMichZurückToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents RemotesupporttoolStartenToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents ddlMetaFileStoreVariables As ComboBox
+    Friend WithEvents txbBC7Value As TextBox
+    Friend WithEvents ddlBC7Typ As ComboBox
+    Friend WithEvents chbBC7 As CheckBox
+    Friend WithEvents txbBC6Value As TextBox
+    Friend WithEvents ddlBC6Typ As ComboBox
+    Friend WithEvents chbBC6 As CheckBox
+    Friend WithEvents txbBC5Value As TextBox
+    Friend WithEvents ddlBC5Typ As ComboBox
+    Friend WithEvents chbBC5 As CheckBox
+    Friend WithEvents txbBC4Value As TextBox
+    Friend WithEvents ddlBC4Typ As ComboBox
+    Friend WithEvents chbBC4 As CheckBox
+End Class

@@ -1,0 +1,57 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txbBC3Value As TextBox
+    Friend WithEvents ddlBC3Typ As ComboBox
+    Friend WithEvents chbBC3 As CheckBox
+    Friend WithEvents txbBC2Value As TextBox
+    Friend WithEvents ddlBC2Typ As ComboBox
+    Friend WithEvents chbBC2 As CheckBox
+    Friend WithEvents Label67 As Label
+    Friend WithEvents txbBC1Value As TextBox
+    Friend WithEvents Label66 As Label
+    Friend WithEvents Label80 As Label
+    Friend WithEvents Label79 As Label
+    Friend WithEvents Label78 As Label
+    Friend WithEvents Label77 As Label
+    Friend WithEvents Label76 As Label
+    Friend WithEvents Label75 As Label
+    Friend WithEvents Label74 As Label
+    Friend WithEvents Label73 As Label
+    Friend WithEvents Label72 As Label
+    Friend WithEvents Label71 As Label
+    Friend WithEvents Label70 As Label
+    Friend WithEvents Label69 As Label
+    Friend WithEvents Label68 As Label
+    Friend WithEvents Label85 As Label
+    Friend WithEvents pnlEmail As Panel
+    Friend WithEvents Label81 As Label
+    Friend WithEvents txbEmailCC As TextBox
+    Friend WithEvents Label82 As Label
+    Friend WithEvents txbEmailAn As TextBox
+    Friend WithEvents Label83 As Label
+    Friend WithEvents ddlVariablesEmailBetreff As ComboBox
+    Friend WithEvents chbEmail As CheckBox
+    Friend WithEvents txbEmailVon As TextBox
+    Friend WithEvents chbEmailAttachment As CheckBox
+    Friend WithEvents llbEmailExample As LinkLabel
+    Friend WithEvents ddlVariablesEmailBody As ComboBox
+    Friend WithEvents txbEmailBody As TextBox
+    Friend WithEvents Balken13 As PictureBox
+    Friend WithEvents PictureBox13 As PictureBox
+    Friend WithEvents txbEmailBetreff As TextBox
+    Friend WithEvents Label89 As Label
+    Friend WithEvents txbEmailBCC As TextBox
+    Friend WithEvents Label88 As Label
+    Friend WithEvents Label87 As Label
+    Friend WithEvents Label86 As Label
+    Friend WithEvents ddlVariablesEmailVon As ComboBox
+    Friend WithEvents ddlVariablesEmailAn As ComboBox
+    Friend WithEvents ddlVariablesEmailCC As ComboBox
+    Friend WithEvents ddlVariablesEmailBCC As ComboBox
+    Friend WithEvents GenerelleEinstellungenToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents SMTPServerToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents pnlPrint As Panel
+    Friend WithEvents chbPrintDuplex As CheckBox
+    Friend WithEvents chbPrintColor As CheckBox
+End Class

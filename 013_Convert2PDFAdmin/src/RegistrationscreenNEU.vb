@@ -1,0 +1,5 @@
+Public Class RegistrationscreenNEU
+
+    Dim licenseManager = LicenseSpring.LicenseManager.GetInstance()
+
+End Class

@@ -1,0 +1,6 @@
+Imports System.Windows
+Imports MaterialDesignColors
+Imports MaterialDesignThemes.Wpf
+
+Class Application
+End Class

@@ -1,0 +1,3 @@
+Public Class SingleBarcodeInfo
+
+End Class

@@ -1,0 +1,2 @@
+Friend Class AiDefaults
+End Class

@@ -1,0 +1,5 @@
+Imports LicenseSpring
+
+Public Class LSConfig
+
+End Class
