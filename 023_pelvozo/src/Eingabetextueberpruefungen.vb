@@ -35,7 +35,7 @@ Public Class EingabeTextUeberpruefungen
                            Optional ByVal maxLenght As Integer = -1) As Boolean
         'erlaubt a-z, A-Z, 0-9, Sonderzeichen: ÄÖÜäöüßáàéèíìóòúùñÑñÑ' , ' ", + (), =, /, \, !, ?, %, &, *, /, :, _, -, Leerzeichen 
         'und alle Zeilenumbruchzeichen 
-        Dim reg As String = "[a-zA-Z0-9ÄäÖöÜüßáàéèíìóòúùñÑñÑ-\s_\/&*$%!?\;:,.]+$"
+        Dim reg As String = "^[a-zA-Z0-9ÄäÖöÜüßáàéèíìóòúùñÑñÑ\-\s_\/&*$%!?\;:,.]+$"
         Dim ergebnis As Boolean = Regex.IsMatch(eingabe, reg)
 
         If maxLenght > 0 Then
@@ -57,7 +57,7 @@ Public Class EingabeTextUeberpruefungen
                            Optional ByVal maxLenght As Integer = -1) As Boolean
         'erlaubt a-z, A-Z, 0-9, Sonderzeichen: ÄÖÜäöüßáàéèíìóòúùñÑñÑ' , ' ", + (), =, /, \, !, ?, %, &, *, /, :, _, -, Leerzeichen 
         'und alle Zeilenumbruchzeichen
-        Dim reg As String = "[a-zA-Z0-9ÄäÖöÜüßáàéèíìóòúùñÑñÑ-\s_\/&*$%!?\;:,.]+$"
+        Dim reg As String = "^[a-zA-Z0-9ÄäÖöÜüßáàéèíìóòúùñÑñÑ\-\s_\/&*$%!?\;:,.]+$"
 
         Dim ergebnis As Boolean = Regex.IsMatch(eingabe, reg)
 
@@ -80,7 +80,7 @@ Public Class EingabeTextUeberpruefungen
                            Optional ByVal maxLenght As Integer = -1) As Boolean
         'erlaubt a-z, A-Z, 0-9, Sonderzeichen: ÄÖÜäöüßáàéèíìóòúùñÑñÑ' , ' ", + (), =, /, \, !, ?, %, &, *, /, :, _, -, Leerzeichen 
         'und alle Zeilenumbruchzeichen
-        Dim reg As String = "[a-zA-Z0-9ÄäÖöÜüßáàéèíìóòúùñÑñÑ-\s_\/+()=/\\&*$%!?\;:,.']+$"
+        Dim reg As String = "^[a-zA-Z0-9ÄäÖöÜüßáàéèíìóòúùñÑñÑ\-\s_\/+()=/\\&*$%!?\;:,.']+$"
         Dim ergebnis As Boolean = Regex.IsMatch(eingabe, reg)
 
         If maxLenght > 0 Then

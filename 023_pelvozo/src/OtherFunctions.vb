@@ -451,7 +451,7 @@ Public Class OtherFunctions
             aSocket.Close()
             Return False
         Else
-            Return True
+            Return aSocket.Connected
         End If
     End Function
 

@@ -69,7 +69,7 @@ Public Class XMLfunctionsGENERAL
         Try
             Dim xmlDoc As New XmlDocument
             xmlDoc.Load(xmlFile)
-            Dim xmlElement As XmlElement = xmlDoc.CreateElement("")
+            Dim xmlElement As XmlElement
 
             xmlElement = xmlDoc.CreateNode(XmlNodeType.Element, StartTag, Nothing)
             For Each att In XMLattributes

@@ -107,7 +107,7 @@ Public Class TemplateManagerRoutines
 
                 End If
 
-                doc.DocumentElement.AppendChild(xmlnode)
+                Call If(doc.SelectSingleNode("/xmlCfg/cfg/Templates"), doc.DocumentElement).AppendChild(xmlnode)
 
                 _result.Success = True
                 _result.ResultMessage = "Template ist angelegt."
@@ -516,7 +516,7 @@ Public Class TemplateManagerRoutines
                 _attr2.InnerText = DoctypeDetails.DoctypeName
                 xmlnode.Attributes.Append(_attr2)
 
-                doc.DocumentElement.AppendChild(xmlnode)
+                Call If(doc.SelectSingleNode("/xmlCfg/cfg/Doctypes"), doc.DocumentElement).AppendChild(xmlnode)
 
                 _result.Success = True
                 _result.ResultMessage = "Doctype-Definition ist angelegt."
