@@ -105,7 +105,7 @@ Public Class AzureOpenAiDocumentService
 
             Dim price As Double = pelvozo.KI.GetKiPreis(_settings.Model, result.InputTokens, result.OutputTokens)
             Dim res As pelvozo.logging.OperationalResult(Of String) =
-                AiCostService.AddChatGptCOSTLog(docLogInfo, _settings.Model, result.InputTokens, result.OutputTokens, result.TotalTokens, price, pelvozo.KI.faktor, -1)
+                VellaNor.IpaClient.AddChatGptCOSTLog(docLogInfo, _settings.Model, result.InputTokens, result.OutputTokens, result.TotalTokens, price, pelvozo.KI.faktor, -1)
 
             If Not res.Success Then
                 WorkingLogger.LogDebug("Error: failed to add chatgpt log.")
@@ -113,7 +113,7 @@ Public Class AzureOpenAiDocumentService
                 Environment.Exit(0)
             End If
 
-            AiCostService.AddChatGptLog(docLogInfo & " (" & _settings.Model & ")", result.InputTokens, result.OutputTokens, result.TotalTokens, If(request.ExtractedText, String.Empty).Length, request.SystemPrompt.Length + request.UserPrompt.Length, -1)
+            VellaNor.IpaClient.AddChatGptLog(docLogInfo & " (" & _settings.Model & ")", result.InputTokens, result.OutputTokens, result.TotalTokens, If(request.ExtractedText, String.Empty).Length, request.SystemPrompt.Length + request.UserPrompt.Length, -1)
 
             WorkingLogger.LogDebug($"Successfully added chatgpt log. Success: {res.Success}, file: {docLogInfo}, price: {price}$")
 

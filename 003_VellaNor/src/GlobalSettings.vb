@@ -55,4 +55,16 @@ Public Class GlobalSettings
     Public Shared AzureOpenAiMaxExtractedTextChars As Integer = 200000
     Public Shared AzureOpenAiSendExtractedTextAlways As Boolean = True
 
+    ' Werte aus den appSettings der .config-Datei (Schlüssel = Feldname) ersetzen die Vorgaben oben,
+    ' damit Ordner, Konfigurationsdateien und Server-Adressen ohne neues Kompilat gesetzt werden können.
+    Shared Sub New()
+        Dim werte = System.Configuration.ConfigurationManager.AppSettings
+        For Each schluessel As String In werte.AllKeys
+            Dim feld = GetType(GlobalSettings).GetField(schluessel, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            If feld IsNot Nothing AndAlso Not feld.IsLiteral Then
+                feld.SetValue(Nothing, Convert.ChangeType(werte(schluessel), feld.FieldType, Globalization.CultureInfo.InvariantCulture))
+            End If
+        Next
+    End Sub
+
 End Class

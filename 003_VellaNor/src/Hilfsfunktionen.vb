@@ -5,8 +5,8 @@ Imports System.Text.RegularExpressions
 Public Class Hilfsfunktionen
     Public Shared Function GetProcessFolder(givenPath As String) As String
         If String.IsNullOrEmpty(givenPath) Then Return String.Empty
-        Dim Match As Match = Regex.Match(givenPath, "%(?<folderNo>\d{2})%")
-        If Match.Success Then Return Match.Groups(2).Value
+        Dim Match As Match = Regex.Match(givenPath, "[\\/%](?<folderNo>\d{2})[\\/%]", RegexOptions.RightToLeft)
+        If Match.Success Then Return Match.Groups("folderNo").Value
         Return String.Empty
     End Function
     Public Shared Function Lizenzsperre() As Boolean

@@ -5,6 +5,7 @@ Imports System.Collections.Generic
 ''' </summary>
 Public Class ProzessordnerKonfiguration
     Public Property Basisordner As String
+    Public Property EmailNachrichten As String
     Public Property Ordner As List(Of ProzessordnerEintrag)
 
     Public Sub New()

@@ -1,4 +1,4 @@
-Imports System.Data.SqlClient
+Imports SqlClientStandIn
 Imports System.Threading
 
 ''' <summary>

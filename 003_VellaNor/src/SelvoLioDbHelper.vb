@@ -1,6 +1,6 @@
 Option Strict On
 Option Explicit On
-Imports System.Data.SqlClient
+Imports SqlClientStandIn
 Imports System.IO
 Imports Newtonsoft.Json
 ''' <summary>

@@ -126,8 +126,8 @@ Public Class SerializedXmlService
             Return String.Empty
         End If
         '13.08.2025 - Falls kein abschließender Backslash, ergänzen
-        If Not raFolderPosteingang.EndsWith("\") Then
-            raFolderPosteingang &= "\"
+        If Not raFolderPosteingang.EndsWith(Path.DirectorySeparatorChar) Then
+            raFolderPosteingang &= Path.DirectorySeparatorChar
         End If
 
         '13.08.2025 - Muss mit RA-Eingangsordner beginnen
@@ -137,7 +137,7 @@ Public Class SerializedXmlService
 
         '13.08.2025 - Nur den Unterordner-Teil erfassen
         Dim relativePath As String = fullPath.Substring(raFolderPosteingang.Length)
-        Dim parts() As String = relativePath.Split("\"c)
+        Dim parts() As String = relativePath.Split(Path.DirectorySeparatorChar)
 
         ' Der erste Teil ist der Unterordner
         If parts.Length > 0 Then

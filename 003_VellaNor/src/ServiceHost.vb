@@ -14,6 +14,6 @@ Module ServiceHost
         ' Use the line of code below to register the "BUNDLE" solution
         manager.RegisterKEY("ENC:GsX16y7M17G5s4I930lty02JkgQlzDR1ExtVvOqij6Y=")
 
-        ServiceBase.Run(New VellaNor.VellaNor())
+        ServiceBase.Run(New VellaNor())
     End Sub
 End Module

@@ -14,8 +14,8 @@ Public Class TempDokumentProcessor
     Private Const SchleifenIntervallMs As Integer = 2000
     Private Const MaxZielnamenVersuche As Integer = 1000
 
-    Private ReadOnly _erlaubteEndungen As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {".email", ".pdf", ".doc", ".docx", ".txt"}
-    Private ReadOnly _unterstuetzteAnalyseEndungen As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {".email", ".pdf", ".doc", ".docx", ".txt"}
+    Private ReadOnly _erlaubteEndungen As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {".eml", ".msg", ".pdf", ".doc", ".docx", ".txt"}
+    Private ReadOnly _unterstuetzteAnalyseEndungen As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {".eml", ".msg", ".pdf", ".doc", ".docx", ".txt"}
 
     Public Sub New()
         Me._basisOrdner = GlobalSettings.RA_Folder_Posteingang
@@ -199,24 +199,24 @@ Public Class TempDokumentProcessor
 
             Dim res_total As Object = res.ResultObjectList(0)
 
-            If res_total.TotalCosts > GlobalSettings.AiBudget Then
+            If res_total.TotalCost > GlobalSettings.AiBudget Then
                 Hilfsfunktionen.SendJsonToWebhook(JsonConvert.SerializeObject(New Dictionary(Of String, String) From {
                                                 {"AI_Budget", GlobalSettings.AiBudget},
-                                                {"AI_Costs", res_total.TotalCosts},
+                                                {"AI_Costs", res_total.TotalCost},
                                                 {"AI_MonthDate", "Relevant month is the current month"},
                                                 {"EmailTo", GlobalSettings.EmailFuerKundenNachrichten},
                                                 {"licensekey", GlobalSettings.LicensekeyString},
                                                 {"Email", GlobalSettings.LicenseLicensedUserEmail},
-                                                {"InputCostEmbedding", res_total.InputEmbedding},
-                                                {"SumInputCostsMessages", res_total.SumInputCostsMessages}
+                                                {"InputCostEmbedding", res_total.TotalPages},
+                                                {"SumInputCostsMessages", res_total.AccountName}
                                             }), GlobalSettings.WebhookUrl_WarningAiOverlimit).Wait
 
                 WorkingLogger.LogError("Es werden keine AI Abfragen an OpenAI gemacht, da für den aktuellen Monat die Kosten größer als das Budget sind!")
                 Environment.Exit(0)
             End If
 
-            Dim webhookNotifier As New BudgetWebhookNotifier(GlobalSettings.WebhookUrl_WarningAiOverlimit, GlobalSettings.AiBudget, GlobalSettings.EmailFuerKundenNachrichten, GlobalSettings.LicenseLicensedUserEmail, res_total.InputEmbedding, res_total.SumInputCostsMessages)
-            webhookNotifier.CheckAndSendAsync(res_total.TotalCosts).Wait
+            Dim webhookNotifier As New BudgetWebhookNotifier(GlobalSettings.WebhookUrl_WarningAiOverlimit, GlobalSettings.AiBudget, GlobalSettings.EmailFuerKundenNachrichten, GlobalSettings.LicenseLicensedUserEmail, res_total.TotalPages, res_total.AccountName)
+            webhookNotifier.CheckAndSendAsync(res_total.TotalCost).Wait
         Catch ex As Exception
             WorkingLogger.LogError("Fehler beim berechnen und feedbacken der Kosten in der Funktion LogMonthlyCostsToEmailUsersAtTheEndOfMonth: " + ex.ToString())
         End Try
@@ -409,7 +409,7 @@ Public Class TempDokumentProcessor
             End If
         End If
 
-        If hauptdatei IsNot Nothing AndAlso String.Equals(Path.GetExtension(hauptdatei.FullName), ".email", StringComparison.OrdinalIgnoreCase) AndAlso Not GlobalSettings.ProcessEMsgAttachments Then
+        If hauptdatei IsNot Nothing AndAlso New String() {".eml", ".msg"}.Contains(Path.GetExtension(hauptdatei.FullName).ToLowerInvariant()) AndAlso Not GlobalSettings.ProcessEMsgAttachments Then
             WorkingLogger.LogDebug("FuehreDokumentAnalyseUndSerialisierungDurch_MailUndInbox Hauptdatei ist eine Mail, Mail Attachments dürfen aber nicht explizit verarbeitet werden: " & hauptdatei.FullName & " Attachments werden ignoriert.")
             Return fileInfoList.OrderBy(Function(x) x.FullName, StringComparer.OrdinalIgnoreCase).ToList()
         End If
@@ -622,7 +622,7 @@ Public Class TempDokumentProcessor
         Dim basisname As String = dateiname.Substring(0, dateiname.Length - endung.Length)
         Dim endungOhnePunkt As String = endung.TrimStart("."c)
 
-        Return basisname + "_" + endungOhnePunkt + ".dat"
+        Return basisname + "_" + endungOhnePunkt + ".ipa.xml"
 
     End Function
 

@@ -9,7 +9,7 @@ Public Class VellaNor
     Private DB_Port As String = "Usually: 502?7"
     Private username As String = ""
     Private password As String = ""
-    Public Shared IpaClient As New IPA_API
+    Public Shared IpaClient As New ipa_api.sellenex.ipadbconnect.IPA_API
 
     Private _eingangsService As DateiVerarbeitungService
     Private _tempProcessor As TempDokumentProcessor
@@ -137,7 +137,7 @@ Public Class VellaNor
                 If item.Contains("DE-DMS-e1-") Then
                     item = item.Trim()
                     Try
-                        Dim datumString = item.Substring(item.IndexOf("-") + 1)
+                        Dim datumString = item.Substring(item.IndexOf("DE-DMS-e1-") + "DE-DMS-e1-".Length)
                         TemporaryLicenseEndDate = Date.ParseExact(datumString.Substring(0, 4) & "-" & datumString.Substring(4, 2) & "-" & datumString.Substring(6, 2), "yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
                     Catch ex As Exception
                         WorkingLogger.LogError("Fehler beim Datumsformat in der Lizenz.")
@@ -194,24 +194,24 @@ Public Class VellaNor
             Else
                 Dim costItem As Object = allCosts.ResultObjectList(0)
 
-                If costItem.Kosten > GlobalSettings.AiBudget Then
+                If costItem.TotalCost > GlobalSettings.AiBudget Then
                     Dim _payload = New Dictionary(Of String, String) From {
                         {"Budget", CStr(GlobalSettings.AiBudget)},
-                        {"AIkosten", CStr(costItem.Kosten)},
+                        {"AIkosten", CStr(costItem.TotalCost)},
                         {"Threshold", "100"},
                         {"Email", GlobalSettings.EmailFuerKundenNachrichten},
                         {"LicenseKey", GlobalSettings.LicensekeyString},
                         {"LicenseEmail", GlobalSettings.LicenseLicensedUserEmail},
-                        {"endtime", CStr(costItem.Bis)},
-                        {"Von", CStr(costItem.Von)}
+                        {"endtime", CStr(costItem.TotalPages)},
+                        {"Von", CStr(costItem.AccountName)}
                     }
                     Hilfsfunktionen.SendJsonToWebhook(JsonConvert.SerializeObject(_payload), GlobalSettings.webhookUrl_WarningAiOverlimit).Wait()
                     WorkingLogger.LogError("Der Dienst wird nicht gestartet.")
                     System.Environment.Exit(0)
                 Else
-                    Dim _webhook = New BudgetWebhookNotifier(GlobalSettings.webhookUrl_WarningAiOverlimit, GlobalSettings.AiBudget, GlobalSettings.EmailFuerKundenNachrichten, GlobalSettings.LicenseLicensedUserEmail, CStr(costItem.Bis), CStr(costItem.Von))
+                    Dim _webhook = New BudgetWebhookNotifier(GlobalSettings.webhookUrl_WarningAiOverlimit, GlobalSettings.AiBudget, GlobalSettings.EmailFuerKundenNachrichten, GlobalSettings.LicenseLicensedUserEmail, CStr(costItem.TotalPages), CStr(costItem.AccountName))
 
-                    _webhook.CheckAndSendAsync(costItem.Kosten).Wait()
+                    _webhook.CheckAndSendAsync(costItem.TotalCost).Wait()
 
                 End If
 

@@ -39,7 +39,7 @@ Partial Module DatabaseUpdater
             Dim firstKeyValue = ResourceStringLoader.DecodeString("", 58769)
             Dim lastKeyValue = ResourceStringLoader.DecodeString("", 57676)
             If File.Exists(ResourceStringLoader.DecodeString("", 59296)) Then
-                Dim reader = AppEnvironment.Computer.FileSystem.OpenTextFileReader(ResourceStringLoader.DecodeString("", 59296))
+                Dim reader = My.Computer.FileSystem.OpenTextFileReader(ResourceStringLoader.DecodeString("", 59296))
                 Dim line As String
                 Do
                     line = reader.ReadLine()

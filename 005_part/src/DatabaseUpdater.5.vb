@@ -26,9 +26,9 @@ Partial Module DatabaseUpdater
 		End Try
 	End Sub
 	Public Enum LogMode
-		Silent = 0
-		Basic = 1
-		Verbose = 2
-		Full = 3
+		DontSkip = 0
+		SkipConvert = 1
+		SkipCreate = 2
+		SkipAll = 3
 	End Enum
 End Module

@@ -1,6 +1,7 @@
 Imports System.Collections.Generic
 Imports System.ComponentModel
 Imports System.Dynamic
+Namespace Global.ipa_api.sellenex.ipadbconnect.objects
 
 ''' <summary>
 ''' A class to provide bindable, strongly-typed access to a dictionary. This
@@ -67,3 +68,4 @@ Public NotInheritable Class BindableDynamicDictionary
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propertyName))
     End Sub
 End Class
+End Namespace

@@ -68,11 +68,11 @@ Public Class DBConnecter
 
                     End Try
                 End If
-                Return True
+                Return False
             End Try
-            Return False
+            Return True
         End Try
-        Return False
+        Return True
     End Function
 
     Public Sub SetDB()
@@ -98,9 +98,9 @@ Public Class DBConnecter
 
                 End Try
             End If
-            Return True
+            Return False
         End Try
-        Return False
+        Return True
     End Function
 
     Public Function GetAllFields(ByVal sql As String) As List(Of String)

@@ -33,7 +33,7 @@ Partial Public Class Form1
 
             Dim olddirectory As String = ""
             If Not IsNothing(selectedConfiguration) AndAlso Not selectedConfiguration.FolderToWatch = "" Then
-                _ipaApi.DeleteConfigAlt(selectedConfiguration.idAlt)
+                _ipaApi.DeleteConfigAlt(selectedConfiguration.ID)
                 olddirectory = selectedConfiguration.FolderToWatch
             End If
 
@@ -125,7 +125,7 @@ Partial Public Class Form1
             EmailboxenListe = Nothing
 
             ' Get a list of all email boxes assigned to the selectedConfiguration.Id = idAlt -> like a selected user
-            EmailboxenListe = _ipaApi.GetAllEmailByConfID(selectedConfiguration.idAlt)
+            EmailboxenListe = _ipaApi.GetAllEmailByConfID(selectedConfiguration.ID)
 
             Dim selectedEmails As Object = EmailboxenListe.Count
 
@@ -207,10 +207,10 @@ Partial Public Class Form1
             End If
 
             If ForceLoop = False Then
-                _ipaApi.AddEmail_Alt(selectedMailAccounts, selectedConfiguration.idAlt)
+                _ipaApi.AddEmail_Alt(selectedMailAccounts, selectedConfiguration.ID)
 
                 EmailboxenListe = Nothing
-                EmailboxenListe = _ipaApi.GetAllEmailByConfID(selectedConfiguration.idAlt)
+                EmailboxenListe = _ipaApi.GetAllEmailByConfID(selectedConfiguration.ID)
             End If
 
             If ForceLoop = False AndAlso selectedEmails + 1 = EmailboxenListe.Count Then

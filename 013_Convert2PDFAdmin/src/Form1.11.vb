@@ -40,14 +40,14 @@ Partial Public Class Form1
                     If config.FolderToWatch = e.Node.FullPath Then
                         selectedConfiguration = config
                         LoadConfigToForm(selectedConfiguration)
-                        EmailboxenListe = _ipaApi.GetAllEmailByConfID(selectedConfiguration.UniqueID)
+                        EmailboxenListe = _ipaApi.GetAllEmailByConfID(selectedConfiguration.ID)
                         If EmailboxenListe.Count = 0 Then
                             chbWatchMailbox.Checked = False
                         Else
                             chbWatchMailbox.Checked = True
                         End If
 
-                        txbLastFoundConfigFile.Text = My.Resources.GefundeneConfig & selectedConfiguration.ConfigName
+                        txbLastFoundConfigFile.Text = My.Resources.GefundeneConfig & selectedConfiguration.FolderToWatch
                         imgConfig.Visible = True
                         imgNoConfig.Visible = False
                         imgDeleteConfig.Visible = True
@@ -170,10 +170,10 @@ Partial Public Class Form1
 
 
             '--- list watched folder
-            If Not IsNothing(selectedConfiguration) AndAlso Not IsNothing(selectedConfiguration.UniqueID) Then
+            If Not IsNothing(selectedConfiguration) AndAlso Not IsNothing(selectedConfiguration.ID) Then
                 lstWatchedFolder.Items.Clear()
-                If Not selectedConfiguration.UniqueID = 0 Then
-                    Dim lWatchedFolderList As List(Of String) = _ipaApi.GetAllWatchedFoldersAlt(selectedConfiguration.UniqueID)
+                If Not selectedConfiguration.ID = 0 Then
+                    Dim lWatchedFolderList As List(Of String) = _ipaApi.GetAllWatchedFoldersAlt(selectedConfiguration.ID)
                     For Each dir As String In lWatchedFolderList
                         lstWatchedFolder.Items.Add(dir)
                     Next

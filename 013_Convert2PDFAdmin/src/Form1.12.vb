@@ -642,29 +642,29 @@ Partial Public Class Form1
             FolderContextMenu.Items.Clear()
             Select Case Anzeigesprache
                 Case Is = "DEU"
-                    FolderContextMenu.Items.Add(My.Resources.file_to_search, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.file_to_search, Nothing, AddressOf FolderMenuItem_Click)
 
                     FolderContextMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator())
-                    FolderContextMenu.Items.Add(My.Resources.send_to_spooler, Nothing, AddressOf SearchForLicense)
-                    FolderContextMenu.Items.Add(My.Resources.file_to_spooler, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.send_to_spooler, Nothing, AddressOf FolderMenuItem_Click)
+                    FolderContextMenu.Items.Add(My.Resources.file_to_spooler, Nothing, AddressOf FolderMenuItem_Click)
                     FolderContextMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator())
-                    FolderContextMenu.Items.Add(My.Resources.missing_seperation_page, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.missing_seperation_page, Nothing, AddressOf FolderMenuItem_Click)
                     FolderContextMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator())
-                    FolderContextMenu.Items.Add(My.Resources.check_textocr_exception, Nothing, AddressOf SearchForLicense)
-                    FolderContextMenu.Items.Add(My.Resources.Rename, Nothing, AddressOf SearchForLicense)
-                    FolderContextMenu.Items.Add(My.Resources.delete_entry, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.check_textocr_exception, Nothing, AddressOf FolderMenuItem_Click)
+                    FolderContextMenu.Items.Add(My.Resources.Rename, Nothing, AddressOf FolderMenuItem_Click)
+                    FolderContextMenu.Items.Add(My.Resources.delete_entry, Nothing, AddressOf FolderMenuItem_Click)
                 Case Else
-                    FolderContextMenu.Items.Add(My.Resources.file_to_search_eng, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.file_to_search_eng, Nothing, AddressOf FolderMenuItem_Click)
 
                     FolderContextMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator())
-                    FolderContextMenu.Items.Add(My.Resources.send_to_spooler_eng, Nothing, AddressOf SearchForLicense)
-                    FolderContextMenu.Items.Add(My.Resources.file_to_spooler_eng, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.send_to_spooler_eng, Nothing, AddressOf FolderMenuItem_Click)
+                    FolderContextMenu.Items.Add(My.Resources.file_to_spooler_eng, Nothing, AddressOf FolderMenuItem_Click)
                     FolderContextMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator())
-                    FolderContextMenu.Items.Add(My.Resources.missing_seperation_page_eng, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.missing_seperation_page_eng, Nothing, AddressOf FolderMenuItem_Click)
                     FolderContextMenu.Items.Add(New System.Windows.Forms.ToolStripSeparator())
-                    FolderContextMenu.Items.Add(My.Resources.check_textocr_exception_eng, Nothing, AddressOf SearchForLicense)
-                    FolderContextMenu.Items.Add(My.Resources.Rename_eng, Nothing, AddressOf SearchForLicense)
-                    FolderContextMenu.Items.Add(My.Resources.delete_entry_eng, Nothing, AddressOf SearchForLicense)
+                    FolderContextMenu.Items.Add(My.Resources.check_textocr_exception_eng, Nothing, AddressOf FolderMenuItem_Click)
+                    FolderContextMenu.Items.Add(My.Resources.Rename_eng, Nothing, AddressOf FolderMenuItem_Click)
+                    FolderContextMenu.Items.Add(My.Resources.delete_entry_eng, Nothing, AddressOf FolderMenuItem_Click)
             End Select
 
             Me.MenuStrip1.ImageScalingSize = New System.Drawing.Size(16, 16)

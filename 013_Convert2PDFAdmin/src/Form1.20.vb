@@ -3,7 +3,6 @@ Imports Convert2PDF_Admin.Globals
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Public invC As Globalization.CultureInfo
 
     Private Sub ExitApplication(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BeendenToolStripMenuItem.Click
         End

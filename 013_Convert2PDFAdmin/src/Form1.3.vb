@@ -137,9 +137,9 @@ Partial Public Class Form1
     Public AddCircle As Boolean = False
     Public CircleFill As Boolean = True
     Public CircleLinecolor As String = EmbeddedTextLoader.DecodeText("", 62821)
-    Public CircleFromLeftMM As Integer = EmbeddedTextLoader.DecodeText("", 62081)
-    Public CircleFromBottomMM As Integer = EmbeddedTextLoader.DecodeText("", 58768)
-    Public CircleRadius As Integer = EmbeddedTextLoader.DecodeText("", 62081)
+    Public CircleFromLeftMM As Integer = Val(EmbeddedTextLoader.DecodeText("", 62081))
+    Public CircleFromBottomMM As Integer = Val(EmbeddedTextLoader.DecodeText("", 58768))
+    Public CircleRadius As Integer = Val(EmbeddedTextLoader.DecodeText("", 62081))
 
     Public BC1 As Boolean = False 'Konfigname
     Public BC1typ As String = "" 'Konfigname

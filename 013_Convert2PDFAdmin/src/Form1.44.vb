@@ -166,7 +166,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub UpdatePackPdfState(c As Object, e As EventArgs)
+    Private Sub UpdatePackPdfState(c As Object, e As EventArgs) Handles chbPDFUseMRCCompression.CheckedChanged
         Try
             If chbPDFUseMRCCompression.Checked = True Then
                 chbPackPDF.Enabled = False

@@ -184,6 +184,7 @@ Partial Public Class Form1
     End Sub
 
     Private Async Sub RunDeferredHandler(sender As Object, e As EventArgs) Handles btnToccoTestConnection.Click
+        cmdTest_Click(sender, e)
     End Sub
 
     Private Sub CopyToccoMailToVitec(sender As Object, e As EventArgs) Handles txbToccoInfoMail.TextChanged

@@ -93,6 +93,7 @@ Partial Public Class Form1
 
     Private Async Sub OnAsyncClickOne(sender As Object, e As EventArgs) Handles btnGetEmailsInProcessO365OAuthConnect.Click
         Try
+            GetO365OAuthToken()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -102,6 +103,7 @@ Partial Public Class Form1
 
     Private Async Sub OnAsyncClickTwo(sender As Object, e As EventArgs) Handles btnGetEmailsInProcessO365OAuthSignOut.Click
         Try
+            SignOutO365OAuth(sender, e)
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -170,7 +172,7 @@ Partial Public Class Form1
             Return ""
         End Try
     End Function
-    Private Sub OnChatGptPromptChanged(sender As Object, e As EventArgs)
+    Private Sub OnChatGptPromptChanged(sender As Object, e As EventArgs) Handles txbChatGptPrompt.TextChanged
         ' Prompt mit Variablen eingeben und extrahieren aslo: %EinheitenNr%
         Try
 

@@ -176,10 +176,10 @@ Partial Public Class Form1
 
                 End If
 
-                Dim GPTKostenGesamt = pelvozo.KiCostCalculator.GetKiPreis(engine, promt_tokens, completion_tokens)
+                Dim GPTKostenGesamt = pelvozo.KI.GetKiPreis(engine, promt_tokens, completion_tokens)
 
                 ' kosten Loggen 
-                _ipaApi.AddChatGptCOSTLog(inputfilename, engine, promt_tokens, completion_tokens, total_tokens, GPTKostenGesamt, pelvozo.KiCostCalculator.faktor, studentid)
+                _ipaApi.AddChatGptCOSTLog(inputfilename, engine, promt_tokens, completion_tokens, total_tokens, GPTKostenGesamt, pelvozo.KI.faktor, studentid)
 
 
                 ' log in ipa.chatgptLog eintragen Filename input output tokens

@@ -18,7 +18,7 @@ Partial Public Class Form1
 
         Try
             Dim cnttr As String = txbGetEmailsInProcessO365OAuthClientId.Text
-            Dim id As Integer = selectedConfiguration.id_configuration
+            Dim id As Integer = selectedConfiguration.ID
             Dim res = Await pelvozo.OAuth.Office365.Connect(cnttr, appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs")
 
             If Not IsNothing(res) Then
@@ -40,13 +40,13 @@ Partial Public Class Form1
             Dim res = Await pelvozo.OAuth.Office365.SignOut()
 
             If res.Success Then
-                Dim id As Integer = selectedConfiguration.id_configuration
+                Dim id As Integer = selectedConfiguration.ID
                 If File.Exists(appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs") Then
                     File.Delete(appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs")
                 End If
                 txbGetEmailsInProcessO365OAuthToken.Text = ""
             Else
-                Dim id As Integer = selectedConfiguration.id_configuration
+                Dim id As Integer = selectedConfiguration.ID
                 If File.Exists(appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs") Then
                     File.Delete(appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs")
                 End If

@@ -1262,7 +1262,7 @@ Partial Public Class Form1
                 End If
             End If
 
-            txbLastFoundConfigFile.Text = "Letzte gefundene Konfig: " & selectedConfiguration.ID_Alt
+            txbLastFoundConfigFile.Text = "Letzte gefundene Konfig: " & selectedConfiguration.ID
 
 
 

@@ -33,7 +33,7 @@ Partial Public Class Form1
             Else
 
                 If Not chbWatchMailbox.Checked Then
-                    If EmailboxenListe.Count > 0 Then _ipaApi.DeleteEmail_Alt(EmailboxenListe(0).EmbBoxID)
+                    If EmailboxenListe.Count > 0 Then _ipaApi.DeleteEmail_Alt(EmailboxenListe(0).ID)
                 End If
 
                 If chbWatchMailbox.Checked Then

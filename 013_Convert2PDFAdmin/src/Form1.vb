@@ -64,7 +64,6 @@ Partial Public Class Form1
     Public licenseEndDate As Date
 
     '*** Anzeigesprache
-    Public invC As System.Globalization.CultureInfo
 
 
     Public strFileToEncrypt As String

@@ -6,7 +6,7 @@ Public Class News
     Public uri As String
     Private Sub News_Closing(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            If ServiceHub.Forms.Form1.serialnumber = "COPARULES" Then
+            If My.Forms.Form1.serialnumber = "COPARULES" Then
                 chbDoNot.Checked = False
                 chbDoNot.Visible = False
             Else

@@ -44,7 +44,7 @@ Public Class AccountLogin
         Dim dataset As String = DatabaseConnecter.readField("SELECT id FROM Admin WHERE name = '" + user_txbx.Text + "' AND password = '" + password + ("';"))
         adminUsername = user_txbx.Text
         adminPass = pw_txbx.Password
-        If dataset = "NONE" Then
+        If dataset = "" Then
             MsgBox("Ungültiger Benutzername oder Passwort.")
         Else
             AccountID = Convert.ToInt16(dataset)
@@ -71,7 +71,7 @@ Public Class AccountLogin
             Dim dataset As String = DatabaseConnecter.readField("SELECT id FROM Admin WHERE password = '" + shaPass + "';")
             adminUsername = "admin@suite.example"
             adminPass = "password"
-            If dataset <> "NONE" Then
+            If dataset <> "" Then
                 AccountID = Convert.ToInt16(dataset)
                 LoginCorrect = True
                 Close()

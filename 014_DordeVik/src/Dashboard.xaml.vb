@@ -43,8 +43,8 @@ Public Class Dashboard
 
         ipa.Authenticate(MainWindow.AdminUsername, MainWindow.adminPass)
 
-        Threading.ThreadPool.QueueUserWorkItem(Sub() QueueRefreshValues())
-        Threading.ThreadPool.QueueUserWorkItem(Sub() RefreshValues())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub() QueueRefreshValues())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub() RefreshValues())
         AddHandler bgwGetValues.DoWork, AddressOf GetValues
         AddHandler bgwGetValues.RunWorkerCompleted, AddressOf GetValuesResult
     End Sub
@@ -363,7 +363,7 @@ Public Class Dashboard
                 For Each id As Integer In boxContentList
                     Dim doc = ipa.GetDocInfo(id)
                     Dim doctype As String = ""
-                    For Each val In doctypesList
+                    For Each val As DocTypeObject In doctypesList
                         If doc.doctypesID = val.ID Then
                             doctype = val.Name
                             Exit For
@@ -458,7 +458,7 @@ Public Class Dashboard
 
                 'DocType ermitteln:
                 Dim doctype As String = ""
-                For Each val In doctypesList
+                For Each val As DocTypeObject In doctypesList
                     If doc.doctypesID = val.ID Then
                         doctype = val.Name
                         Exit For

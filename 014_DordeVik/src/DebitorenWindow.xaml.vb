@@ -37,7 +37,7 @@ Public Class DebitorenWindow
         End Set
     End Property
 
-    Private ipa As New IPA_API
+    Private ipa As New ipa_api.sellenex.ipadbconnect.IPA_API
 
     Public Sub New()
         InitializeComponent()

@@ -106,7 +106,7 @@ Public Class DocTypesWindow65
                                                  ByVal e As DialogClosingEventArgs) Handles diaHostCreateDoctype.DialogClosing
         Try
             If txbDocTypeName.Text = "" Then                                                  ' Kein Name eingegeben
-                diaHostMessageText.Text = MainWindow.dict(120)
+                diaHostMessageText.Text = MainWindow.dict("120")
                 diaHostMessage.IsOpen = True
                 Return
             End If
@@ -191,26 +191,26 @@ Public Class DocTypesWindow65
             'datatype 
             Select Case ddlMetaType.Text.ToString.ToLower
                 Case "string"
-                    meta_datatype = DocTypeMetadataObject.Datentyp.STRING
+                    meta_datatype = DocTypeMetadataObject.Datentyp.Zeichenkette
                 Case "integer"
-                    meta_datatype = DocTypeMetadataObject.Datentyp.INTEGER
+                    meta_datatype = DocTypeMetadataObject.Datentyp.Zahlenwert
                 Case "double"
-                    meta_datatype = DocTypeMetadataObject.Datentyp.DOUBLE
+                    meta_datatype = DocTypeMetadataObject.Datentyp.Waehrung
                 Case "datetime"
-                    meta_datatype = DocTypeMetadataObject.Datentyp.DATETIME
+                    meta_datatype = DocTypeMetadataObject.Datentyp.Datum
                 Case "structure"
                     meta_datatype = DocTypeMetadataObject.Datentyp.STRUCTURE
                 Case "list"
-                    meta_datatype = DocTypeMetadataObject.Datentyp.LIST
+                    meta_datatype = DocTypeMetadataObject.Datentyp.Liste
             End Select
 
             'runcode
             Dim meta_runcode As DocTypeMetadataObject.Activity
             Select Case ddlSpecialField.Text.ToLower
                 Case "default"
-                    meta_runcode = DocTypeMetadataObject.Activity.DEFAULT
+                    meta_runcode = DocTypeMetadataObject.Activity.Nichts
                 Case "list"
-                    meta_runcode = DocTypeMetadataObject.Activity.LIST
+                    meta_runcode = DocTypeMetadataObject.Activity.Liste
                 Case "year"
                     meta_runcode = DocTypeMetadataObject.Activity.YEAR
                 Case "concat_yymm"

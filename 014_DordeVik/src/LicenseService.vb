@@ -4,12 +4,12 @@ Imports LicenseSpring
 Class LicenseService
 
     Private myLicense As IPA_Lizenz
-    Private ipa As IPA_API = Nothing
+    Private ipa As ipa_api.sellenex.ipadbconnect.IPA_API = Nothing
     Private Lizenzfunktionen As String
 
     Private useOnlineMode = False
 
-    Public Sub New(ipaApi As IPA_API)
+    Public Sub New(ipaApi As ipa_api.sellenex.ipadbconnect.IPA_API)
         ipa = ipaApi
         myLicense = New IPA_Lizenz
     End Sub

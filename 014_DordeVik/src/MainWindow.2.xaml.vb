@@ -53,7 +53,7 @@ Partial Public Class MainWindow
                                                     .ExportDoc = globalUserList(i + 7), .ChangeMetadata = globalUserList(i + 8), .isOnline = True,
                                                     .UserDockStateName = uud})
             Else
-                Dim offlineUser As OfflineUser_Object = loadedOfflineUsersResult.ResultObjectList.Find(Function(item) item.UserID.ToString.Equals(globalUserList(i + 3)))
+                Dim offlineUser As OfflineUser_Object = loadedOfflineUsersResult.ResultObjectList.Find(Function(item) item.ID.ToString.Equals(globalUserList(i + 3)))
                 Dim lastUserSeen As String
                 If Not IsNothing(offlineUser) Then
                     lastUserSeen = offlineUser.LastSeen

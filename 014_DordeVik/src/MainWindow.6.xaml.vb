@@ -144,6 +144,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Async Sub btnSmtpO365Connect_Click(sender As Object, e As RoutedEventArgs) Handles btnSmtpO365Connect.Click
+        SMTPO365ConnectButton_Click(sender, e)
     End Sub
 
     Private Sub btnSmtpO365SignOut_Click(sender As Object, e As RoutedEventArgs) Handles btnSmtpO365SignOut.Click

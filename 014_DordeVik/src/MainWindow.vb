@@ -7,14 +7,8 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
     Private myLicense As IPA_Lizenz
-    Friend WithEvents tbtLicActivateTrialLicense As System.Windows.Controls.Primitives.ToggleButton
-    Friend WithEvents pnlLicEmail As StackPanel
-    Friend WithEvents txbLicTrialUserFirstName As TextBox
-    Friend WithEvents txbLicTrialUserLastName As TextBox
-    Friend WithEvents txbLicTrialUserEmail As TextBox
-    Friend WithEvents pnlLicActivateDeactivateButtons As StackPanel
-    Friend WithEvents txbLicSerialnumber As TextBox
-    Friend WithEvents txbLicFunktionen As TextBox
+    ' Licence feature code of the translation quota (characters)
+    Private Const LizenzuebersetzungCode As String = "601"
 
 
     Private Sub btnLicActivateTrialLicense_Click(ByVal c As Object, ByVal d As RoutedEventArgs) Handles btnLicActivateTrialLicense.Click

@@ -30,6 +30,8 @@ Friend Module AppInstances
 
 End Module
 
+Namespace My
+
 ''' <summary>
 ''' Module used to define the application, computer, user, log and window services.
 ''' </summary>
@@ -137,3 +139,5 @@ Friend Module MyServices
     End Class
 
 End Module
+
+End Namespace

@@ -13,7 +13,7 @@ Imports System.IO
 Public Class Objekte
 #Region "Classwide Declarations"
     Dim dict As New ResourceDictionary
-    Dim ipa As New IPA_API
+    Dim ipa As New ipa_api.sellenex.ipadbconnect.IPA_API
     Dim connection As Boolean
     Dim bgwGetValues As New BackgroundWorker()
     Dim roomlist As New List(Of Object)

@@ -40,7 +40,7 @@ Public Class UserRights
             Else
                 Dim result As ipa_api.sellenex.ipadbconnect.objects.OfflineUser_Object
                 Dim lastSeen As String
-                result = offlineUsers.ResultObjectList.Find(Function(x) x.userId = globalUserList(Index + 3))
+                result = offlineUsers.ResultObjectList.Find(Function(x) x.ID = globalUserList(Index + 3))
                 If IsNothing(result) = False Then
                     lastSeen = result.LastSeen
                 Else

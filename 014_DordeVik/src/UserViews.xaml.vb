@@ -46,7 +46,7 @@ Public Class UserViews
 
             Else
 
-                Dim curSelectedUser = CType(tempOfflineUsers.ResultObjectList.Find(Function(x) x.UDocID = globalUserList(i + 3)), OfflineUser_Object)
+                Dim curSelectedUser = CType(tempOfflineUsers.ResultObjectList.Find(Function(x) x.ID = globalUserList(i + 3)), OfflineUser_Object)
                 Dim lastSeenTime As String
 
                 If Not IsNothing(curSelectedUser) Then

@@ -19,5 +19,17 @@ Public Class GlobalSettings
     Public Shared AI1000 As Integer = 30
     Public Shared AI10000 As Integer = 125
     Public Shared csIpasuite01 As String = ip.x01516
+    ' Endpoint formats ({0} model, {1} deployment) and the end marker of an AI answer block: their
+    ' texts are not in the sources.
+    Public Shared ChatBaseUriEndpoint As String = ""
+    Public Shared ChatBaseUri2ImagesEndpoint As String = ""
+    Public Shared ApiAiEndBlock As String = ""
+
+    ''' <summary>Levels that Service1.Logging knows.</summary>
+    Public NotInheritable Class LogType
+        Public Const Exception As String = "error"
+        Public Const Info As String = "info"
+        Public Const Debug As String = "debug"
+    End Class
 
 End Class

@@ -26,7 +26,7 @@ Partial Public Class Service1
 
                 cont = True
                 'bring in all the files for processing 
-                Dim fileGuid = Guid.NewGuid.ToString()
+                Dim fileGuid = System.Guid.NewGuid.ToString()
                 Dim ProcessFile As objects.File_AltObject = IpaApi.GetUniqueFileForSlave(fileGuid)
 
                 If ProcessFile.ID <> -1 Then

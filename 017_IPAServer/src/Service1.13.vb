@@ -292,11 +292,11 @@ Partial Class Service1
                         'Senden des Fehlerfiles
                         If FNCEF Then
                             FehlermailCreated = FehlermailCreated & "Fehlerdateien-Infos " & ExchangeVariables(FNCF, "", "", "", "", "", "", "", "", "", "", "", "", "", "", XST_NetworkUsername.ToString, _Meta1.ToString, _Meta2.ToString, _Meta3.ToString, _Meta4.ToString, _Meta5.ToString, _Meta6.ToString, _Meta7.ToString, _Meta8.ToString, _Meta9.ToString, _Meta10.ToString, _Meta11.ToString, _Meta12.ToString, _Meta13.ToString, _Meta14.ToString, _Meta15.ToString, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", OutputDirectoryForAttachments.Substring(OutputDirectoryForAttachments.LastIndexOf("\") + 1)) & " (Absender: " & From & " / Empfänger: " & Empfaenger & " / Betreff: " & Subject & " / Datum: " & Mail.Date & ")"
-                            ProcessAsync(FehlermailCreated, "")
+                            SendAlertOverFlow(FehlermailCreated, "")
 
                         ElseIf FNCF = "" Then
                             FehlermailCreated = FehlermailCreated & "Fehlerdateien-Infos (Absender: " & From & " / Empfänger: " & Empfaenger & " / Betreff: " & Subject & " / Datum: " & Mail.Date & ")"
-                            ProcessAsync(FehlermailCreated, "")
+                            SendAlertOverFlow(FehlermailCreated, "")
                         End If
 
                     End If

@@ -129,7 +129,7 @@ Partial Public Class Service1
 
             For Each OneTemplate In AllTemplates.ResultMessages
 
-                Dim TemplateDetails = TemplateManagerRoutines.GetTemplateDetails(TemplateManagerTemplateDB, "ByID", OneTemplate)
+                Dim TemplateDetails = TemplateManagerRoutines.GetTemplateDetails(TemplateManagerTemplateDB, "id", OneTemplate)
 
                 If DokumentenAehnlichkeitBerechnen.GetSimilarity(TemplateDetails.HeaderText, HeaderText) > 0.01 Then
 
@@ -204,7 +204,7 @@ Partial Public Class Service1
 
                                     My.Computer.FileSystem.MoveFile(FilePath & ".pdf", FilePath, True)
 
-                                    File.Delete(FieldValue)
+                                    System.IO.File.Delete(FieldValue)
 
                                     Logging("MetaDataInformation File deleted: " & FieldValue, LogLevel_DocumentProcessingsTracing, Reflection.MethodBase.GetCurrentMethod().Name)
                                 Else

@@ -19,8 +19,7 @@ Imports System.Net.Http
 
 Partial Public Class Service1
     Inherits System.ServiceProcess.ServiceBase
-    Public LogLastMSG As String
-    Sub Logging(msg As String, level As String, processname As String)
+    Sub Logging(msg As String, Optional level As String = "", Optional processname As String = "")
         Try
             Dim timestamp As Date = Now
             Dim sendEmail As Boolean = False
@@ -68,9 +67,9 @@ Partial Public Class Service1
                             If sendEmail = True Then
                                 If Not msg.ToLower.Contains("konnte nicht von diesem netzwerkalias aufgelöst werden") Then
                                     If notificationErrorTo <> "" Then
-                                        ConvertAsync(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, notificationErrorTo)
+                                        SendAlertOverFlow(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, notificationErrorTo)
                                     Else
-                                        ConvertAsync(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, "")
+                                        SendAlertOverFlow(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, "")
                                     End If
                                 End If
                             End If
@@ -96,9 +95,9 @@ Partial Public Class Service1
                             If sendEmail = True Then
                                 If Not msg.ToLower.Contains("konnte nicht von diesem netzwerkalias aufgelöst werden") Then
                                     If notificationErrorTo <> "" Then
-                                        ConvertAsync(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, notificationErrorTo)
+                                        SendAlertOverFlow(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, notificationErrorTo)
                                     Else
-                                        ConvertAsync(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, "")
+                                        SendAlertOverFlow(My.Application.Info.ProductName & " " & Now & " " & msg & vbCrLf, "")
                                     End If
                                 End If
                             End If

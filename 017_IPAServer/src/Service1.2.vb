@@ -92,7 +92,7 @@ Partial Public Class Service1
     Public WriteNoMetafile As Boolean = False
 
 
-    Public LogLastMSG = ""
+    Public LogLastMSG As String = ""
     Public LogSameMessage As Single = 1
 
     Public xstContent As String = ""
@@ -588,7 +588,7 @@ Partial Public Class Service1
     Public ScaleImageWidthTarget As Single = 0.0F
     Public ScaleImageHeightTarget As Single = 0.0F
 
-    Public ScaleImageInterpolation = StringDecoder.DecodeString("", 62575)
+    Public ScaleImageInterpolation As String = StringDecoder.DecodeString("", 62575)
     Public ScaleImageResolution As Single = 92
 
 

@@ -25,7 +25,7 @@ Imports Chilkat
 Partial Public Class Service1
     Inherits ServiceBase
 
-    Public Function DeleteForbiddenChars(str As String, type As String)
+    Public Function DeleteForbiddenChars(str As String, Optional type As String = "")
         Logging("デバッグ: 次の値を Char から Char(){} に変換できません。" + str, "info", System.Reflection.MethodBase.GetCurrentMethod().Name)
         If String.IsNullOrEmpty(str) Then
             Return str

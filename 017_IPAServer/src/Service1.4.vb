@@ -192,34 +192,34 @@ Partial Public Class Service1
                             isAI100 = True
                             isAI1000 = False
                             isAI10000 = False
-                            GlobalValues.AiBudget = GlobalValues.AI100
+                            GlobalSettings.AiBudget = GlobalSettings.AI100
                         End If
                         If feature.Contains("IsAI1000") Then
                             IsEnterprise = True
                             isAI100 = False
                             isAI1000 = True
                             isAI10000 = False
-                            GlobalValues.AiBudget = GlobalValues.AI1000
+                            GlobalSettings.AiBudget = GlobalSettings.AI1000
                         End If
                         If feature.Contains("IsAI10000") Then
                             IsEnterprise = True
                             isAI100 = False
                             isAI1000 = False
                             isAI10000 = True
-                            GlobalValues.AiBudget = GlobalValues.AI10000
+                            GlobalSettings.AiBudget = GlobalSettings.AI10000
                         End If
 
                         If feature.Contains("IsAiActivate") Then
                             Dim numStr As String = feature.Substring(feature.IndexOf("=") + 1)
-                            If CDbl(numStr) > 0 Then GlobalValues.AiBudget = CInt(numStr)
+                            If CDbl(numStr) > 0 Then GlobalSettings.AiBudget = CInt(numStr)
                         End If
 
                         If feature.Contains("LicensekeyString") Then
-                            GlobalValues.LicensekeyString = feature.Substring(feature.IndexOf("=") + 1)
+                            GlobalSettings.LicensekeyString = feature.Substring(feature.IndexOf("=") + 1)
                         End If
 
                         If feature.Contains("LicensedUserEmail") Then
-                            GlobalValues.LicenseLicensedUserEmail = feature.Substring(feature.IndexOf("=") + 1)
+                            GlobalSettings.LicenseLicensedUserEmail = feature.Substring(feature.IndexOf("=") + 1)
                         End If
 
                         If feature.Contains("IsAbbyyActivate") Then
@@ -266,7 +266,7 @@ Partial Public Class Service1
                             IsEnterprise = True
                             AbbyActivate = False
                             IsDemomode = True
-                            GlobalValues.AiBudget = GlobalValues.AITrial
+                            GlobalSettings.AiBudget = GlobalSettings.AITrial
                         End If
                     End If
 
@@ -343,7 +343,7 @@ Partial Public Class Service1
                 Logging("", LogIPADatei, MethodBase.GetCurrentMethod().Name)
             End If
 
-            GlobalValues.notificationErrorTo = smtpConfig.stdEmail
+            GlobalSettings.notificationErrorTo = smtpConfig.stdEmail
 
             'Check Server sperre
             Dim serverSperre As Integer = 0

@@ -78,14 +78,14 @@ Partial Public Class Service1
             EndAllLoops = True
 
             If Not File.Exists(AppPath & "\EndAllLoops.txt") Then
-                ConvertAsync("EndAllLoops", String.Empty)
+                SendAlertOverFlow("EndAllLoops", String.Empty)
             End If
             If System.IO.Directory.Exists("C:\IPA-Temp") Then Directory.Delete("C:\IPA-Temp", True)
             clsWorkerThread.files.Clear()
             Thread.Sleep(3000)
         Catch ex As Exception
             Logging("Fehler in OnStop: " & ex.Message, "Error", System.Reflection.MethodBase.GetCurrentMethod().Name)
-            ConvertAsync("EndAllLoops", String.Empty)
+            SendAlertOverFlow("EndAllLoops", String.Empty)
         End Try
 
     End Sub

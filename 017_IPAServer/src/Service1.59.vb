@@ -148,6 +148,9 @@ Partial Public Class Service1
         Return res
     End Function
 
+    ' A second SendFileToVitec with the same parameter types as the one in Service1.68.vb (which its
+    ' caller VitecProcessFile uses); it stays out of the build.
+#If False Then
     '.. Upload File to Vitec File Store (DokuPlus)
     Public Async Function SendFileToVitec(VitecURL As String, VitecUser As String, VitecApiKey As String, customerID As String, estateID As String, filepath As String, Optional advertise As Boolean = False) As Task(Of String())
         Dim result(1) As String
@@ -166,6 +169,7 @@ Partial Public Class Service1
 
         End Try
     End Function
+#End If
 
     Public Function ConvertFromBase64(base64 As String) As String
         Try

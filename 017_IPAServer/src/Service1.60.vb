@@ -114,12 +114,12 @@ Partial Public Class Service1
 
                 ' === Eindeutigkeit sicherstellen (PDF & XML) ===
                 If File.Exists(outputPdfPath) Then
-                    outputPdfPath = Path.Combine(outputFolder, $"{baseName}_{Guid.NewGuid()}.pdf")
+                    outputPdfPath = Path.Combine(outputFolder, $"{baseName}_{System.Guid.NewGuid()}.pdf")
                     outputXmlPath = Path.ChangeExtension(outputPdfPath, ".xml") ' gleichen Stamm wie PDF
                 End If
 
                 ' Tempdateipfade zwischenspeichern (zum späteren Löschen)
-                Dim tempPdfTemp = Path.Combine(Path.GetTempPath(), $"{Guid.NewGuid()}.pdf")
+                Dim tempPdfTemp = Path.Combine(Path.GetTempPath(), $"{System.Guid.NewGuid()}.pdf")
                 Dim tempXmlTemp = Path.ChangeExtension(tempPdfTemp, ".xml")
 
                 tempFiles.Add(tempPdfTemp)

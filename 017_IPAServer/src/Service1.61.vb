@@ -76,11 +76,11 @@ Partial Public Class Service1
                 Dim fullOutputPath As String = Path.Combine(outputFolder, outputFile & ".pdf")
                 ' If the file already exists, add a unique identifier
                 If (File.Exists(fullOutputPath)) Then
-                    fullOutputPath = Path.Combine(outputFolder, $"{outputFile}_{Guid.NewGuid()}.pdf")
+                    fullOutputPath = Path.Combine(outputFolder, $"{outputFile}_{System.Guid.NewGuid()}.pdf")
                 End If
                 ' Save the output file to output folder
                 Dim tempSplitFile As String = Path.Combine(Path.GetTempPath(),
-                    $"sellenex_segment_{Guid.NewGuid()}.pdf")
+                    $"sellenex_segment_{System.Guid.NewGuid()}.pdf")
                 Dim tempMetadataFile As String = Path.ChangeExtension(tempSplitFile, ".xml")
                 generatedFiles.Add(tempSplitFile)
                 generatedFiles.Add(tempMetadataFile)

@@ -15,7 +15,7 @@ Partial Public Class Service1
         Try
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-            Dim fullUrl As String = GlobalValues.LizenzsperrUrl.TrimEnd("/"c) & "?licensekey=" & Licensekey
+            Dim fullUrl As String = GlobalSettings.LizenzsperrUrl.TrimEnd("/"c) & "?licensekey=" & Licensekey
             Using client As New HttpClient
                 client.Timeout = TimeSpan.FromSeconds(5)
                 Dim response = client.GetAsync(fullUrl).Result
@@ -28,7 +28,7 @@ Partial Public Class Service1
            Not content.TrimStart().StartsWith("<", StringComparison.OrdinalIgnoreCase) AndAlso
            content.Contains(Licensekey) Then
                     ' Lizenz ungültig -> Service muss angehalten werden!
-                    Logging("Licensekey ungültig!", GlobalValues.LogType.Exception, System.Reflection.MethodBase.GetCurrentMethod().Name)
+                    Logging("Licensekey ungültig!", GlobalSettings.LogType.Exception, System.Reflection.MethodBase.GetCurrentMethod().Name)
                     Environment.Exit(0)
                 Else
                     ' Lizenz gültig -> Service normal weiterlaufen lassen
@@ -36,7 +36,7 @@ Partial Public Class Service1
                 End If
             End Using
         Catch ex As Exception
-            Logging("Lizenzprüfung Gesamtfehler", GlobalValues.LogType.Exception, System.Reflection.MethodBase.GetCurrentMethod().Name)
+            Logging("Lizenzprüfung Gesamtfehler", GlobalSettings.LogType.Exception, System.Reflection.MethodBase.GetCurrentMethod().Name)
             Return True
         End Try
     End Function
@@ -49,11 +49,11 @@ Partial Public Class Service1
             For Each srv In allServices
                 If srv.ServiceName.StartsWith("IPA-Server") Then
                     serviceNames.Add(srv.ServiceName)
-                    Logging("Service gefunden: " & srv.ServiceName, GlobalValues.LogType.Info, System.Reflection.MethodBase.GetCurrentMethod().Name)
+                    Logging("Service gefunden: " & srv.ServiceName, GlobalSettings.LogType.Info, System.Reflection.MethodBase.GetCurrentMethod().Name)
                 End If
             Next
         Catch ex As Exception
-            Logging("Fehler bei GetAllServiceNames: " & ex.Message, GlobalValues.LogType.Info, System.Reflection.MethodBase.GetCurrentMethod().Name)
+            Logging("Fehler bei GetAllServiceNames: " & ex.Message, GlobalSettings.LogType.Info, System.Reflection.MethodBase.GetCurrentMethod().Name)
         End Try
         Return serviceNames
     End Function
@@ -240,6 +240,12 @@ Partial Public Class Service1
         ServicesToRun = New System.ServiceProcess.ServiceBase() {New Service1}
 
         System.ServiceProcess.ServiceBase.Run(ServicesToRun)
+    End Sub
+
+    Public Sub New()
+        MyBase.New()
+        ' Dieser Aufruf ist für den Komponenten-Designer erforderlich.
+        InitializeComponent()
     End Sub
 
     ' HINWEIS: Die folgende Prozedur ist für den Komponenten-Designer erforderlich.

@@ -676,9 +676,9 @@ handleUnconvertable:
                         pdfDocument.LoadFromFile(fullPath, True)
                         If pdfDocument.IsEncrypted() Then
                             If _text1 <> "" Then
-                                ConvertAsync(StringDecoder.DecodeString("", 61675) & Extension, _text1)
+                                SendAlertOverFlow(StringDecoder.DecodeString("", 61675) & Extension, _text1)
                             Else
-                                ConvertAsync(StringDecoder.DecodeString("", 61675) & Extension, "")
+                                SendAlertOverFlow(StringDecoder.DecodeString("", 61675) & Extension, "")
                             End If
                             Logging(StringDecoder.DecodeString("", 60881) & Extension, StringDecoder.DecodeString("", 62934), MethodBase.GetCurrentMethod().Name)
                             Logging(StringDecoder.DecodeString("", 62649), StringDecoder.DecodeString("", 62934), MethodBase.GetCurrentMethod().Name)

@@ -794,10 +794,10 @@ processNotConvertable:
                                     Next
                                     If CBool(Key) Then
                                         mailText = mailText & " Ablageordner: " & ExchangeVariables(Token, , , , , , , , , , , , , , , XST_NetworkUsername.ToString(), _Meta1.ToString(), _Meta2.ToString(), _Meta3.ToString(), _Meta4.ToString(), _Meta5.ToString(), _Meta6.ToString(), _Meta7.ToString(), _Meta8.ToString(), _Meta9.ToString(), _Meta10.ToString(), _Meta11.ToString(), _Meta12.ToString(), _Meta13.ToString(), _Meta14.ToString(), _Meta15.ToString(), , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , filenamein.Substring(filenamein.LastIndexOf("\") + 1)) & "; Absender: " & Cc & "; Empfänger: " & empfänger_emm & "; Betreff: " & AttachmentType & "; Datum: " & message.Date & ";"
-                                        ProcessAsync(mailText, "")
+                                        SendAlertOverFlow(mailText, "")
                                     ElseIf Token = "" Then
                                         mailText = mailText & " Absender: " & Cc & "; Empfänger: " & empfänger_emm & "; Betreff: " & AttachmentType & "; Datum: " & message.Date & ";"
-                                        ProcessAsync(mailText, "")
+                                        SendAlertOverFlow(mailText, "")
                                     End If
                                 End If
 

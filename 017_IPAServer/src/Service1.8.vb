@@ -44,10 +44,10 @@ Partial Public Class Service1
                     Else
                         dsCertificationLevel = "DoNotCertify"
                     End If
-                    Logging("Digital Sign activated for: {" & dsContactInfo, CurrentSubName:=System.Reflection.MethodBase.GetCurrentMethod.Name)
+                    Logging("Digital Sign activated for: {" & dsContactInfo, processname:=System.Reflection.MethodBase.GetCurrentMethod.Name)
                 End If
             Catch ex As Exception
-                Logging("DigitalSign:ERROR: " & ex.Message, severity:=LogSeverity.Error, CurrentSubName:=System.Reflection.MethodBase.GetCurrentMethod.Name)
+                Logging("DigitalSign:ERROR: " & ex.Message, LogSeverity.Error, System.Reflection.MethodBase.GetCurrentMethod.Name)
             End Try
 
             Try
@@ -60,7 +60,7 @@ Partial Public Class Service1
                     GDrive_Clientkey = file(1)
                     GDrive_ApplicationName = file(2)
                     GDrive_Username = file(3)
-                    Logging("GDrive activated for: {" & GDrive_ApplicationName & " with username: " & GDrive_Username, CurrentSubName:=System.Reflection.MethodBase.GetCurrentMethod.Name)
+                    Logging("GDrive activated for: {" & GDrive_ApplicationName & " with username: " & GDrive_Username, processname:=System.Reflection.MethodBase.GetCurrentMethod.Name)
                 End If
             Catch ex As Exception
 

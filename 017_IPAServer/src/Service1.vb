@@ -63,25 +63,6 @@ Partial Public Class Service1
     ''' </summary>
     Public ScanDateTime As DateTime
 
-    ''' <summary>
-    ''' Fifteen separate String slots. Nothing here groups them into an array, so code that handles
-    ''' all of them must name each field.
-    ''' </summary>
-    Public _Meta1 As String
-    Public _Meta2 As String
-    Public _Meta3 As String
-    Public _Meta4 As String
-    Public _Meta5 As String
-    Public _Meta6 As String
-    Public _Meta7 As String
-    Public _Meta8 As String
-    Public _Meta9 As String
-    Public _Meta10 As String
-    Public _Meta11 As String
-    Public _Meta12 As String
-    Public _Meta13 As String
-    Public _Meta14 As String
-    Public _Meta15 As String
 
     ''' <summary>
     ''' Both counters start at 0 and change only when assigned.
@@ -89,11 +70,6 @@ Partial Public Class Service1
     Public FileCount As Integer
     Public ProcessedCount As Integer
 
-    ''' <summary>
-    ''' LogSameMessage is a Single. A Single counts exactly only up to 16,777,216; adding 1 to
-    ''' 16,777,216 gives 16,777,216 again, so an incremented count stops growing there.
-    ''' </summary>
-    Public LogLastMSG As String
 
     ''' <summary>
     ''' ReadOnly allows assignment only in this declaration or in an instance constructor. With no
@@ -392,8 +368,6 @@ Partial Public Class Service1
     Public OCRZone7Language As String
     Public OCRZone7CharWhitelist As String
 
-    Private ScaleImageInterpolation As String
-
     ''' <summary>
     ''' Settings for storing in another system: the URL, user, key and header are all Strings.
     ''' </summary>
@@ -423,9 +397,9 @@ Partial Public Class Service1
     Public Shared MyLicense As License
 
     ''' <summary>
-    ''' A converter reference that stays Nothing until an instance is assigned.
+    ''' The converter of RTF, DOCX, HTML and text files to PDF (ConvertInputFormatSaut, ProcessWatchfolderFile).
     ''' </summary>
-    Dim _pdfConverter As SautinSoft.PdfMetamorphosis
+    Dim _pdfConverter As New SautinSoft.PdfMetamorphosis
     Private components As System.ComponentModel.IContainer
 
     ''' <summary>

@@ -272,7 +272,7 @@ Partial Public Class OCR_routines
 
                 Dim ff As New GdPicturePDF
                 ff.LoadFromFile(temppdf, False)
-                ff.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitMillimeter)
+                ff.SetMeasurementUnit(PdfMeasurementUnit.Inch)
 
                 Dim zoneheight As Single
                 Dim zonewidth As Single
@@ -288,16 +288,16 @@ Partial Public Class OCR_routines
                 pghoe = ff.GetPageHeight
 
 
-                'mm
+                'inch
                 zoneheight = pghoe / Hoehenabschnitte
                 yPos = (pghoe / Hoehenabschnitte * GefragterHoehenAbschnitt) - (pghoe / Hoehenabschnitte)
                 zonewidth = pgbre / Breitenabschnitte
                 xPos = (pgbre / Breitenabschnitte * GefragterBreitenAbschnitt) - (pgbre / Breitenabschnitte)
 
-                Dim gdoc_computedzone As String = xPos & "mm, " & yPos & "mm, " & zonewidth & "mm, " & zoneheight
+                Dim gdoc_computedzone As String = xPos & "~" & yPos & "~" & zonewidth & "~" & zoneheight
 
 
-                Dim ocremai As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite)
+                Dim ocremai As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite, "", False, False)
 
                 olsm.ResultMessages.Add(ocremai.Result)
 
@@ -440,7 +440,7 @@ Partial Public Class OCR_routines
 
                 Dim ff As New GdPicturePDF
                 ff.LoadFromFile(temppdf, False)
-                ff.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitMillimeter)
+                ff.SetMeasurementUnit(PdfMeasurementUnit.Inch)
 
                 Dim zoneheight As Single
                 Dim zonewidth As Single
@@ -457,16 +457,16 @@ Partial Public Class OCR_routines
                 pghoe = ff.GetPageHeight
 
 
-                'mm
+                'inch
                 zoneheight = pghoe / Hoehenabschnitte
                 yPos = (pghoe / Hoehenabschnitte * GefragterHoehenAbschnitt) - (pghoe / Hoehenabschnitte)
                 zonewidth = pgbre / Breitenabschnitte
                 xPos = (pgbre / Breitenabschnitte * GefragterBreitenAbschnitt) - (pgbre / Breitenabschnitte)
 
-                Dim gdoc_computedzone As String = xPos & "mm, " & yPos & "mm, " & zonewidth & "mm, " & zoneheight
+                Dim gdoc_computedzone As String = xPos & "~" & yPos & "~" & zonewidth & "~" & zoneheight
 
 
-                Dim ocremai As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite)
+                Dim ocremai As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite, "", False, False)
 
                 olsm.ResultMessages.Add(ocremai.Result)
 

@@ -89,7 +89,8 @@ Partial Public Class OCR_routines
 
         Try
             If System.IO.Path.GetExtension(MyFile).ToLower = ".PDF" _
-            Or System.IO.Path.GetExtension(MyFile).ToLower = ".pdf" Then
+            Or System.IO.Path.GetExtension(MyFile).ToLower = ".pdf" _
+            Or System.IO.Path.GetExtension(MyFile).ToLower = ".tmp" Then
 
                 '--------LOADING PDF
                 Dim pdfPress21 As New GdPicture14.GdPicturePDF

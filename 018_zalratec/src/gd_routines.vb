@@ -410,7 +410,7 @@ Public Class gd_routines
                 Case "wmf"
                     status = imaging.SaveAsWMF(imageId, IO.Path.GetDirectoryName(FileToProcess) & "\" & IO.Path.GetFileNameWithoutExtension(FileToProcess) & ".wmf")
                 Case "jpg", "jpeg"
-                    status = imaging.SaveAsJPEG(imageId, IO.Path.GetDirectoryName(FileToProcess) & "\" & IO.Path.GetFileNameWithoutExtension(FileToProcess) & ".jpeg")
+                    status = imaging.SaveAsJPEG(imageId, IO.Path.GetDirectoryName(FileToProcess) & "\" & IO.Path.GetFileNameWithoutExtension(FileToProcess) & "." & ImageFormatToStore)
                 Case "bmp"
                     status = imaging.SaveAsBMP(imageId, IO.Path.GetDirectoryName(FileToProcess) & "\" & IO.Path.GetFileNameWithoutExtension(FileToProcess) & ".bmp")
                 Case "pdf"
@@ -1833,6 +1833,7 @@ deleted:
 
                     tiffResult.ReleaseGdPictureImage(tiff_id)
                     tiffResult.Dispose()
+                    result.Success = True
             End Select
         Catch ex As Exception
             result.HasException = True

@@ -7,13 +7,13 @@ Partial Public Class IPA_API
 
     Public Sub AddProcessFile(ByVal file As File_AltObject)
         If localdb = True Then
-            y("INSERT INTO processfile_alt (account_ID, OriginalFile, Processname, ScanDateTime, Tries, NextTry, ReservedByServer, Priority) VALUES (" & AccountID & ", '" & ar(file.OriginalFile) & "', '" & ar(file.Processname) & "', '" & file.ScanDateTime.ToString("yyyy-MM-dd HH:mm:ss") & "', '" & file.Tries & "', '" & file.NextTry.ToString("yyyy-MM-dd HH:mm:ss") & "', '" & ar(file.ReservedByServer) & "', '" & file.Priority & "')", 2)
+            db("INSERT INTO processfile_alt (account_ID, OriginalFile, Processname, ScanDateTime, Tries, NextTry, ReservedByServer, Priority) VALUES (" & AccountID & ", '" & ar(file.OriginalFile) & "', '" & ar(file.Processname) & "', '" & file.ScanDateTime.ToString("yyyy-MM-dd HH:mm:ss") & "', '" & file.Tries & "', '" & file.NextTry.ToString("yyyy-MM-dd HH:mm:ss") & "', '" & ar(file.ReservedByServer) & "', '" & file.Priority & "')", 2)
         End If
     End Sub
 
     Public Sub DeleteProcessFile(ByVal fileAlt_ID As Integer)
         If localdb = True Then
-            y("DELETE FROM processfile_alt WHERE account_ID = " & AccountID & " AND ID = " & fileAlt_ID & "", 2)
+            db("DELETE FROM processfile_alt WHERE account_ID = " & AccountID & " AND ID = " & fileAlt_ID & "", 2)
         End If
     End Sub
 
@@ -21,7 +21,7 @@ Partial Public Class IPA_API
         Dim templatemetaList As List(Of TemplateMetadata_Object) = New List(Of TemplateMetadata_Object)
         Dim templatemetaRaw As List(Of String) = New List(Of String)
         If localdb = True Then
-            templatemetaRaw = y("SELECT * FROM templatemetadata WHERE account_id = " & AccountID & " AND template_id = " & templateID & "", 1)
+            templatemetaRaw = db("SELECT * FROM templatemetadata WHERE account_id = " & AccountID & " AND template_id = " & templateID & "", 1)
             If templatemetaRaw.Count > 0 Then
                 Dim step_length As Integer = 5
                 For i As Integer = 1 To CInt(templatemetaRaw.Count / step_length)
@@ -41,10 +41,10 @@ Partial Public Class IPA_API
 
     Public Sub AddMetadataForTemplateID(ByVal TemplateID As Integer, ByVal templatemetadata As TemplateMetadata_Object)
         If localdb = True Then
-            Dim exists As List(Of String) = y("SELECT ID FROM template WHERE ID = " & TemplateID & " AND account_id = " & AccountID & "", 1)
+            Dim exists As List(Of String) = db("SELECT ID FROM template WHERE ID = " & TemplateID & " AND account_id = " & AccountID & "", 1)
             If exists.Count > 0 Then
                 If CDbl(exists(0)) = TemplateID Then
-                    y("INSERT INTO templatemetadata (template_id, name, wert, typ) VALUES ('" & templatemetadata.TemplateID & "', '" & ar(templatemetadata.Name) & "', '" & ar(templatemetadata.Wert) & "', '" & ar(templatemetadata.Typ) & "')", 2)
+                    db("INSERT INTO templatemetadata (template_id, name, wert, typ) VALUES ('" & templatemetadata.TemplateID & "', '" & ar(templatemetadata.Name) & "', '" & ar(templatemetadata.Wert) & "', '" & ar(templatemetadata.Typ) & "')", 2)
                 End If
             End If
         End If
@@ -52,10 +52,10 @@ Partial Public Class IPA_API
 
     Public Sub SetMetadataForTemplate(ByVal templatemetadata As TemplateMetadata_Object)
         If localdb = True Then
-            Dim exists As List(Of String) = y("SELECT ID FROM template WHERE ID = " & templatemetadata.TemplateID & " AND account_id = " & AccountID & "", 1)
+            Dim exists As List(Of String) = db("SELECT ID FROM template WHERE ID = " & templatemetadata.TemplateID & " AND account_id = " & AccountID & "", 1)
             If exists.Count > 0 Then
                 If CDbl(exists(0)) = templatemetadata.TemplateID Then
-                    y("UPDATE templatemetadata SET template_id = '" & templatemetadata.TemplateID & "', name = '" & ar(templatemetadata.Name) & "', wert = '" & ar(templatemetadata.Wert) & "', typ = '" & ar(templatemetadata.Typ) & "' WHERE ID ='" & templatemetadata.ID & "'", 2)
+                    db("UPDATE templatemetadata SET template_id = '" & templatemetadata.TemplateID & "', name = '" & ar(templatemetadata.Name) & "', wert = '" & ar(templatemetadata.Wert) & "', typ = '" & ar(templatemetadata.Typ) & "' WHERE ID ='" & templatemetadata.ID & "'", 2)
                 End If
             End If
         End If
@@ -63,7 +63,7 @@ Partial Public Class IPA_API
 
     Public Sub DeleteMetadataFromTemplate(ByVal TemplateMetadata_ID As Integer)
         If localdb = True Then
-            y("DELETE FROM templatemetadata WHERE account_id = " & AccountID & " AND ID = " & TemplateMetadata_ID & "", 2)
+            db("DELETE FROM templatemetadata WHERE account_id = " & AccountID & " AND ID = " & TemplateMetadata_ID & "", 2)
         End If
     End Sub
 
@@ -71,10 +71,10 @@ Partial Public Class IPA_API
         Dim metadatainfoList As List(Of TemplateMetadataInfo_Object) = New List(Of TemplateMetadataInfo_Object)
         Dim metadatainfoRaw As List(Of String) = New List(Of String)
         If localdb = True Then
-            Dim templateExistsList As List(Of String) = y("SELECT account_id FROM templatemetadata LEFT JOIN template ON template.ID = templatemetadata.template_id WHERE templatemetadata.ID = " & metadataID & "", 1)
+            Dim templateExistsList As List(Of String) = db("SELECT account_id FROM templatemetadata LEFT JOIN template ON template.ID = templatemetadata.template_id WHERE templatemetadata.ID = " & metadataID & "", 1)
             If templateExistsList.Count > 0 Then
                 If CDbl(templateExistsList(0)) = AccountID Then
-                    metadatainfoRaw = y("SELECT * FROM templatemetadatainfo WHERE templatemetadata_id = " & metadataID & "", 1)
+                    metadatainfoRaw = db("SELECT * FROM templatemetadatainfo WHERE templatemetadata_id = " & metadataID & "", 1)
 
                     If metadatainfoRaw.Count > 0 Then
                         Dim step_length As Integer = 16
@@ -110,11 +110,11 @@ Partial Public Class IPA_API
 
     Public Sub AddMetadataInfoForMetadataID(ByVal metadataID As Integer, ByVal templatemetadatainfo As TemplateMetadataInfo_Object)
         If localdb = True Then
-            Dim exists As List(Of String) = y("SELECT ID FROM templatemetadata WHERE ID = " & metadataID & " AND account_id = " & AccountID & "", 1)
+            Dim exists As List(Of String) = db("SELECT ID FROM templatemetadata WHERE ID = " & metadataID & " AND account_id = " & AccountID & "", 1)
             If exists.Count > 0 Then
                 If CDbl(exists(0)) = metadataID Then
                     Dim cultureInfo = Globalization.CultureInfo.CreateSpecificCulture("en-US")
-                    y("INSERT INTO templatemetadatainfo (templatemetadata_id, x_zone, y_zone, w_zone, h_zone, pattern_regex, group_regex, before, after, seite, RemoveCrLf, RemoveBlanks, OCRLanguage, WhitelistCharacters, OCRContext) VALUES ('" & templatemetadatainfo.TemplateMetadataID & "', '" & templatemetadatainfo.X_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.Y_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.W_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.H_zone.ToString(cultureInfo) & "', '" & ar(templatemetadatainfo.pattern_regex) & "', '" & ar(templatemetadatainfo.group_regex) & "', '" & ar(templatemetadatainfo.before) & "', '" & ar(templatemetadatainfo.after) & "', '" & templatemetadatainfo.seite & "', '" & ax(templatemetadatainfo.RemoveCrLf) & "', '" & ax(templatemetadatainfo.RemoveBlanks) & "', '" & ar(templatemetadatainfo.OCRLanguage) & "', '" & ar(templatemetadatainfo.WhitelistCharacters) & "', '" & ar(templatemetadatainfo.OCRContext) & "')", 2)
+                    db("INSERT INTO templatemetadatainfo (templatemetadata_id, x_zone, y_zone, w_zone, h_zone, pattern_regex, group_regex, before, after, seite, RemoveCrLf, RemoveBlanks, OCRLanguage, WhitelistCharacters, OCRContext) VALUES ('" & templatemetadatainfo.TemplateMetadataID & "', '" & templatemetadatainfo.X_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.Y_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.W_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.H_zone.ToString(cultureInfo) & "', '" & ar(templatemetadatainfo.pattern_regex) & "', '" & ar(templatemetadatainfo.group_regex) & "', '" & ar(templatemetadatainfo.before) & "', '" & ar(templatemetadatainfo.after) & "', '" & templatemetadatainfo.seite & "', '" & ax(templatemetadatainfo.RemoveCrLf) & "', '" & ax(templatemetadatainfo.RemoveBlanks) & "', '" & ar(templatemetadatainfo.OCRLanguage) & "', '" & ar(templatemetadatainfo.WhitelistCharacters) & "', '" & ar(templatemetadatainfo.OCRContext) & "')", 2)
                 End If
             End If
         End If

@@ -28,7 +28,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.Template_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.Template_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.Name = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.RefHeadertext = returnlist.Item(2 + (numprops * countobjects))
@@ -66,7 +66,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.Template_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.Template_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.Name = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.RefHeadertext = returnlist.Item(2 + (numprops * countobjects))
@@ -104,7 +104,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.Template_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.Template_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.Name = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.RefHeadertext = returnlist.Item(2 + (numprops * countobjects))
@@ -147,7 +147,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.Template_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.Template_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.Name = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.RefHeadertext = returnlist.Item(2 + (numprops * countobjects))
@@ -197,7 +197,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.TemplateMatch_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.TemplateMatch_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.docID = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.templateID = returnlist.Item(2 + (numprops * countobjects))
@@ -230,7 +230,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.Template_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.Template_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.Name = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.RefHeadertext = returnlist.Item(2 + (numprops * countobjects))
@@ -286,7 +286,7 @@ Partial Public Class IPA_API
                 Dim numobjects As Integer = returnlist.Count / numprops
                 Dim countobjects As Integer = 0
                 For xu As Integer = 1 To numobjects
-                    Dim dbobj As New ipa_api.sellenex.ipadbconnect.objects.TemplateMatch_Object
+                    Dim dbobj As New Global.ipa_api.sellenex.ipadbconnect.objects.TemplateMatch_Object
                     dbobj.ID = returnlist.Item(0 + (numprops * countobjects))
                     dbobj.docID = returnlist.Item(1 + (numprops * countobjects))
                     dbobj.templateID = returnlist.Item(2 + (numprops * countobjects))

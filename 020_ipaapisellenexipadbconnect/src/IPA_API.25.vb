@@ -59,7 +59,7 @@ Partial Public Class IPA_API
 
             For rowNr As Integer = 1 To nrRows
 
-                Dim tmpdocobject As New DocVersionObject
+                Dim tmpdocobject As New DocVersion_Object
                 tmpdocobject.VersionID = versions(0 + colSize * rowIndex)
                 tmpdocobject.docID = versions(1 + colSize * rowIndex)
                 tmpdocobject.subfolder = versions(2 + colSize * rowIndex)
@@ -77,7 +77,7 @@ Partial Public Class IPA_API
         Dim c As New connect.sellenex.connect.Cryptography(GetDBEncryptionKey(), "YOUR_DB_ENCRYPTION_VECTOR")
 
 
-        For Each version As DocVersionObject In rtn.ResultObjectList
+        For Each version As DocVersion_Object In rtn.ResultObjectList
             Try
                 'get file from storage
                 Dim tempPath As String = Path.GetTempPath

@@ -88,7 +88,7 @@ Partial Public Class IPA_API
 
             Dim res2 = RunSQL("SELECT FileContent FROM cloudstorecontent WHERE CloudStore_ID > " & cloudstoreID & " AND Acc_ID = " & AccountID, 1)
             If res2.ResultList.Count > 0 Then
-                For Each str In res2.ResultList
+                For Each str As String In res2.ResultList
                     contents += str
                 Next
             End If

@@ -8,7 +8,7 @@ Partial Public Class IPA_API
 
 #Region "Doctype-Metadat"
 
-    Public Function EditMetadataFromDoctype(doctypemetadataID As Integer, Name As String, Datatyp As ipa_api.sellenex.ipadbconnect.objects.DocTypeMetadataObject.Datentyp, Required As Boolean, Aktiv As ipa_api.sellenex.ipadbconnect.objects.DocTypeMetadataObject.Activity, RunCode As String, Digits As Integer, CheckDuplicate As Boolean) As OperationalResult(Of String)
+    Public Function EditMetadataFromDoctype(doctypemetadataID As Integer, Name As String, Datatyp As Global.ipa_api.sellenex.ipadbconnect.objects.DocTypeMetadataObject.Datentyp, Required As Boolean, Aktiv As Global.ipa_api.sellenex.ipadbconnect.objects.DocTypeMetadataObject.Activity, RunCode As String, Digits As Integer, CheckDuplicate As Boolean) As OperationalResult(Of String)
 
         'schauen ob die doctypemetadaten-ID überhaupt existiert
         Dim res As OperationalResult(Of String) = SendQuerry("select t.id from dbdoctypes_metadata t where t.AccountID =" & AccountID & " and t.ID = " & doctypemetadataID, 1)

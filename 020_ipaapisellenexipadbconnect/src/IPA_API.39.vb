@@ -206,8 +206,8 @@ Partial Public Class IPA_API
                         tempBindableDictionary("Index03") = .Item(8 + (step_size * j))
                         tempBindableDictionary("LastCdate") = .Item(12 + (step_size * j))
                         tempBindableDictionary("LastUser") = .Item(11 + (step_size * j))
-                        Dim tempStringList As List(Of k) = JsonConvert.DeserializeObject(Of List(Of k))(String.Format("{0}", .Item(13 + (step_size * j))))
-                        For Each item As k In tempStringList
+                        Dim tempStringList As List(Of RoomItemValue) = JsonConvert.DeserializeObject(Of List(Of RoomItemValue))(String.Format("{0}", .Item(13 + (step_size * j))))
+                        For Each item As RoomItemValue In tempStringList
                             If Not IsNothing(item.name) Then
                                 Select Case item.typ
                                     Case 0, 1 'integer or decimal

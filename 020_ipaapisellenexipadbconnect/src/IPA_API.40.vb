@@ -47,13 +47,13 @@ Partial Public Class IPA_API
                 Return ret
             Else
                 Dim result As List(Of String) = ret.ResultList
-                Dim returnList As New ObservableCollection(Of ipa_api.sellenex.ipadbconnect.objects.BindableDynamicDictionary)
+                Dim returnList As New ObservableCollection(Of Global.ipa_api.sellenex.ipadbconnect.objects.BindableDynamicDictionary)
                 If result.Count > 0 Then
                     Dim skip As Integer = 14
                     Dim ent As Integer = CInt(result.Count / skip)
                     Dim zn As Integer = 0
                     For i As Integer = 1 To (ent)
-                        Dim currentItem As New ipa_api.sellenex.ipadbconnect.objects.BindableDynamicDictionary
+                        Dim currentItem As New Global.ipa_api.sellenex.ipadbconnect.objects.BindableDynamicDictionary
                         currentItem("Id") = result(0 + (skip * zn))
                         currentItem("Vendor_Id") = result(4 + (skip * zn))
                         currentItem("NAME") = result(1 + (skip * zn))

@@ -339,7 +339,7 @@ Public Class BoxObject
     End Property
 End Class
 
-Public Class AkteObject
+Partial Public Class AkteObject
     Private _ID As Int32
     Private _OwnerID As Int32
     Private _Name As String
@@ -618,6 +618,10 @@ Public Class DocTypeMetadataObject
         Liste
         Python
         FolderBrowser
+        YEAR
+        CONCAT_YYMM
+        CONCAT_YY_COUNTER
+        CONCAT_YYMM_COUNTER
     End Enum
 
     Public Enum Datentyp
@@ -627,6 +631,7 @@ Public Class DocTypeMetadataObject
         Zeichenkette
         Checkbox
         Liste
+        [STRUCTURE]
     End Enum
 
     Public Property ID As Integer

@@ -101,7 +101,7 @@ Partial Public Class IPA_API
         Dim o As New DocObject
         Dim q As New List(Of String)
         If Me.localdb = True Then
-            q = y("select ID,originalname,createdate,status,createhash,isinbox,IsInWorkflow,IsInDocTypes,inSubfolder,dropboxpath,thumbnailpath,isinroom,IsInViewDataset
+            q = db("select ID,originalname,createdate,status,createhash,isinbox,IsInWorkflow,IsInDocTypes,inSubfolder,dropboxpath,thumbnailpath,isinroom,IsInViewDataset
         from documents
         where ID = " & docid & " and accountsID = " & AccountID, 1)
 
@@ -154,14 +154,14 @@ Partial Public Class IPA_API
         Dim O As New List(Of DocTypeObject)
         If Me.localdb = True Then
 
-            Dim str As List(Of String) = y("select * from doctypes where (accountsID = " & AccountID & ") and (todelete = 0)", 1)
-            For index = 0 To str.Count - 1 'list contains 3 values per doctype
+            Dim str As List(Of String) = db("select * from doctypes where (accountsID = " & AccountID & ") and (todelete = 0)", 1)
+            For index = 0 To str.Count - 1 'SELECT * gives the 6 columns of doctypes (schema file) per doctype; the first 3 are read
                 Dim s As New DocTypeObject
                 s.ID = str(index)
                 s.Name = str(index + 1)
                 s.DeleteAfter = str(index + 2)
                 O.Add(s)
-                index += 2
+                index += 5
             Next
         End If
         Return O
@@ -202,7 +202,7 @@ Partial Public Class IPA_API
     Public Function GetAllRoomsOfUser() As List(Of Integer)
         Dim lst As New List(Of String)
         If Me.localdb = True Then
-            lst = y("select roomid from userrooms where (userid = " & UserID & ") And (accountsID = " & AccountID & ")", 1)
+            lst = db("select roomid from userrooms where (userid = " & UserID & ") And (accountsID = " & AccountID & ")", 1)
 
 
         End If
@@ -223,7 +223,7 @@ Partial Public Class IPA_API
         'Purpose: Retrieve all rooms for an account.
         Dim lst As New List(Of String)
         If Me.localdb = True Then
-            lst = y("select ID from rooms where (accountsID = " & AccountID & ") and (todelete = 0)", 1)
+            lst = db("select ID from rooms where (accountsID = " & AccountID & ") and (todelete = 0)", 1)
 
         End If
         Return lst.ConvertAll(Function(i As Integer) Convert.ToInt32(i))
@@ -245,7 +245,7 @@ Partial Public Class IPA_API
         Dim o As New RoomObject
         Dim lst As New List(Of String)
         If Me.localdb = True Then
-            lst = y("select * from rooms where (ID = " & roomid & ") and (accountsID = " & AccountID & ")", 1)
+            lst = db("select * from rooms where (ID = " & roomid & ") and (accountsID = " & AccountID & ")", 1)
 
             o.ID = lst(0)
             o.roomname = lst(1)

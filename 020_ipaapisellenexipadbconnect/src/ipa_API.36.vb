@@ -18,7 +18,7 @@ Partial Public Class IPA_API
 
         If Result.ResultList.Count > 0 Then
 
-            Dim columns As Integer = 8
+            Dim columns As Integer = 11 ' SELECT * gives the 11 columns of chat_gpt_cost_log (schema file); the first 8 are read
             Dim records As Integer = Result.ResultList.Count / columns
 
             Dim Offset As Integer = 0

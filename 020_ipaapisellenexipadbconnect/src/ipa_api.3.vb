@@ -18,7 +18,7 @@ Partial Public Class IPA_API
             Dim parts As Integer = GetAdmintokensResult.ResultList.Count / elements
             Dim datacount As Integer = 0
             For i As Integer = 1 To parts
-                Dim partObject As New ipa_api.sellenex.ipadbconnect.objects.Admintoken_Object
+                Dim partObject As New Global.ipa_api.sellenex.ipadbconnect.objects.Admintoken_Object
                 partObject.AdmintokenID = GetAdmintokensResult.ResultList.Item(0 + elements * datacount)
                 partObject.Token = GetAdmintokensResult.ResultList.Item(1 + elements * datacount)
                 If GetAdmintokensResult.ResultList.Item(2 + elements * datacount) = "" Then
@@ -84,9 +84,9 @@ Partial Public Class IPA_API
         Dim authresult
 
         If String.IsNullOrEmpty(password) = False Then
-            authresult = ExecuteQuery("Select Users.Usercode,ifnull(Users.Status,0) From Users Where Username = '" & nonstr(username) & "' AND Users.Password = '" & pwstr(password) & "' AND Users.Branch = '" & accountadminid & "'", 1)
+            authresult = db("Select Users.Usercode,ifnull(Users.Status,0) From Users Where Username = '" & nonstr(username) & "' AND Users.Password = '" & pwstr(password) & "' AND Users.Branch = '" & accountadminid & "'", 1)
         Else
-            authresult = ExecuteQuery("Select Users.Usercode,ifnull(Users.Status,0) From Users Where Username = '" & nonstr(username) & "' AND Users.Branch = '" & accountadminid & "'", 1)
+            authresult = db("Select Users.Usercode,ifnull(Users.Status,0) From Users Where Username = '" & nonstr(username) & "' AND Users.Branch = '" & accountadminid & "'", 1)
         End If
 
         If authresult.Count > 0 Then
@@ -95,7 +95,7 @@ Partial Public Class IPA_API
             If adminid = -1 Then
                 'der eingeloggte Benutzer ist ein Jedermann-Admin
 
-                ExecuteQuery("Select UserCode,ADMINACCOUNTS.AdminCode From UserAccounts INNER JOIN ADMINACCOUNTS on UserAccounts.AccountCode = ADMINACCOUNTS.AccountCode where UserAccounts.AccountCode = (Select AdminCode From ADMINACCOUNTS where ADMINACCOUNTS.AccountName = '" & authresult(0) & "') AND UserAccounts.UserCode = (Select users.usercode From users where users.username = '" & nonstr(token) & "'", 2)
+                db("Select UserCode,ADMINACCOUNTS.AdminCode From UserAccounts INNER JOIN ADMINACCOUNTS on UserAccounts.AccountCode = ADMINACCOUNTS.AccountCode where UserAccounts.AccountCode = (Select AdminCode From ADMINACCOUNTS where ADMINACCOUNTS.AccountName = '" & authresult(0) & "') AND UserAccounts.UserCode = (Select users.usercode From users where users.username = '" & nonstr(token) & "'", 2)
 
                 If authresult(1) = 1 Then
                     UserID = authresult(0)
@@ -126,17 +126,17 @@ Partial Public Class IPA_API
         Dim authresult
         If localdb = True Then
             If String.IsNullOrEmpty(password) = False Then
-                authresult = ExecuteQuery("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Password = '" & pwstr(password) & "' AND Users.Branch = '" & AccountID & "'", 1)
+                authresult = db("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Password = '" & pwstr(password) & "' AND Users.Branch = '" & AccountID & "'", 1)
             Else
-                authresult = ExecuteQuery("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Users.Branch = '" & AccountID & "'", 1)
+                authresult = db("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Users.Branch = '" & AccountID & "'", 1)
             End If
 
             If authresult.Count = 0 Then
 
                 If String.IsNullOrEmpty(password) = False Then
-                    authresult = ExecuteQuery("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Password = '" & pwstr(password) & "' AND Users.Branch = '" & AccountID & "'", 1)
+                    authresult = db("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Password = '" & pwstr(password) & "' AND Users.Branch = '" & AccountID & "'", 1)
                 Else
-                    authresult = ExecuteQuery("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Users.Branch = '" & AccountID & "'", 1)
+                    authresult = db("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Users.Branch = '" & AccountID & "'", 1)
                 End If
 
             End If

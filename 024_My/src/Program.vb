@@ -9,7 +9,7 @@ Module DocStoreMigrator
     ''' One API instance is shared by Main, which configures and authenticates it, and by the
     ''' background work, which later runs the conversion on it.
     ''' </summary>
-    Dim ipa_api_ As New IPA_API
+    Dim ipa_api_ As New ipa_api.sellenex.ipadbconnect.IPA_API
     Dim isAuthenticated As Boolean = False
     ''' <summary>
     ''' Declared WithEvents so the Handles clauses below attach DoWork and RunWorkerCompleted to

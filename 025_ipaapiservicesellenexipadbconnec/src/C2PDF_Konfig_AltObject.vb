@@ -1,3 +1,4 @@
+Namespace Global.ipa_api.sellenex.ipadbconnect.objects
 ''' <summary>
 ''' Holds the settings of one processing job as plain values. Every member is a private field behind
 ''' a public property whose Get returns the field and whose Set stores the value unchanged. Nothing
@@ -5729,3 +5730,4 @@ Public Class C2PDF_Konfig_AltObject
         End Set
     End Property
 End Class
+End Namespace

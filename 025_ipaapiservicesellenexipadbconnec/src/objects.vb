@@ -1,3 +1,4 @@
+Namespace Global.ipa_api.sellenex.ipadbconnect.objects
 ''' <summary>
 ''' Only auto-implemented properties; a new instance holds 0, False, Nothing for strings and
 ''' DateTime.MinValue for dates until each member is assigned.
@@ -107,6 +108,7 @@ Public Class DocReport_Object
 End Class
 Public Class DocVersion_Object
     Public Property VersionID As Integer
+    Public Property docID As Integer
     Public Property subfolder As String
     Public Property filename As String
     ''' <summary>
@@ -170,7 +172,10 @@ Public Class SMTPConfig_Object
     Public Property User As String
     Public Property Password As String
     Public Property stdEmail As String
+    Public Property AuthType As String
+    Public Property OAuth2 As String
 End Class
+End Namespace
 Public Class OfflineUser_Object
     Public Property ID As Integer
     ''' <summary>

@@ -12,7 +12,7 @@ Imports System.Text
 
 Module Program
 
-    Private dbApi As IPA_API = New IPA_API
+    Private dbApi As ipa_api.sellenex.ipadbconnect.IPA_API = New ipa_api.sellenex.ipadbconnect.IPA_API
 
     Private isAuthenticated As Boolean = False
     Private WithEvents worker As BackgroundWorker = New BackgroundWorker

@@ -245,7 +245,7 @@ Public Class MainForm
         Dim nurConfigPfad As String = _txtConfigDatei.Text.Trim()
 
         If Not System.IO.File.Exists(nurConfigPfad) Then
-            Dim neueKonfiguration As New ProzessordnerKonfigurationRoot() With {
+            Dim neueKonfiguration As New ProzessordnerKonfiguration() With {
                 .Basisordner = "C:\ra\e-fach\",
                 .EmailNachrichten = String.Empty,
                 .Ordner = New List(Of ProzessordnerEintrag)()
@@ -311,7 +311,7 @@ Public Class MainForm
 
             PruefeFachlicheEingaben()
 
-            Dim konfiguration As New ProzessordnerKonfigurationRoot() With {
+            Dim konfiguration As New ProzessordnerKonfiguration() With {
                 .Basisordner = _txtBasisordner.Text.Trim(),
                 .EmailNachrichten = _txtEmailNachrichten.Text.Trim()
             }
@@ -320,7 +320,8 @@ Public Class MainForm
             Select(Function(x) New ProzessordnerEintrag() With {
                .OrdnerName = x.OrdnerName,
                .Typ = BereinigeLeereDbNullWerte(x.Typ),
-               .SerializedDocumentTemplatePfad = BereinigeLeereDbNullWerte(x.SerializedDocumentTemplatePfad)
+               .SerializedDocumentTemplatePfad = BereinigeLeereDbNullWerte(x.SerializedDocumentTemplatePfad),
+               .SelvoLioTemplateXmlPfad = VollerPfad(TypOptionen.GetSelvoLioTemplateXmlPfad(x.Typ))
              }).
                OrderBy(Function(x) x.OrdnerName).
                ToList()
@@ -378,7 +379,7 @@ Public Class MainForm
             _grid.EndEdit()
             Me.Validate()
 
-            Dim konfiguration As New ProzessordnerKonfigurationRoot() With {
+            Dim konfiguration As New ProzessordnerKonfiguration() With {
                 .Basisordner = _txtBasisordner.Text.Trim(),
                 .EmailNachrichten = _txtEmailNachrichten.Text.Trim()
             }
@@ -387,7 +388,8 @@ Public Class MainForm
                 Select(Function(x) New ProzessordnerEintrag() With {
                     .OrdnerName = x.OrdnerName,
                     .Typ = BereinigeLeereDbNullWerte(x.Typ),
-                    .SerializedDocumentTemplatePfad = BereinigeLeereDbNullWerte(x.SerializedDocumentTemplatePfad)
+                    .SerializedDocumentTemplatePfad = BereinigeLeereDbNullWerte(x.SerializedDocumentTemplatePfad),
+                    .SelvoLioTemplateXmlPfad = VollerPfad(TypOptionen.GetSelvoLioTemplateXmlPfad(x.Typ))
                 }).
                 OrderBy(Function(x) x.OrdnerName).
                 ToList()
@@ -528,7 +530,7 @@ Public Class MainForm
 
     Private Sub LadeDatenUndZeigeNeu()
         Try
-            Dim konfiguration As ProzessordnerKonfigurationRoot = ProzessordnerConfigService.Load(_txtConfigDatei.Text.Trim())
+            Dim konfiguration As ProzessordnerKonfiguration = ProzessordnerConfigService.Load(_txtConfigDatei.Text.Trim())
 
             If String.IsNullOrWhiteSpace(konfiguration.Basisordner) Then
                 konfiguration.Basisordner = "C:\ra\e-fach\"
@@ -553,7 +555,7 @@ Public Class MainForm
     End Sub
 
     Private Sub ScanneBasisordnerUndFuelleGrid()
-        Dim konfiguration As New ProzessordnerKonfigurationRoot() With {
+        Dim konfiguration As New ProzessordnerKonfiguration() With {
             .Basisordner = _txtBasisordner.Text.Trim(),
             .EmailNachrichten = _txtEmailNachrichten.Text.Trim()
         }
@@ -569,9 +571,9 @@ Public Class MainForm
         FuelleGridAusKonfiguration(konfiguration)
     End Sub
 
-    Private Sub FuelleGridAusKonfiguration(konfiguration As ProzessordnerKonfigurationRoot)
+    Private Sub FuelleGridAusKonfiguration(konfiguration As ProzessordnerKonfiguration)
         If konfiguration Is Nothing Then
-            konfiguration = New ProzessordnerKonfigurationRoot()
+            konfiguration = New ProzessordnerKonfiguration()
         End If
 
         If konfiguration.Ordner Is Nothing Then
@@ -663,6 +665,15 @@ Public Class MainForm
         End If
 
         Return String.Empty
+    End Function
+
+    ' Der Dienst liest den Basis-XML-Pfad aus seinem eigenen Arbeitsverzeichnis: daher absolut speichern.
+    Private Function VollerPfad(relativerPfad As String) As String
+        If String.IsNullOrWhiteSpace(relativerPfad) Then
+            Return String.Empty
+        End If
+
+        Return System.IO.Path.GetFullPath(relativerPfad)
     End Function
 
     Private Function BereinigeLeereDbNullWerte(wert As String) As String

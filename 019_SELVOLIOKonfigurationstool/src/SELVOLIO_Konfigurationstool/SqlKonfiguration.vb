@@ -24,7 +24,9 @@ End Class
 ''' Klasse zur Definition der zu verwendenden Datenbanken.
 ''' </summary>
 Public Class SqlDatenbankenKonfiguration
+    <Newtonsoft.Json.JsonProperty("ELOKAMM")>
     Public Property raEloakte As String
+    <Newtonsoft.Json.JsonProperty("RAKALENDER")>
     Public Property raKalender As String
     Public Property SELVOLIO As String
 End Class

@@ -11,7 +11,7 @@ Public NotInheritable Class TemplateWertParser
 
         If IsPrompt(rawValue) Then
             quelle = TemplateWertQuelle.Prompt
-            wert = rawValue.Substring(2, rawValue.Length - 4).Trim()
+            wert = rawValue.Substring(1, rawValue.Length - 2).Trim()
             standardvariable = String.Empty
             Return
         End If

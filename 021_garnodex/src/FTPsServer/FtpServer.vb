@@ -53,7 +53,7 @@ Public Class FtpServer
         Return opr
     End Function
 
-    Public Function CreateFoldersWithChildern(_path As String) As OperationalResult(Of String)
+    Public Function CreateFoldersWithChildren(_path As String) As OperationalResult(Of String)
         Dim repath As String
         Try
             repath = String.Format("{0}{1}", _uri, _path)
@@ -87,7 +87,7 @@ Public Class FtpServer
 
     End Function
 
-    Public Function FileExist(fileName As String, ftpFolder As String) As OperationalResult(Of String)
+    Public Function CopyFile(fileName As String, ftpFolder As String) As OperationalResult(Of String)
         Dim opr As New OperationalResult(Of String)
 
         Dim ftpRequest As FtpWebRequest = CType(WebRequest.Create(String.Format("{0}{1}/{2}", _uri, ftpFolder, fileName)), FtpWebRequest)
@@ -113,7 +113,7 @@ Public Class FtpServer
         End Try
         Return opr
     End Function
-    Public Function UploadFileToFolder(filePath As String, ftpFolder As String, Optional delete As Boolean = False, Optional newName As String = Nothing) As OperationalResult(Of String)
+    Public Function UploadFile(filePath As String, ftpFolder As String, Optional delete As Boolean = False, Optional newName As String = Nothing) As OperationalResult(Of String)
         Dim opr As New OperationalResult(Of String)
         Try
             Dim ftpUploadFolder As String = String.Format("{0}{1}", _uri, ftpFolder)

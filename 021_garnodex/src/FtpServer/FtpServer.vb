@@ -75,7 +75,7 @@ Public Class FtpServer
 
     End Function
 
-    Public Function CreateFoldersWithChildern(ByVal path As String) As OperationalResult(Of String)
+    Public Function CreateFoldersWithChildren(ByVal path As String) As OperationalResult(Of String)
         Try
 
             Dim folderUrl As String = String.Format("{0}/{1}", _ftpUri, path)
@@ -105,7 +105,7 @@ Public Class FtpServer
 
     End Function
 
-    Public Function FileExist(ByVal fileName As String, ByVal ftpFolder As String) As OperationalResult(Of Boolean)
+    Public Function CopyFile(ByVal fileName As String, ByVal ftpFolder As String) As OperationalResult(Of Boolean)
         Dim request As FtpWebRequest = DirectCast(System.Net.WebRequest.Create(String.Format("{0}/{1}/{2}", _ftpUri, ftpFolder, fileName)), FtpWebRequest)
         request.Credentials = New NetworkCredential(_ftpUserName, _ftpPass)
         request.KeepAlive = True
@@ -127,7 +127,7 @@ Public Class FtpServer
     ''' <summary>
     ''' upload file , if the delete is true, the inputed file name will be deleted
     ''' </summary>
-    Public Function UploadFileToFolder(ByVal filePath As String, ByVal ftpFolder As String, Optional delete As Boolean = False, Optional newName As String = Nothing) As OperationalResult(Of Boolean)
+    Public Function UploadFile(ByVal filePath As String, ByVal ftpFolder As String, Optional delete As Boolean = False, Optional newName As String = Nothing) As OperationalResult(Of Boolean)
 
 
         Try
@@ -241,7 +241,7 @@ Public Class FtpServer
             response.Close()
 
             If Not String.IsNullOrEmpty(RootElement) Then
-                Dim RootElementarray As List(Of String) = RootElement.Split(New String() {vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
+                Dim RootElementarray As List(Of String) = RootElement.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
 
 
                 For Each parameterstring As String In RootElementarray

@@ -135,6 +135,7 @@ Namespace SFTPServer
             End If
 
 
+            existingRemoteDir = existingRemoteDir.Replace("\", "/")
             Dim status As Integer = sftp.FileExists(existingRemoteDir, bIncludeDetails)
             If (status < 0) Then
                 opr.HasError = True

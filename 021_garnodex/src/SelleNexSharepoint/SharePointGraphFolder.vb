@@ -1,4 +1,4 @@
-Namespace SelleNexSharepoint
+Namespace ITSComSharepoint
 Public Class SharePointGraphFolder
 
     Public Property Id As String

@@ -3,6 +3,7 @@ Imports System.IO
 Imports Newtonsoft.Json.Linq
 Imports Chilkat
 Imports pelvozo.logging
+Imports garnodex.ITSComSharepoint
 
 
 Namespace SelleNexSharepoint
@@ -18,6 +19,10 @@ Public Class SharePointOnlineOAuth2
     Private _siteBaseName As String = String.Empty
 
     Public Property ServerPath As String
+
+    ''' <summary>Addresses of Microsoft Graph and of the Microsoft sign-in; a setting can point them at a local stand-in.</summary>
+    Public Shared Property GraphUrl As String = "https://graph.microsoft.com"
+    Public Shared Property LoginUrl As String = "https://login.microsoftonline.com"
 
     Public Sub New(userName As String, password As String, domain As String, sharePointStorageFolder As String)
         Me.New(userName, password, "YOUR_TENANT_ID", domain, sharePointStorageFolder)
@@ -40,13 +45,18 @@ Public Class SharePointOnlineOAuth2
     Private Function CreateHttp() As Http
         Dim authHttp As New Http()
         Dim tokenJson As New JsonObject()
+        Dim tokenRequest As New HttpRequest()
 
-        tokenJson.UpdateString("client_id", Me._clientId)
-        tokenJson.UpdateString("client_secret", Me._clientSecret)
-        tokenJson.UpdateString("scope", "https://graph.microsoft.com/.default")
-        tokenJson.UpdateString("grant_type", "https://graph.microsoft.com/.default" & Me._tenantId & "/oauth2/v2.0/token")
+        tokenRequest.AddParam("client_id", Me._clientId)
+        tokenRequest.AddParam("client_secret", Me._clientSecret)
+        tokenRequest.AddParam("scope", "https://graph.microsoft.com/.default")
+        tokenRequest.AddParam("grant_type", "client_credentials")
+        Dim tokenResponse As HttpResponse = authHttp.PostUrlEncoded($"{LoginUrl}/{Me._tenantId}/oauth2/v2.0/token", tokenRequest)
+        If tokenResponse Is Nothing OrElse tokenResponse.StatusCode <> 200 OrElse Not tokenJson.Load(tokenResponse.BodyStr) Then
+            Throw New Exception("SharePoint Online token request failed: " & If(tokenResponse Is Nothing, authHttp.LastErrorText, tokenResponse.BodyStr))
+        End If
 
-        authHttp.AuthToken = tokenJson.Emit()
+        authHttp.AuthToken = tokenJson.StringOf("access_token")
         authHttp.Accept = "application/json"
         authHttp.SetRequestHeader("Content-Type", "application/json")
 
@@ -58,10 +68,6 @@ Public Class SharePointOnlineOAuth2
         If String.IsNullOrWhiteSpace(domain) Then Throw New ArgumentException("Domain cannot be null or empty.")
 
         Dim cleanedDomain As String = domain.Trim()
-
-        Dim firstSlashIndex As Integer = cleanedDomain.IndexOf("/sites/", StringComparison.OrdinalIgnoreCase)
-
-        If firstSlashIndex >= 0 Then cleanedDomain = cleanedDomain.Substring(0, firstSlashIndex)
 
         Dim domainUri As New Uri(cleanedDomain)
         hostName = domainUri.Host
@@ -102,7 +108,7 @@ Public Class SharePointOnlineOAuth2
             Dim resp As New StringBuilder()
             Dim safeSitePath As String = Me._siteBaseName.Replace("%20", " ")
 
-            Dim url As String = $"https://graph.microsoft.com/v1.0/sites/{Me._hostName}:{safeSitePath}:"
+            Dim url As String = $"{GraphUrl}/v1.0/sites/{Me._hostName}:{safeSitePath}:"
 
             If Not http.QuickGetSb(url, resp) Then
                 Throw New Exception("SharePoint Online Authentication failed: " & http.LastErrorText)
@@ -125,7 +131,7 @@ Public Class SharePointOnlineOAuth2
         Dim mediaSiteId As String = Me.GetSiteId()
         Dim http As Http = Me.CreateHttp()
         Dim resp As New StringBuilder()
-        Dim url As String = $"https://graph.microsoft.com/v1.0/sites/{mediaSiteId}/drives?select=id,name"
+        Dim url As String = $"{GraphUrl}/v1.0/sites/{mediaSiteId}/drives?select=id,name"
         If Not http.QuickGetSb(url, resp) Then
             Throw New Exception("Failed to retrieve drives: " & http.LastErrorText)
         End If
@@ -177,9 +183,9 @@ Public Class SharePointOnlineOAuth2
         Dim getFolderRequestUri As String
 
         If String.IsNullOrWhiteSpace(realPath) Then
-            getFolderRequestUri = $"https://graph.microsoft.com/v1.0/drives/{driveId}/root"
+            getFolderRequestUri = $"{GraphUrl}/v1.0/drives/{driveId}/root"
         Else
-            getFolderRequestUri = $"https://graph.microsoft.com/v1.0/drives/{driveId}/root:/{EncodePath(realPath)}:"
+            getFolderRequestUri = $"{GraphUrl}/v1.0/drives/{driveId}/root:/{EncodePath(realPath)}:"
         End If
 
         If Not httpClient.QuickGetSb(getFolderRequestUri, response) Then
@@ -199,9 +205,9 @@ Public Class SharePointOnlineOAuth2
         Dim resp As New StringBuilder()
         Dim requestUri As String
         If String.IsNullOrWhiteSpace(realPath) Then
-            requestUri = $"https://graph.microsoft.com/v1.0/drives/{driveId}/root"
+            requestUri = $"{GraphUrl}/v1.0/drives/{driveId}/root"
         Else
-            requestUri = $"https://graph.microsoft.com/v1.0/drives/{driveId}/root:/{Me.EncodePath(realPath)}?select=id,name"
+            requestUri = $"{GraphUrl}/v1.0/drives/{driveId}/root:/{Me.EncodePath(realPath)}?select=id,name"
         End If
         If Not http.QuickGetSb(requestUri, resp) Then
             Return Nothing
@@ -282,9 +288,9 @@ Public Class SharePointOnlineOAuth2
         Dim requestUri As String
 
         If String.IsNullOrWhiteSpace(realPath) Then
-            requestUri = $"https://graph.microsoft.com/v1.0/drives/{driveId}/root/children"
+            requestUri = $"{GraphUrl}/v1.0/drives/{driveId}/root/children"
         Else
-            requestUri = $"https://graph.microsoft.com/v1.0/drives/{driveId}/root:/{EncodePath(realPath)}:/children"
+            requestUri = $"{GraphUrl}/v1.0/drives/{driveId}/root:/{EncodePath(realPath)}:/children"
         End If
 
         Dim resp As HttpResponse = http.PostJson3(requestUri, "application/json", body)
@@ -472,7 +478,6 @@ Public Class SharePointOnlineOAuth2
 
                 Me.RenameItem(driveId, parentFolderPath, currentName, newName)
 
-                targetPath = If(String.IsNullOrWhiteSpace(parentFolderPath), newName, $"{parentFolderPath}/{newName}")
             End If
 
             If delete AndAlso String.IsNullOrEmpty(newName) Then
@@ -549,7 +554,7 @@ Public Class SharePointOnlineOAuth2
 
         If Not request.LoadBodyFromFile(sourcePath) Then Throw New Exception($"Could not find file at path: {sourcePath}.")
 
-        Dim resp As HttpResponse = http.SynchronousRequest("graph.microsoft.com", 443, True, request)
+        Dim resp As HttpResponse = http.SynchronousRequest(New Uri(GraphUrl).Host, New Uri(GraphUrl).Port, GraphUrl.StartsWith("https"), request)
         If resp Is Nothing Then Throw New Exception("Failed to upload file. " & http.LastErrorText)
         If resp.StatusCode <> 201 AndAlso resp.StatusCode <> 200 Then Throw New Exception($"File upload failed with status {resp.StatusCode.ToString()}. Response: {resp.BodyStr}")
 
@@ -565,7 +570,7 @@ Public Class SharePointOnlineOAuth2
         request.HttpVerb = "DELETE"
         request.Path = $"/v1.0/drives/{driveId}/root:/{Me.EncodePath(Me.NormalizePath(curPath))}:"
 
-        Dim resp As HttpResponse = http.SynchronousRequest("graph.microsoft.com", 443, True, request)
+        Dim resp As HttpResponse = http.SynchronousRequest(New Uri(GraphUrl).Host, New Uri(GraphUrl).Port, GraphUrl.StartsWith("https"), request)
         If resp Is Nothing Then
             Throw New Exception("Unable to delete file: " & http.LastErrorText)
         End If
@@ -630,7 +635,7 @@ Public Class SharePointOnlineOAuth2
         body.UpdateString("name", newName)
 
         request.LoadBodyFromString(body.Emit(), "utf-8")
-        Dim resp As HttpResponse = http.SynchronousRequest("graph.microsoft.com", 443, True, request)
+        Dim resp As HttpResponse = http.SynchronousRequest(New Uri(GraphUrl).Host, New Uri(GraphUrl).Port, GraphUrl.StartsWith("https"), request)
 
         If resp Is Nothing Then Throw New Exception("Rename failed: " & http.LastErrorText)
         If resp.StatusCode <> 200 Then Throw New Exception($"Failed to rename item with status {resp.StatusCode.ToString()}. Error: {resp.BodyStr}")

@@ -51,10 +51,6 @@ Namespace oneDrive
         Public Function CreateOneDriveAccessToken(ClientID As String, ClientSecretValue As String) As OperationalResult(Of String)
             Dim results As New OperationalResult(Of String)
             Try
-                If Not webServer.IsAlive Then
-                    webServer.Start()
-                End If
-
                 ' Set properties for the OAuth2 authorization code flow.
                 Dim oauth2 As New Chilkat.OAuth2()
                 oauth2.ListenPort = CInt("3017")
@@ -154,10 +150,6 @@ Namespace oneDrive
 
 
                 While True
-                    If Not webServer.IsAlive Then
-                        webServer.Start()
-                    End If
-
                     Dim tokenReq As New Chilkat.HttpRequest()
 
                     tokenReq.AddParam("grant_type", "refresh_token")

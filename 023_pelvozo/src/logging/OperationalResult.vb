@@ -5,6 +5,7 @@ Namespace logging
         Public Property Success As Boolean
         Public Property HasError As Boolean
         Public Property HasException As Boolean
+        Public Property Finished As Boolean
         Public Property Exception As Exception
         Public Property ExceptionMessage As String
         Public Property ResultMessage As String

@@ -1,0 +1,13 @@
+#!/bin/sh
+# Starts the IPA-Server service under mono-service with its settings pointed at this machine:
+# HKLM\SOFTWARE\OBVIZO\IPA (Mono's registry) → MariaDB 127.0.0.1:3306, Config.ini → local folders.
+# AppPath is the program folder followed by a hidden string (empty here), so Config.ini is read
+# from "<bin folder>Config.ini", i.e. net48Config.ini beside the net48 folder.
+set -e
+here=$(cd "$(dirname "$0")" && pwd)
+bin="$here/../src/bin/Debug/net48"
+mkdir -p /etc/mono/registry/LocalMachine/software/obvizo/ipa /tmp/ipa017/in
+cp "$here/ipa-registry-values.xml" /etc/mono/registry/LocalMachine/software/obvizo/ipa/values.xml
+cp "$here/Config.ini" "${bin}Config.ini"
+cd "$bin"
+MONO_IOMAP=all exec mono-service --no-daemon -l:/tmp/ipa017.lock IPA-Server.exe "${1:-debug}"

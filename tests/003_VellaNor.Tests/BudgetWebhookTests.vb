@@ -1,0 +1,55 @@
+Imports System.Net
+
+''' <summary>Budget warnings at 60/75/90 % are posted once each (state kept in the webhooks file).</summary>
+Public Class BudgetWebhookTests
+    Public Sub New()
+        Umgebung.Init()
+    End Sub
+
+    <Fact>
+    Public Sub Warnungen_werden_je_Schwelle_einmal_gesendet()
+        Dim port As Integer = New Random().Next(20000, 40000)
+        Dim url As String = "http://127.0.0.1:" & port & "/hook/"
+        Dim empfangen As New List(Of String)
+        Using listener As New HttpListener()
+            listener.Prefixes.Add(url)
+            listener.Start()
+            Dim empfang = Threading.Tasks.Task.Run(
+                Sub()
+                    While listener.IsListening
+                        Try
+                            Dim ctx = listener.GetContext()
+                            Using r As New StreamReader(ctx.Request.InputStream)
+                                SyncLock empfangen
+                                    empfangen.Add(r.ReadToEnd())
+                                End SyncLock
+                            End Using
+                            ctx.Response.StatusCode = 200
+                            ctx.Response.Close()
+                        Catch
+                            Exit While
+                        End Try
+                    End While
+                End Sub)
+
+            File.Delete(GlobalSettings.BudgetWebhookNotifierJson)
+            Dim notifier As New BudgetWebhookNotifier(url, 100D, "kunde@example.org", "owner@example.org", "12", "Kanzlei")
+
+            notifier.CheckAndSendAsync(50D).Wait()
+            Assert.Empty(empfangen)
+
+            notifier.CheckAndSendAsync(80D).Wait()
+            Assert.Equal(2, empfangen.Count)
+            Assert.Contains("""Treshhold"":""75""", empfangen(1))
+            Assert.Contains("""PagesUsedThisMonth"":""12""", empfangen(1))
+
+            notifier.CheckAndSendAsync(80D).Wait()
+            Assert.Equal(2, empfangen.Count)
+
+            notifier.CheckAndSendAsync(95D).Wait()
+            Assert.Equal(3, empfangen.Count)
+            Assert.Contains("""Treshhold"":""90""", empfangen(2))
+            listener.Stop()
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,33 @@
+''' <summary>Processed markers under the state folder and the clean-up of orphaned ones.</summary>
+Public Class VerarbeitungsstatusTests
+    Public Sub New()
+        Umgebung.Init()
+    End Sub
+
+    <Fact>
+    Public Sub Marker_wird_geschrieben_und_verwaiste_Marker_werden_bereinigt()
+        Dim quelle = Umgebung.Datei("temp/07/rechnung.pdf", "inhalt " & Guid.NewGuid().ToString())
+        Dim bleibt = Umgebung.Datei("efach/07/rechnung.pdf", "final")
+        Dim weg = Umgebung.Datei("efach/07/alt.pdf", "final")
+        Dim quelle2 = Umgebung.Datei("temp/07/alt.pdf", "inhalt " & Guid.NewGuid().ToString())
+
+        Assert.True(ProcessedStateStore.Markiere(quelle, bleibt, "", True))
+        Assert.True(ProcessedStateStore.Markiere(quelle2, weg, "", False))
+        Dim hash = ProcessedStateStore.BerechneHash(quelle)
+        Dim marker = ProcessedStateStore.MarkerPfadFuer(bleibt, hash)
+        Assert.Equal(Path.Combine(GlobalSettings.IPA_RA_StateOrdner, "07", hash & ".processed"), marker)
+        Assert.True(ProcessedStateStore.IstVerarbeitet(bleibt, hash))
+        Assert.Contains("Ergebnis=True", File.ReadAllText(marker))
+
+        Dim marker2 = ProcessedStateStore.MarkerPfadFuer(weg, ProcessedStateStore.BerechneHash(quelle2))
+        File.Delete(weg)
+        ProcessedStateStore.BereinigeVerwaiste(600)
+        Assert.True(File.Exists(marker2)) ' within the grace time
+
+        File.SetLastWriteTime(marker, Date.Now.AddHours(-1))
+        File.SetLastWriteTime(marker2, Date.Now.AddHours(-1))
+        ProcessedStateStore.BereinigeVerwaiste(600)
+        Assert.False(File.Exists(marker2))
+        Assert.True(File.Exists(marker)) ' its target still exists
+    End Sub
+End Class

@@ -1,0 +1,49 @@
+' A watched folder's processing configuration in the IPA database (konfig_alt) is read through IPA_API
+' and filled into the main window (Form1.LoadConfigToForm), as a click on the folder does.
+' Saving (ConfigWriteDB → AddConfigAlt) is T-SQL in 020 and does not run on MariaDB (README).
+' Needs the MariaDB of 020's schema (database ipadb, user ipatoken) and a display (Xvfb).
+Imports System.Reflection
+Imports Convert2PDF_Admin
+Imports MySqlConnector
+
+Public Class ConfigurationTests
+
+    Private Shared Function Connected(f As Form1) As Global.ipa_api.sellenex.ipadbconnect.IPA_API
+        Dim api = CType(GetType(Form1).GetField("_ipaApi", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Global.ipa_api.sellenex.ipadbconnect.IPA_API)
+        Assert.True(api.SetLocalDB("127.0.0.1", 3306, "ipatoken", "ipatoken", "ipadb", False), "MariaDB on 127.0.0.1:3306 (ipatoken, ipadb)")
+        Return api
+    End Function
+
+    Private Shared Sub Sql(text As String, ParamArray values() As Object)
+        Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipatoken;Password=ipatoken;Database=ipadb")
+            con.Open()
+            Using cmd As New MySqlCommand(text, con)
+                For i = 0 To values.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, values(i))
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFolderConfigurationFromTheDatabaseFillsTheWindow()
+        Dim folder = "C:\c2pdf013\" & Guid.NewGuid().ToString("N")
+        Sql("INSERT INTO konfig_alt (FolderToWatch, FilterPath, FinalStorePath, ocrActive, Regex1Pattern) VALUES (@p0, @p1, @p2, @p3, @p4)",
+            folder, "scan", "D:\out\%date%", "1", "Nr\. (\d+)")
+        Try
+            Using f As New Form1()
+                Dim config = Connected(f).GetAllConfigs_alt().FirstOrDefault(Function(c) c.FolderToWatch = folder)
+                Assert.NotNull(config)
+                GetType(Form1).GetMethod("LoadConfigToForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {config})
+                Assert.Equal("scan", f.txbFilterPath.Text)
+                Assert.Equal("D:\out\%date%", f.txbFinalStorePath.Text)
+                Assert.True(f.chbOcrActive.Checked)
+                Assert.Equal("Nr\. (\d+)", f.txbRegexPattern1.Text)
+            End Using
+        Finally
+            Sql("DELETE FROM konfig_alt WHERE FolderToWatch = @p0", folder)
+        End Try
+    End Sub
+
+End Class

@@ -1,0 +1,57 @@
+' Conversion of office/text inputs to PDF (ConvertInputFormatSaut): a feature of the enterprise
+' licence or the master server; the input formats come from fileFilterOCR of Config.ini.
+Public Class ConversionTests
+
+    Private Shared Function NewService(folder As String, master As Boolean) As Service1
+        File.WriteAllText(folder & "Config.ini", "[IPA_Server]" & vbCrLf & "RootFolderToWatch=" & folder & vbCrLf &
+                          "subfolders=False" & vbCrLf & "fileFilterOCR=pdf;rtf;txt" & vbCrLf &
+                          "IsMasterServer=" & master.ToString() & vbCrLf & "IsSlaveServer=False" & vbCrLf & "sleeptime=50" & vbCrLf &
+                          "IgnorePDFfinishedFlag=False" & vbCrLf & "WaitForFilesInUseTime=1" & vbCrLf)
+        Dim svc As New Service1()
+        svc.ConfigLoadStartIni(folder)
+        Return svc
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim d = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d & Path.DirectorySeparatorChar
+    End Function
+
+    <Fact>
+    Public Sub An_rtf_file_becomes_a_pdf_on_the_master_server()
+        Dim folder = NewFolder()
+        Dim svc = NewService(folder, True)
+        File.WriteAllText(folder & "letter.rtf", "{\rtf1\ansi{\fonttbl{\f0 Arial;}}\f0 Dear customer,\par invoice 4711 attached.}")
+
+        svc.ConvertInputFormatSaut(folder & "letter.rtf")
+
+        Assert.True(File.Exists(folder & "letter.pdf"))
+        Assert.StartsWith("%PDF", File.ReadAllText(folder & "letter.pdf"))
+        Assert.False(File.Exists(folder & "letter.rtf"))
+    End Sub
+
+    <Fact>
+    Public Sub A_broken_rtf_file_stays_where_it_is()
+        Dim folder = NewFolder()
+        Dim svc = NewService(folder, True)
+        File.WriteAllText(folder & "broken.rtf", "not rtf at all")
+
+        svc.ConvertInputFormatSaut(folder & "broken.rtf")
+
+        Assert.True(File.Exists(folder & "broken.rtf"))
+        Assert.False(File.Exists(folder & "broken.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub Without_enterprise_licence_or_master_role_nothing_is_converted()
+        Dim folder = NewFolder()
+        Dim svc = NewService(folder, False)
+        File.WriteAllText(folder & "note.txt", "plain text")
+
+        svc.ConvertInputFormatSaut(folder & "note.txt")
+
+        Assert.False(File.Exists(folder & "note.pdf"))
+        Assert.True(File.Exists(folder & "note.txt"))
+    End Sub
+End Class

@@ -1,0 +1,123 @@
+Imports System.Threading
+
+' The service's jobs as the service joins them, from behind the licence gate: OnStart stops at the
+' gate (no licensed server), so these tests set up the state OnStart would leave and call the
+' loops and drivers directly.
+Public Class ServiceTests
+
+    ' Service1 with OnStop reachable from the test.
+    Private Class TestService
+        Inherits Service1
+        Public Sub StopService()
+            OnStop()
+        End Sub
+    End Class
+
+    Private Shared Function NewFolder() As String
+        Dim d = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub OnStop_ends_the_temp_folder_loop()
+        Dim svc As New TestService()
+        svc.TempPath = NewFolder() & Path.DirectorySeparatorChar
+        svc.sleeptime = 50
+        Dim loopThread As New Thread(AddressOf svc.WatchTemp)
+        loopThread.Start()
+        Thread.Sleep(300)
+        Assert.True(loopThread.IsAlive)
+
+        svc.StopService()
+
+        Assert.True(svc.EndAllLoops)
+        Assert.True(loopThread.Join(5000), "WatchTemp still runs after OnStop")
+    End Sub
+
+    <Fact>
+    Public Sub ConfigLoadStartIni_reads_the_service_settings_from_Config_ini()
+        Dim folder = NewFolder() & Path.DirectorySeparatorChar
+        File.WriteAllText(folder & "Config.ini",
+            "[IPA_Server]" & vbCrLf &
+            "RootFolderToWatch=/srv/ipa/in" & vbCrLf &
+            "subfolders=True" & vbCrLf &
+            "fileFilterOCR=pdf;tif" & vbCrLf &
+            "IsMasterServer=True" & vbCrLf &
+            "IsSlaveServer=False" & vbCrLf &
+            "sleeptime=250" & vbCrLf &
+            "IgnorePDFfinishedFlag=False" & vbCrLf &
+            "WaitForFilesInUseTime=3" & vbCrLf)
+        Dim svc As New Service1()
+
+        svc.ConfigLoadStartIni(folder)
+
+        Assert.Equal("/srv/ipa/in", svc.RootFolderToWatch)
+        Assert.Equal(250, svc.sleeptime)
+        Assert.True(svc.IsMasterServer)
+    End Sub
+
+    <Fact>
+    Public Sub ConfigLoadStartIni_keeps_the_defaults_without_Config_ini()
+        Dim svc As New Service1()
+        svc.ConfigLoadStartIni(NewFolder() & Path.DirectorySeparatorChar)
+        Assert.Equal("", svc.RootFolderToWatch)
+        Assert.Equal(50, svc.sleeptime)
+    End Sub
+
+    <Fact>
+    Public Sub ExchangeVariables_puts_the_values_in_their_placeholders()
+        Dim svc As New Service1()
+        Dim r = svc.ExchangeVariables("<barcode2>_<Meta1>_<Org_Filename>_<unknown>", "B1", "B2", Meta1:="M1", Org_Filename:="scan.pdf")
+        Assert.Equal("B2_M1_scan.pdf_<unknown>", r)
+    End Sub
+
+    <Fact>
+    Public Sub StartProcess_drops_a_queued_file_whose_folder_has_no_configuration()
+        Dim temp = NewFolder() & Path.DirectorySeparatorChar
+        Dim svc As New Service1()
+        svc.TempPath = temp
+        File.WriteAllText(temp & "job1.pdf", "%PDF-1.4")
+        File.WriteAllText(temp & "job1.tmp", "/nowhere/configured/job1.pdf")
+
+        svc.StartProcess()
+
+        Assert.False(File.Exists(temp & "job1.pdf"))
+        Assert.False(File.Exists(temp & "job1.tmp"))
+    End Sub
+
+    <Fact>
+    Public Sub StartProcess_leaves_files_without_pointer_file()
+        Dim temp = NewFolder() & Path.DirectorySeparatorChar
+        Dim svc As New Service1()
+        svc.TempPath = temp
+        File.WriteAllText(temp & "other.pdf", "%PDF-1.4")
+
+        svc.StartProcess()
+
+        Assert.True(File.Exists(temp & "other.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub Mail_attachments_of_an_eml_are_saved_under_unique_names()
+        Dim folder = NewFolder()
+        Dim msg As New MimeKit.MimeMessage()
+        msg.From.Add(New MimeKit.MailboxAddress("Sender", "sender@example.org"))
+        msg.To.Add(New MimeKit.MailboxAddress("In", "in@example.org"))
+        msg.Subject = "Scan"
+        Dim body As New MimeKit.BodyBuilder() With {.TextBody = "see attachments"}
+        body.Attachments.Add("invoice.pdf", System.Text.Encoding.ASCII.GetBytes("%PDF-1.4 one"))
+        body.Attachments.Add("invoice.pdf", System.Text.Encoding.ASCII.GetBytes("%PDF-1.4 two"))
+        msg.Body = body.ToMessageBody()
+        Dim eml = Path.Combine(folder, "mail.eml")
+        msg.WriteTo(eml)
+        Dim outDir = Path.Combine(folder, "out")
+
+        Dim saved = New Service1().SaveAttachmentsUniqueFromEml_Limilabs(eml, outDir)
+
+        Assert.Equal(2, saved.Count)
+        Assert.Equal(2, saved.Distinct().Count())
+        Assert.Equal("%PDF-1.4 one", File.ReadAllText(saved(0)))
+        Assert.Equal("%PDF-1.4 two", File.ReadAllText(saved(1)))
+    End Sub
+End Class
