@@ -184,13 +184,13 @@ Partial Public Class Service1
                                                                             Try
                                                                                 Select Case met_datentyp
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Zahl
+                                                                                    Case DocTypeMetadataObject.Datentyp.Zahlenwert
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, FormatNumber(docHit.Groups(2).Value))
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Text
+                                                                                    Case DocTypeMetadataObject.Datentyp.Zeichenkette
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, docHit.Groups(2).Value)
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Textliste
+                                                                                    Case DocTypeMetadataObject.Datentyp.Liste
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, docHit.Groups(2).Value)
 
                                                                                     Case DocTypeMetadataObject.Datentyp.Datum
@@ -221,13 +221,13 @@ Partial Public Class Service1
                                                                             Try
                                                                                 Select Case met_datentyp
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Zahl
+                                                                                    Case DocTypeMetadataObject.Datentyp.Zahlenwert
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, FormatNumber(docHit.Groups(5).Value))
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Text
+                                                                                    Case DocTypeMetadataObject.Datentyp.Zeichenkette
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, docHit.Groups(5).Value)
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Textliste
+                                                                                    Case DocTypeMetadataObject.Datentyp.Liste
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, docHit.Groups(5).Value)
 
                                                                                     Case DocTypeMetadataObject.Datentyp.Datum
@@ -283,10 +283,10 @@ Partial Public Class Service1
                                                                             Try
                                                                                 Select Case met_datentyp
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Zahl
+                                                                                    Case DocTypeMetadataObject.Datentyp.Zahlenwert
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, FormatNumber(foundkvp.value))
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Text
+                                                                                    Case DocTypeMetadataObject.Datentyp.Zeichenkette
 
                                                                                         Dim foundAmount As String = Regex.Replace(foundkvp.value, "[^\d.,]", "")
                                                                                         foundAmount = FormatNumber(foundAmount, 2, TriState.True, TriState.UseDefault, TriState.True)
@@ -294,7 +294,7 @@ Partial Public Class Service1
 
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, foundAmount)
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Textliste
+                                                                                    Case DocTypeMetadataObject.Datentyp.Liste
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, foundkvp.value)
 
                                                                                     Case DocTypeMetadataObject.Datentyp.Datum
@@ -328,13 +328,13 @@ Partial Public Class Service1
                                                                     Try
                                                                         Select Case met_datentyp
 
-                                                                            Case DocTypeMetadataObject.Datentyp.Zahl
+                                                                            Case DocTypeMetadataObject.Datentyp.Zahlenwert
                                                                                 _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, FormatNumber(metadatapair.wert))
 
-                                                                            Case DocTypeMetadataObject.Datentyp.Text
+                                                                            Case DocTypeMetadataObject.Datentyp.Zeichenkette
                                                                                 _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, CStr(metadatapair.wert))
 
-                                                                            Case DocTypeMetadataObject.Datentyp.Textliste
+                                                                            Case DocTypeMetadataObject.Datentyp.Liste
                                                                                 _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, CStr(metadatapair.wert))
 
                                                                             Case DocTypeMetadataObject.Datentyp.Datum

@@ -236,7 +236,7 @@ Partial Public Class Service1
                                                 If Not String.IsNullOrEmpty(match.Groups(2).Value) Then
                                                     metafieldresult.wert = match.Groups(2).Value
 
-                                                    Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.DATE_
+                                                    Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.Datum
                                                     For Each residicator As Object In result2.ResultObjectList
                                                         If residicator.ID = dttask.MetadataID Then
                                                             meta_type = CType(residicator.datentyp, DocTypeMetadataObject.Datentyp)
@@ -248,18 +248,18 @@ Partial Public Class Service1
                                                     Dim edit_result As New OperationalResult(Of String) With {.Success = False}
                                                     Try
                                                         Select Case meta_type
-                                                            Case DocTypeMetadataObject.Datentyp.NUMBERS
+                                                            Case DocTypeMetadataObject.Datentyp.Zahlenwert
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, FormatNumber(match.Groups(2).Value))
-                                                            Case DocTypeMetadataObject.Datentyp.STRING
+                                                            Case DocTypeMetadataObject.Datentyp.Zeichenkette
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, match.Groups(2).Value)
-                                                            Case DocTypeMetadataObject.Datentyp.DECIMALSTRING
+                                                            Case DocTypeMetadataObject.Datentyp.Waehrung
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, match.Groups(2).Value)
 
 
-                                                            Case DocTypeMetadataObject.Datentyp.DATE_
+                                                            Case DocTypeMetadataObject.Datentyp.Datum
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, match.Groups(2).Value)
 
@@ -274,7 +274,7 @@ Partial Public Class Service1
                                                 If Not String.IsNullOrEmpty(match.Groups(5).Value) Then
                                                     metafieldresult.wert = match.Groups(5).Value
 
-                                                    Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.DATE_
+                                                    Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.Datum
                                                     For Each residicator As Object In result2.ResultObjectList
                                                         If residicator.ID = dttask.MetadataID Then
                                                             meta_type = CType(residicator.datentyp, DocTypeMetadataObject.Datentyp)
@@ -287,18 +287,18 @@ Partial Public Class Service1
                                                     Dim edit_result As New OperationalResult(Of String) With {.Success = False}
                                                     Try
                                                         Select Case meta_type
-                                                            Case DocTypeMetadataObject.Datentyp.NUMBERS
+                                                            Case DocTypeMetadataObject.Datentyp.Zahlenwert
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, FormatNumber(match.Groups(5).Value))
-                                                            Case DocTypeMetadataObject.Datentyp.STRING
+                                                            Case DocTypeMetadataObject.Datentyp.Zeichenkette
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, match.Groups(5).Value)
-                                                            Case DocTypeMetadataObject.Datentyp.DECIMALSTRING
+                                                            Case DocTypeMetadataObject.Datentyp.Waehrung
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, match.Groups(5).Value)
 
 
-                                                            Case DocTypeMetadataObject.Datentyp.DATE_
+                                                            Case DocTypeMetadataObject.Datentyp.Datum
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, match.Groups(5).Value)
 
@@ -340,7 +340,7 @@ Partial Public Class Service1
                                                 If Not String.IsNullOrEmpty(metaListInfo.name) AndAlso Not String.IsNullOrEmpty(metaListInfo.value) Then
                                                     metafieldresult.wert = metaListInfo.value
 
-                                                    Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.DATE_
+                                                    Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.Datum
                                                     For Each residicator As Object In result2.ResultObjectList
                                                         If residicator.ID = dttask.MetadataID Then
                                                             meta_type = CType(residicator.datentyp, DocTypeMetadataObject.Datentyp)
@@ -353,19 +353,19 @@ Partial Public Class Service1
                                                     Dim edit_result As New OperationalResult(Of String) With {.Success = False}
                                                     Try
                                                         Select Case meta_type
-                                                            Case DocTypeMetadataObject.Datentyp.NUMBERS
+                                                            Case DocTypeMetadataObject.Datentyp.Zahlenwert
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, FormatNumber(metaListInfo.value))
-                                                            Case DocTypeMetadataObject.Datentyp.STRING
+                                                            Case DocTypeMetadataObject.Datentyp.Zeichenkette
                                                                 Dim sinCovResult As String = Regex.Replace(metaListInfo.value, "[^0-9,.]", "")
                                                                 sinCovResult = FormatNumber(sinCovResult, 2, TriState.True, TriState.UseDefault, TriState.True)
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, sinCovResult)
-                                                            Case DocTypeMetadataObject.Datentyp.DECIMALSTRING
+                                                            Case DocTypeMetadataObject.Datentyp.Waehrung
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, metaListInfo.value)
 
 
-                                                            Case DocTypeMetadataObject.Datentyp.DATE_
+                                                            Case DocTypeMetadataObject.Datentyp.Datum
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, metaListInfo.value)
 
@@ -379,7 +379,7 @@ Partial Public Class Service1
                                             End If
                                         ElseIf noPosWarn = True AndAlso noPos = False Then
                                             metafieldresult.wert = dttask.RegexDescription
-                                            Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.DATE_
+                                            Dim meta_type As DocTypeMetadataObject.Datentyp = DocTypeMetadataObject.Datentyp.Datum
                                             For Each residicator As Object In result2.ResultObjectList
                                                 If residicator.ID = dttask.MetadataID Then
                                                     meta_type = CType(residicator.datentyp, DocTypeMetadataObject.Datentyp)
@@ -392,18 +392,18 @@ Partial Public Class Service1
                                             Dim edit_result As New OperationalResult(Of String) With {.Success = False}
                                             Try
                                                 Select Case meta_type
-                                                    Case DocTypeMetadataObject.Datentyp.NUMBERS
+                                                    Case DocTypeMetadataObject.Datentyp.Zahlenwert
 
                                                         edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, FormatNumber(metafieldresult.wert))
-                                                    Case DocTypeMetadataObject.Datentyp.STRING
+                                                    Case DocTypeMetadataObject.Datentyp.Zeichenkette
 
                                                         edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, metafieldresult.wert)
-                                                    Case DocTypeMetadataObject.Datentyp.DECIMALSTRING
+                                                    Case DocTypeMetadataObject.Datentyp.Waehrung
 
                                                         edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, metafieldresult.wert)
 
 
-                                                    Case DocTypeMetadataObject.Datentyp.DATE_
+                                                    Case DocTypeMetadataObject.Datentyp.Datum
 
                                                         edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, metafieldresult.wert)
 

@@ -19,7 +19,7 @@ Partial Public Class Service1
     Dim DB_Port As Integer = 3308
     Dim isCloud As Integer = 0
     Dim _globalAccountSettings As New GlobalAccountSettings
-    Dim _ipaApi As New IPA_API
+    Dim _ipaApi As New ipa_api.sellenex.ipadbconnect.IPA_API
     Dim Adminlogin As Boolean = False
     Dim username As String = ""
     Dim password As String = ""

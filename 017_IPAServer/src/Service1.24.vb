@@ -58,8 +58,8 @@ Partial Public Class Service1
                         Catch ex As Exception
                             Logging("Error " & ex.Message, "FoundNewDocuments", System.Reflection.MethodBase.GetCurrentMethod().Name)
                         End Try
-                        If File.Exists(ImportfileName) Then
-                            File.Delete(ImportfileName)
+                        If File.Exists(ImportfileName & ".ocr") Then
+                            File.Delete(ImportfileName & ".ocr")
                         End If
 
                         If PDF_A_Standard <> "" And PDF_A_Standard <> "PDF" Then

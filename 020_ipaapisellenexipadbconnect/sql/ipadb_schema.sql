@@ -133,6 +133,12 @@ CREATE TABLE IF NOT EXISTS doc (
   md5 VARCHAR(64) NULL, isinbox INT NULL, isinroom INT NULL, isinworkflow VARCHAR(64) NULL, doctypesID INT NULL, usercode VARCHAR(64) NULL,
   filename VARCHAR(255) NULL, encryptedfilename VARCHAR(255) NULL
 );
+CREATE TABLE IF NOT EXISTS _Docs (ID INT AUTO_INCREMENT PRIMARY KEY, Account INT NOT NULL, originalname VARCHAR(1024) NULL, createdate DATETIME NULL, status INT NOT NULL DEFAULT 0);
+CREATE TABLE IF NOT EXISTS documents (
+  ID INT AUTO_INCREMENT PRIMARY KEY, accountsID INT NOT NULL, originalname VARCHAR(1024) NULL, createdate DATETIME NULL, status INT NULL, createhash VARCHAR(255) NULL,
+  isinbox INT NULL, IsInWorkflow INT NULL, IsInDocTypes INT NULL, inSubfolder VARCHAR(255) NULL, dropboxpath VARCHAR(1024) NULL, thumbnailpath VARCHAR(1024) NULL,
+  isinroom INT NULL, IsInViewDataset INT NULL
+);
 CREATE TABLE IF NOT EXISTS doctext (docID INT NOT NULL, text LONGTEXT NULL, headertext TEXT NULL);
 CREATE TABLE IF NOT EXISTS histDoc (accountID INT NOT NULL, userID INT NULL, timestamp DATETIME NULL, editID INT NULL, additionalinfo TEXT NULL);
 CREATE TABLE IF NOT EXISTS Documents_Locking (

@@ -90,13 +90,12 @@ Public Class GdPictureDocumentConverter
         End Try
     End Function
 
-    ''' <summary>The document as PDF; pages made here from images are marked PDF/A when a PDF/A conformance is asked for.</summary>
+    ''' <summary>The document as PDF (a PDF/A conformance asked for is not produced: PDFsharp's PDF/A mode needs tagged content).</summary>
     Private Function PdfBytes(conformance As PdfConformance) As Byte()
         If _pdf IsNot Nothing Then Return _pdf
         Using ms As New MemoryStream
             LocalFontResolver.Install()
             Using doc As New PdfDocument
-                If conformance >= PdfConformance.PDF_A_1a AndAlso conformance <= PdfConformance.PDF_A_3u Then doc.SetPdfA()
                 For Each b In _images.Pages : PdfWriterHelp.AddImagePage(doc, b) : Next
                 doc.Save(ms, False)
             End Using

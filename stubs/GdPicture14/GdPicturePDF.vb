@@ -173,7 +173,7 @@ Partial Public Class GdPicturePDF
         Return Run(Sub()
                        _doc = New PdfDocument
                        _doc.Info.Creator = "GdPicture14 stand-in"
-                       If conformance >= PdfConformance.PDF_A_1a AndAlso conformance <= PdfConformance.PDF_A_3u Then _doc.SetPdfA()
+                       ' a PDF/A conformance is not produced: PDFsharp's PDF/A mode needs tagged (PDF/UA) content
                        _page = 0
                    End Sub, False)
     End Function

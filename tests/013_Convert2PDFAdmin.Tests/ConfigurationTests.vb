@@ -14,7 +14,7 @@ Public Class ConfigurationTests
         Return api
     End Function
 
-    Private Shared Sub Sql(text As String, ParamArray values() As Object)
+    Private Shared Function Sql(text As String, ParamArray values() As Object) As Long
         Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipatoken;Password=ipatoken;Database=ipadb")
             con.Open()
             Using cmd As New MySqlCommand(text, con)
@@ -22,18 +22,29 @@ Public Class ConfigurationTests
                     cmd.Parameters.AddWithValue("@p" & i, values(i))
                 Next
                 cmd.ExecuteNonQuery()
+                Return cmd.LastInsertedId
             End Using
         End Using
-    End Sub
+    End Function
+
+    Private Shared Function Sha512(text As String) As String
+        Using h = Security.Cryptography.SHA512.Create()
+            Return String.Concat(h.ComputeHash(System.Text.Encoding.UTF8.GetBytes(text)).Select(Function(b) b.ToString("x2")))
+        End Using
+    End Function
 
     <Fact>
     Public Sub AFolderConfigurationFromTheDatabaseFillsTheWindow()
-        Dim folder = "C:\c2pdf013\" & Guid.NewGuid().ToString("N")
-        Sql("INSERT INTO konfig_alt (FolderToWatch, FilterPath, FinalStorePath, ocrActive, Regex1Pattern) VALUES (@p0, @p1, @p2, @p3, @p4)",
-            folder, "scan", "D:\out\%date%", "1", "Nr\. (\d+)")
+        Dim name = "c2pdf013_" & Guid.NewGuid().ToString("N")
+        Dim folder = "C:\c2pdf013\" & name
+        Dim account = Sql("INSERT INTO accounts (accountname, password) VALUES (@p0, @p1)", name, Sha512("pw013"))
+        Sql("INSERT INTO konfig_alt (_Id, FolderToWatch, FilterPath, FinalStorePath, ocrActive, Regex1Pattern) VALUES (@p0, @p1, @p2, @p3, @p4, @p5)",
+            account.ToString(), folder, "scan", "D:\out\%date%", "1", "Nr\. (\d+)")
         Try
             Using f As New Form1()
-                Dim config = Connected(f).GetAllConfigs_alt().FirstOrDefault(Function(c) c.FolderToWatch = folder)
+                Dim api = Connected(f)
+                Assert.True(api.Authenticate(name, "pw013"))
+                Dim config = api.GetAllConfigs_alt().FirstOrDefault(Function(c) c.FolderToWatch = folder)
                 Assert.NotNull(config)
                 GetType(Form1).GetMethod("LoadConfigToForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {config})
                 Assert.Equal("scan", f.txbFilterPath.Text)
@@ -43,6 +54,7 @@ Public Class ConfigurationTests
             End Using
         Finally
             Sql("DELETE FROM konfig_alt WHERE FolderToWatch = @p0", folder)
+            Sql("DELETE FROM accounts WHERE id = @p0", account)
         End Try
     End Sub
 

@@ -67,7 +67,10 @@ Public Class MailOutTests
         receiver.Start()
         Dim svc As New Service1()
         svc.loglevel = "info"
-        svc.Logfile = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N") & ".log")
+        Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(folder, "logs"))
+        svc.AppPath = folder
+        svc.Logfile = Path.Combine(folder, "IPA-Server.log")
         svc.smtpConfig.Host = "127.0.0.1"
         svc.smtpConfig.Port = receiver.Port.ToString()
         svc.smtpConfig.SSL = False
