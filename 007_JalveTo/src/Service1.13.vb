@@ -57,14 +57,14 @@ Partial Public Class Service1
             d.Add("content", base64)
             Dim output As String = JsonConvert.SerializeObject(d)
 
-            Dim t1 As OperationalResult(Of Boolean) = _ipaApi.SetDocIpaServerProcess(doc.ID, output)
+            Dim t1 As OperationalResult(Of String) = _ipaApi.SetDocIpaServerProcess(doc.ID, output)
             If t1.Success = True Then
                 Logger.Debug("Response writen to LogMemo")
             Else
                 Logger.Debug("Error writing response to LogMemo")
             End If
 
-            Dim t2 As OperationalResult(Of Boolean) = _ipaApi.AddReportForDocID(doc.ID, 501, True, "")
+            Dim t2 As OperationalResult(Of String) = _ipaApi.AddReportForDocID(doc.ID, 501, True, "")
 
             If t2.Success Then
                 Logger.Debug("AddReportForDocID successful")
@@ -79,14 +79,14 @@ Partial Public Class Service1
                     .text = ""
                 }
 
-                Dim t3 As pelvozo.logging.OperationalResult(Of Boolean) = _ipaApi.EditDoc(doc.ID, doc, text)
+                Dim t3 As pelvozo.logging.OperationalResult(Of String) = _ipaApi.EditDoc(doc.ID, doc, text)
                 If t3.Success = True Then
                     Logger.Debug("Setting isinbox to completed for doc: " + CStr(doc.ID) + " -> " + CStr(doc.isinbox) + " sucessfull")
                 Else
                     Logger.Debug("ERROR Setting isinbox to completed for doc: " + CStr(doc.ID) + " -> " + CStr(doc.isinbox) + " sucessfull")
                 End If
 
-                Dim t4 As OperationalResult(Of Boolean) = _ipaApi.AddReportForDocID(doc.ID, 401, True, "")
+                Dim t4 As OperationalResult(Of String) = _ipaApi.AddReportForDocID(doc.ID, 401, True, "")
 
                 If t4.Success = True Then
                     Logger.Debug("AddReportForDocID successful")

@@ -254,14 +254,14 @@ Partial Public Class Service1
                                         SendEmail2(mSmtpUser, "", user.email, Betreff, text, mSmtpUser, mSmtpPWD, mSmtpHost, mSmtpPort, mSmtpSSL)
                                     ElseIf mConfig.AuthType = "OAuth2_Microsoft" Then
                                         If mConfig.AuthType = "OAuth2_Microsoft" Then
-                                            Await RunMaintenanceAsync()
+                                            Await AuthorizeO365SMTP()
                                         End If
                                         SendEmailO365OAuth2(mSmtpUser, "", user.email, Betreff, text, SmtpO365OAuth2Object.username, SmtpO365OAuth2Object.token, "587", 587, False)
                                     End If
 
                                 Else
 
-                                    ProcessFilesAsync(tos, "ipa_user_notification", "", "IPA User Notifications", bodyParams)
+                                    SendNotificationMail(tos, "ipa_user_notification", "", "IPA User Notifications", bodyParams)
 
                                 End If
 

@@ -54,17 +54,17 @@ Partial Public Class Service1
 
         Select Case loglevel.ToLower
             Case "fatal"
-                config.AddRule(LogLevel.Fatal, LogLevel.Fatal, logfile, $"{nlogName}")
+                config.AddRule(NLog.LogLevel.Fatal, NLog.LogLevel.Fatal, logfile, $"{nlogName}")
             Case "error"
-                config.AddRule(LogLevel.Error, LogLevel.Fatal, logfile, $"{nlogName}")
+                config.AddRule(NLog.LogLevel.Error, NLog.LogLevel.Fatal, logfile, $"{nlogName}")
             Case "warn"
-                config.AddRule(LogLevel.Warn, LogLevel.Fatal, logfile, $"{nlogName}")
+                config.AddRule(NLog.LogLevel.Warn, NLog.LogLevel.Fatal, logfile, $"{nlogName}")
             Case "info"
-                config.AddRule(LogLevel.Info, LogLevel.Fatal, logfile, $"{nlogName}")
+                config.AddRule(NLog.LogLevel.Info, NLog.LogLevel.Fatal, logfile, $"{nlogName}")
             Case "debug"
-                config.AddRule(LogLevel.Debug, LogLevel.Fatal, logfile, $"{nlogName}")
+                config.AddRule(NLog.LogLevel.Debug, NLog.LogLevel.Fatal, logfile, $"{nlogName}")
             Case "trace"
-                config.AddRule(LogLevel.Trace, LogLevel.Fatal, logfile, $"{nlogName}")
+                config.AddRule(NLog.LogLevel.Trace, NLog.LogLevel.Fatal, logfile, $"{nlogName}")
         End Select
 
 

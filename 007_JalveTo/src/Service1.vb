@@ -10,11 +10,11 @@ Imports NLog
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
 Partial Public Class Service1
     Inherits System.ServiceProcess.ServiceBase
-    Private Shared ReadOnly Logger As Logger = LogManager.GetLogger("*") 'eventlogger
+    Private Shared ReadOnly Logger As Logger = LogManager.GetLogger(nlogName) 'eventlogger
     Dim loglevel As String = "standard"
     Dim functionToLog As String = ""
 
-    Dim AppPath = AppDomain.CurrentDomain.BaseDirectory & "config.xml"
+    Dim AppPath = AppDomain.CurrentDomain.BaseDirectory
     Dim DB_IP As String = "db.example"
     Dim DB_Port As Integer = 3308
     Dim isCloud As Integer = 0

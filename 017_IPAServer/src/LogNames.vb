@@ -4,7 +4,7 @@
 ''' name maps to the level its name and uses give. Message prefixes whose texts are not in the
 ''' sources are empty.
 ''' </summary>
-Public Module LogNames
+Friend Module LogNames
     ' error
     Public Const LogIPAErrorDatei As String = "error"
     Public Const normalerrorlog As String = "error"
@@ -133,7 +133,7 @@ Public Module LogNames
 End Module
 
 ''' <summary>Logging levels by number ([Enum].GetName(GetType(LogLevel), n) gives the level name).</summary>
-Public Enum LogLevel
+Friend Enum LogLevel
     none = 0
     [error] = 1
     warn = 2
@@ -142,7 +142,7 @@ Public Enum LogLevel
 End Enum
 
 Namespace Global.SELLENEX
-    Public NotInheritable Class GlobalVars
+    Friend NotInheritable Class GlobalVars
         Public Const Application_Name As String = "IPA-Server"
     End Class
 End Namespace

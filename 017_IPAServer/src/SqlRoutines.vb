@@ -2,7 +2,7 @@ Imports MySqlConnector
 
 Namespace SqlRoutines
     ''' <summary>Runs a query of the data exchanger (placeholder "PH_adding") against a MySQL/MariaDB database.</summary>
-    Public NotInheritable Class SqlRoutines
+    Friend NotInheritable Class SqlRoutines
         ''' <summary>The first column of every row the query returns, as text.</summary>
         Public Shared Function ExecuteQuery(connectionString As String, query As String) As pelvozo.logging.OperationalResult(Of List(Of String))
             Dim r As New pelvozo.logging.OperationalResult(Of List(Of String))
