@@ -217,7 +217,7 @@ Public Class Service1
 
     Private gas As New GlobalAccountSettings
 
-    Private ipa As New IPA_API
+    Private ipa As New ipa_api.sellenex.ipadbconnect.IPA_API
 
     Private Adminlogin As Boolean = False
 

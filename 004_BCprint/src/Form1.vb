@@ -21,7 +21,7 @@ Public Class Form1
                     MessageBox.Show("Un problème est survenu lors de la création du document. Veuillez nous contacter en incluantaussi la dernière ligne de code valide. Veuillez nous contacter en incluant aussi la description détaillée de l'étape ayant générée une erreur.", "Une erreur est survenue : " & status.ToString)
                     Exit Sub
                 End If
-                myBarcode.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitCentimeter)
+                myBarcode.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitMillimeter)
                 myBarcode.SetOrigin(PdfOrigin.PdfOriginTopLeft)
                 status = myBarcode.NewPage(210, 297)
                 If status <> GdPictureStatus.OK Then

@@ -3,6 +3,7 @@
 ' three loops OnStart queues (StartAsyncLoop, StartDocSyncStateMachine, StartBoxSyncStateMachine),
 ' written from their names and the loops beside them.
 Imports System.Threading
+Imports pelvozo.logging
 Imports ipa_api.sellenex.ipadbconnect.objects
 
 Partial Public Class Service1
@@ -43,24 +44,37 @@ Partial Public Class Service1
         Loop
     End Sub
 
-    ' Hands documents on between the stages of the other loops: a document whose type and template the
-    ' template matching set (status x2224xx, "with template name") goes to the metadata extraction (1222900).
+    ' Hands documents on between the stages of the other loops, where none of them does: a document whose
+    ' text the OCR queue stored (status x220xxx, awaiting) goes to the template matching (x222000), and a
+    ' document whose template the matching set (status 12224xx, "with template name") goes to the metadata
+    ' extraction (1222900).
     Private Sub StartDocSyncStateMachine()
         Do
             Thread.Sleep(10000)
             Try
+                Dim awaiting As New List(Of Integer)
+                For Each first As Integer In {1, 2, 3}
+                    awaiting.AddRange(_ipaApi.GetAllDocsWithStatus(first * 1000000 + 220000, first * 1000000 + 220999))
+                Next
+                For Each docID As Integer In awaiting
+                    MoveDocToStatus(docID, (CInt(_ipaApi.GetDocInfo(docID).status) \ 1000000) * 1000000 + 222000)
+                Next
                 For Each docID As Integer In _ipaApi.GetAllDocsWithStatus(1222400, 1222499)
-                    If _ipaApi.GetAllLockedDocs().ResultList.Contains(docID) Then Continue For
                     If _ipaApi.GetTemplateJoins(docID).ResultObjectList.Count = 0 Then Continue For
-                    Dim doc As DocObject = _ipaApi.GetDocInfo(docID)
-                    doc.status = 1222900
-                    Dim result = _ipaApi.EditDoc(docID, doc, _ipaApi.GetDocText(docID))
-                    Logger.Debug("DocSyncStateMachine: doc " & docID & " -> 1222900: " & result.Success)
+                    MoveDocToStatus(docID, 1222900)
                 Next
             Catch ex As Exception
                 Logger.Error(ex, "StartDocSyncStateMachine")
             End Try
         Loop
+    End Sub
+
+    Private Sub MoveDocToStatus(docID As Integer, newStatus As Integer)
+        If _ipaApi.GetAllLockedDocs().ResultList.Contains(docID) Then Return
+        Dim doc As DocObject = _ipaApi.GetDocInfo(docID)
+        doc.status = newStatus
+        Dim result = _ipaApi.EditDoc(docID, doc, _ipaApi.GetDocText(docID))
+        Logger.Debug("DocSyncStateMachine: doc " & docID & " -> " & newStatus & ": " & result.Success)
     End Sub
 
     ' Takes the files found in the input folder of each box into the DocStore, in that box, as new

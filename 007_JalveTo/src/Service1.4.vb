@@ -71,7 +71,7 @@ Partial Public Class Service1
                                 OutputLog.Add("Succuess =  " & fileresult.Success)
                                 OutputLog.Add("Error =  " & fileresult.HasError)
 
-                                If fileresult.Success Then
+                                If Not fileresult.Success Then
                                     Thread.Sleep(4000)
                                     If _globalAccountSettings.DocStoreInDB Then
                                         fileresult = _ipaApi.GetFileFromCloudDocStore(id, filenameFit)
@@ -83,7 +83,7 @@ Partial Public Class Service1
                                     DebugLog.Add("Success =  " & fileresult.Success)
                                     DebugLog.Add("Error =  " & fileresult.HasError)
 
-                                    If fileresult.Success Then
+                                    If Not fileresult.Success Then
                                         DebugLog.Add("GetFileFromDocStore not Success " & docInfo.ID & " " & fileresult.Success)
                                         OutputLog.Add("next doc")
                                         DebugLog.Add("next doc")
@@ -163,7 +163,7 @@ Partial Public Class Service1
                                     Dim newstatus As String, newstatus1 As String
                                     newstatus = docInfo.status.ToString().Substring(0, 1)
                                     newstatus1 = docInfo.status.ToString().Substring(3)
-                                    docInfo.status = newstatus & "02" & newstatus1
+                                    docInfo.status = newstatus & "22" & newstatus1
 
                                     Dim EditReturn As OperationalResult(Of String) = _ipaApi.EditDoc(id, docInfo, DocTextData)
 

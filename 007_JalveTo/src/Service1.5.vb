@@ -63,7 +63,7 @@ Partial Public Class Service1
                                 End Try
                                 Dim leadingnum As String = doc.status.ToString.Substring(0, 3)
                                 Dim trailingnum As String = doc.status.ToString.Substring(4)
-                                doc.status = CInt(leadingnum + "000" + trailingnum)
+                                doc.status = CInt(leadingnum + "0" + trailingnum)
 
                                 Try
                                     Dim result As OperationalResult(Of String) = _ipaApi.EditDoc(doc.ID, doc, doctextO)

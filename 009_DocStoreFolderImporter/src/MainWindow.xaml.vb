@@ -33,7 +33,7 @@ Public Class MainWindow
   Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
     txbIP.Text = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "server", "127.0.0.1")
     txbPort.Text = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "port", "4064940")
-    roomCounter = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "CloudRoomPerCall", TypeCode.Int32)
+    roomCounter = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "CloudRoomPerCall", 0)
   End Sub
 
   Private Sub btnSetDbPath_Click(sender As Object, e As RoutedEventArgs) Handles btnSetDbPath.Click
@@ -132,7 +132,7 @@ Public Class MainWindow
         Dim _iddoctype = -1
         Dim _idbox = -1
 
-        boxObj.Replace("", "|")
+        boxObj.Replace("⏩", "|")
         Dim tparts() = boxObj.Split("|")
 
         While True
@@ -228,7 +228,7 @@ Public Class MainWindow
 
 
         If res.success Then
-          IPAAPI.AddReportForDocID(res.ID, 102, False, "")
+          IPAAPI.AddReportForDocID(res.ResultMessage, 102, False, "")
           My.Computer.FileSystem.WriteAllText("import.log", Now & vbTab & Path.GetDirectoryName(doc.pointer) & vbTab & Path.GetFileName(doc.pointer) & vbTab, True)
 
           counterImported = counterImported + 1

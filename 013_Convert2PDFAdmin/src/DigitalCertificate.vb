@@ -45,9 +45,9 @@ Public Class DigitalCertificate
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             If File.Exists(Application.StartupPath & "\Utilities\certificate\informazioni.gs") Then
-                Dim myCrypto As Simple3Des = New Simple3Des("fpoe$)")
+                Dim myCrypto As Simple3Des = New Simple3Des("fpoi$)")
                 Dim stringEncrypted = My.Computer.FileSystem.ReadAllText(Application.StartupPath & "\Utilities\certificate\informazioni.gs")
-                Dim sELenco() As String = myCrypto.DecryptData(stringEncrypted).Replace(vbLf, "").Split("~"c)
+                Dim sELenco() As String = myCrypto.DecryptData(stringEncrypted).Replace(vbLf, "").Split(","c)
 
                 txbdsPfxFile.Text = sELenco(0)
                 txbdsSignaturePassword.Text = sELenco(1)

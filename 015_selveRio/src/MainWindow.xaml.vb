@@ -7,7 +7,7 @@ Imports Microsoft.Win32
 
 Class MainWindow
     Dim dbtype As Integer = 0
-    Dim api As New IPA_API
+    Dim api As New ipa_api.sellenex.ipadbconnect.IPA_API
     Dim loggedin As Boolean = False
     Dim global_account_settings As New GlobalAccountSettings
     Dim lstElneLinFiles As New List(Of elneLinDokument)
@@ -217,7 +217,7 @@ Class MainWindow
                 End If
 
                 If resp.success Then
-                    api.AddReportForDocID(resp.ResultObject, 102, False, "")
+                    api.AddReportForDocID(resp.ResultMessage, 102, False, "")
                     My.Computer.FileSystem.WriteAllText("importreport.txt", Now & vbTab & Path.GetDirectoryName(doc.pointer) & vbTab & Path.GetFileName(doc.pointer) & vbCrLf, True)
                     pgb += 1
                     bg.ReportProgress(pgb)

@@ -622,6 +622,7 @@ Public Class DocTypeMetadataObject
         CONCAT_YYMM
         CONCAT_YY_COUNTER
         CONCAT_YYMM_COUNTER
+        Auswertung
     End Enum
 
     Public Enum Datentyp
@@ -632,6 +633,10 @@ Public Class DocTypeMetadataObject
         Checkbox
         Liste
         [STRUCTURE]
+        Wert
+        DATE_WITHOUT_CHECK
+        Submit
+        FilledCombobox
     End Enum
 
     Public Property ID As Integer

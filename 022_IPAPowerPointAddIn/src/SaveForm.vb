@@ -18,7 +18,7 @@ Imports Microsoft.Office.Interop.PowerPoint
 Public Class SaveForm
 
     'Referenz zur IPA-API
-    Dim ipa As IPA_API
+    Dim ipa As ipa_api.sellenex.ipadbconnect.IPA_API
 
     'Status ob Benutzer bereits bei IPA-Suite angemeldet
     Dim isLoggedIn As Boolean = False
@@ -30,7 +30,7 @@ Public Class SaveForm
 
 
     'Dialog initialisieren
-    Public Sub SetIPA(lIPA As IPA_API, loggedIn As Boolean, username As String, password As String, rbn As Ribbon1)
+    Public Sub SetIPA(lIPA As ipa_api.sellenex.ipadbconnect.IPA_API, loggedIn As Boolean, username As String, password As String, rbn As Ribbon1)
         'Verweis auf die IPA-Api setzen
         ipa = lIPA
 

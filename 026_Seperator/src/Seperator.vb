@@ -54,7 +54,7 @@ Public Class Seperator
                 Return
             End If
 
-            gdPicturePDF.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitCentimeter)
+            gdPicturePDF.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitMillimeter)
             gdPicturePDF.SetOrigin(PdfOrigin.PdfOriginTopLeft)
             status = gdPicturePDF.NewPage(210, 297)
 

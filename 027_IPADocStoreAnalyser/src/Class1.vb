@@ -26,13 +26,13 @@ Public Class Documents_ViewModel
         End Set
     End Property
 
-    Public Sub New(ipa As IPA_API, searchString As String)
+    Public Sub New(ipa As ipa_api.sellenex.ipadbconnect.IPA_API, searchString As String)
         Dim res As OperationalResult(Of String) = ipa.GetAllDocsInAccount()
         If (res.Success) Then
             For Each r In res.ResultObjectList
                 Dim dd As New docdetails
-                dd.docID = r.documentid
-                dd.docname = r.filename
+                dd.docID = r.ID
+                dd.docname = r.originalname
                 dd.createdate = r.CreateDate
                 dd.status = r.Status
                 If dd.status > 7999999 Then

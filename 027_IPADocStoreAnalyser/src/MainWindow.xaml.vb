@@ -111,7 +111,7 @@ Public Class MainWindow
             Dim selectedRows As List(Of GridRowInfo) = treeGridDocs.SelectionController.SelectedRows
             Dim docName As Object = selectedRows(0).RowData.DocName
             Dim docID As Object = selectedRows(0).RowData.DocID
-            Dim docStatus As String = selectedRows(0).RowData.DocStatus
+            Dim docStatus As String = selectedRows(0).RowData.status
 
             Dim temp = Guid.NewGuid()
             Dim tempFilename = Path.ChangeExtension(temp.ToString, ".jpg")
@@ -286,7 +286,7 @@ Public Class MainWindow
 
             If r = MessageBoxResult.Yes Then
                 For Each selectedDoc In treeGridDocs.SelectedItems
-                    Dim changeToDocStatus = GlobalValues.RestoreStatus & selectedDoc.PreviousDocStatus.ToString.Substring(1)
+                    Dim changeToDocStatus = GlobalValues.RestoreStatus & selectedDoc.status.ToString.Substring(1)
                     If Not IpaDbService.SharedApiClient.SetDocStatusByDocId(selectedDoc.DocID, changeToDocStatus).Success Then
                         ok = False
                     End If
@@ -318,7 +318,7 @@ Public Class MainWindow
 
             If r = MessageBoxResult.Yes Then
                 For Each selectedDoc In treeGridDocs.SelectedItems
-                    Dim changeToDocStatus = GlobalValues.DeleteStatus & selectedDoc.PreviousDocStatus.ToString.Substring(1)
+                    Dim changeToDocStatus = GlobalValues.DeleteStatus & selectedDoc.status.ToString.Substring(1)
                     If Not IpaDbService.SharedApiClient.SetDocStatusByDocId(selectedDoc.DocID, changeToDocStatus).Success Then
                         ok = False
                     End If

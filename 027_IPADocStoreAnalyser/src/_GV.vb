@@ -11,7 +11,7 @@ Public Class GlobalValues
     Public Shared DB_IP As String = ""
     Public Shared DB_Port As Integer = 0
 
-    Public Shared AccountSettings As New ipa_api.itscom.ipadbconnect.objects.GlobalAccountSettings
+    Public Shared AccountSettings As New Global.ipa_api.sellenex.ipadbconnect.objects.GlobalAccountSettings
     ''' <summary>
     ''' Account welcher den DocStore anlegt (service_ipa_admin)
     ''' </summary>
@@ -32,11 +32,11 @@ Public Class _IPA_Docs
 End Class
 
 Public Class IpaDbService
-    Dim ipa_api As New ipa_api.itscom.ipadbconnect.IPA_API
-    Public Shared SharedApiClient As ipa_api.itscom.ipadbconnect.IPA_API
+    Dim ipa_api As New Global.ipa_api.sellenex.ipadbconnect.IPA_API
+    Public Shared SharedApiClient As Global.ipa_api.sellenex.ipadbconnect.IPA_API
     Public resDbAvailable As Boolean
     Public Sub New()
-        SharedApiClient = New ipa_api.itscom.ipadbconnect.IPA_API
+        SharedApiClient = New Global.ipa_api.sellenex.ipadbconnect.IPA_API
         GlobalValues.DB_IP = MyServices.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ExampleVendor\IPA-DocSTore-Analyser", "IPADSADB_IP", Nothing)
         If IsNothing(GlobalValues.DB_IP) Then
             MyServices.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\ExampleVendor\IPA-DocSTore-Analyser", "IPADSADB_IP", "127.0.0.1")

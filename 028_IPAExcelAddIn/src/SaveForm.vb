@@ -20,7 +20,7 @@ Public Class SaveForm
     ''' Shared API session used by every lookup, upload and login call on this form. SetIPA must
     ''' assign it before the form loads, because the Load handler queries it at once.
     ''' </summary>
-    Private ipa As IPA_API
+    Private ipa As ipa_api.sellenex.ipadbconnect.IPA_API
     Private isLoggedIn As Boolean = False
     Private grbn As Ribbon1
     ''' <summary>
@@ -28,7 +28,7 @@ Public Class SaveForm
     ''' credentials. When loggedIn is True, the login controls are locked and the save controls are
     ''' unlocked; otherwise the reverse, so nothing can be saved before a login.
     ''' </summary>
-    Sub SetIPA(lIPA As IPA_API, loggedIn As Boolean, username As String, password As String, rbn As Ribbon1)
+    Sub SetIPA(lIPA As ipa_api.sellenex.ipadbconnect.IPA_API, loggedIn As Boolean, username As String, password As String, rbn As Ribbon1)
         ipa = lIPA
         isLoggedIn = loggedIn
         grbn = rbn

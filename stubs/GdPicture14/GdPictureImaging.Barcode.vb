@@ -60,16 +60,16 @@ Partial Public Class GdPictureImaging
                                     reader.Options.TryInverted = tryInverted
                                     reader.Options.PossibleFormats = formats.Distinct().ToList()
                                     reader.Options.TryHarder = bestQuality
-                                    Dim found = reader.DecodeMultiple(part)
-                                    If found Is Nothing Then Return
+                                    Dim found = FindCodes(reader, part)
                                     For Each res In found
                                         If maxCount > 0 AndAlso Hits(kind).Count >= maxCount Then Exit For
                                         Dim h As New BarcodeHit With {.Value = res.Text, .HasChecksum = True}
                                         h.Kind = OneDMap.Where(Function(m) m.Item2 = res.BarcodeFormat).Select(Function(m) m.Item1).FirstOrDefault()
                                         Dim pts = If(res.ResultPoints, New ResultPoint() {}).Where(Function(p) p IsNot Nothing).ToArray()
                                         If pts.Length > 0 Then
-                                            Dim x0 = CInt(pts.Min(Function(p) p.X)) + r.Left, x1 = CInt(pts.Max(Function(p) p.X)) + r.Left
-                                            Dim y0 = CInt(pts.Min(Function(p) p.Y)) + r.Top, y1 = CInt(pts.Max(Function(p) p.Y)) + r.Top
+                                            Dim off = If(res.ResultMetadata IsNot Nothing AndAlso res.ResultMetadata.ContainsKey(ResultMetadataType.OTHER), CType(res.ResultMetadata(ResultMetadataType.OTHER), Point), Point.Empty)
+                                            Dim x0 = CInt(pts.Min(Function(p) p.X)) + r.Left + off.X, x1 = CInt(pts.Max(Function(p) p.X)) + r.Left + off.X
+                                            Dim y0 = CInt(pts.Min(Function(p) p.Y)) + r.Top + off.Y, y1 = CInt(pts.Max(Function(p) p.Y)) + r.Top + off.Y
                                             h.Corners = {New Point(x0, y0), New Point(x1, y0), New Point(x0, y1), New Point(x1, y1)}
                                             If pts.Length >= 2 Then h.Skew = CSng(Math.Atan2(pts(1).Y - pts(0).Y, pts(1).X - pts(0).X) * 180 / Math.PI)
                                         Else
@@ -79,6 +79,37 @@ Partial Public Class GdPictureImaging
                                     Next
                                 End Using
                             End Sub)
+    End Function
+
+    ''' <summary>
+    ''' All codes on the bitmap. ZXing's Data Matrix detector looks from the middle of the picture outwards, so when the
+    ''' whole picture gives nothing, overlapping tiles (2x2, 3x3, 4x4) are read too. Each result carries its tile offset.
+    ''' </summary>
+    Private Shared Function FindCodes(reader As BarcodeReader, b As Bitmap) As List(Of Result)
+        Dim l As New List(Of Result)
+        Dim add = Sub(found As Result(), off As Point)
+                      If found Is Nothing Then Return
+                      For Each res In found
+                          If l.Any(Function(x) x.Text = res.Text AndAlso x.BarcodeFormat = res.BarcodeFormat) Then Continue For
+                          res.putMetadata(ResultMetadataType.OTHER, off)
+                          l.Add(res)
+                      Next
+                  End Sub
+        add(reader.DecodeMultiple(b), Point.Empty)
+        If l.Count > 0 Then Return l
+        For n = 2 To 4
+            Dim tw = b.Width * 2 \ (n + 1), th = b.Height * 2 \ (n + 1)
+            For iy = 0 To n - 1
+                For ix = 0 To n - 1
+                    Dim tile As New Rectangle(ix * (b.Width - tw) \ (n - 1), iy * (b.Height - th) \ (n - 1), tw, th)
+                    Using part = Px.Crop(b, tile)
+                        If part IsNot Nothing Then add(reader.DecodeMultiple(part), tile.Location)
+                    End Using
+                Next
+            Next
+            If l.Count > 0 Then Exit For
+        Next
+        Return l
     End Function
 
     ' ---- 1D ----

@@ -3,9 +3,19 @@
 Imports Convert2PDF_Admin
 
 Public Class RegexTesterTests
+    Implements IDisposable
 
-    Private Shared Function Sample(text As String, ext As String) As String
+    Private ReadOnly made As New List(Of String)
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f In made
+            File.Delete(f)
+        Next
+    End Sub
+
+    Private Function Sample(text As String, ext As String) As String
         Dim p = Path.Combine(Path.GetTempPath(), "c2pdf013_" & Guid.NewGuid().ToString("N") & ext)
+        made.Add(p)
         File.WriteAllText(p, text, New Text.UTF8Encoding(False))
         Return p
     End Function

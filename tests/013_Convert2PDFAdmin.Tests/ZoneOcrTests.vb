@@ -24,6 +24,7 @@ Public Class ZoneOcrTests
     Public Sub TheZoneGivesOnlyTheTextInsideIt()
         Dim file = MadePdf()
         Dim r = OCR_functions.OCR_Zone_PicturePDF(file, Path.GetTempPath(), "eng", "Zone", "", 1, 200, 0.8, 0.8, 6.0, 1.2, "")
+        IO.File.Delete(file)
         Assert.False(r.HasError OrElse r.HasException, r.ResultMessage & r.ExceptionMessage)
         Assert.Contains("4711", r.Result)
         Assert.DoesNotContain("9999", r.Result)

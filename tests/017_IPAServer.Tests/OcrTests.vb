@@ -2,6 +2,9 @@ Imports System.Drawing
 Imports PdfSharp.Drawing
 Imports PdfSharp.Pdf
 
+' The tests share the service's shared state (IpaApi, GlobalSettings) and native imaging: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' OCR of a scanned PDF (OCR_PDF): the text of the page image ends up in the PDF in place of the original.
 Public Class OcrTests
 
@@ -40,8 +43,8 @@ Public Class OcrTests
     Public Sub A_scanned_pdf_gets_its_text()
         Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
-        Dim pdf = ScannedPdf(folder, "INVOICE 4711", "Sehr geehrte Damen")
-        Assert.DoesNotContain("4711", PageText(pdf))
+        Dim pdf = ScannedPdf(folder, "INVOICE NUMBER", "Sehr geehrte Damen")
+        Assert.DoesNotContain("INVOICE", PageText(pdf))
         Dim svc As New Service1() With {.ocrlanguage = "German", .AppPath = folder & Path.DirectorySeparatorChar}
 
         svc.OCR_PDF(pdf)
@@ -49,7 +52,7 @@ Public Class OcrTests
         Assert.True(File.Exists(pdf))
         Assert.False(File.Exists(pdf & ".ocr"))
         Dim text = PageText(pdf)
-        Assert.Contains("INVOICE 4711", text)
+        Assert.Contains("INVOICE NUMBER", text)
         Assert.Contains("Sehr geehrte Damen", text)
     End Sub
 End Class

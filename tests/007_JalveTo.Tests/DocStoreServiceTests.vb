@@ -1,0 +1,88 @@
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>The DocStore service's loops, run on a thread as OnStart queues them, against a MariaDB database of 020's schema.</summary>
+Public Class DocStoreServiceTests
+    Implements IClassFixture(Of IpaDb)
+
+    Private ReadOnly db As IpaDb
+
+    Public Sub New(fixture As IpaDb)
+        db = fixture
+    End Sub
+
+    Private Shared Function Service(api As ipa_api.sellenex.ipadbconnect.IPA_API) As JalveTo.Service1
+        Dim svc As New JalveTo.Service1()
+        GetType(JalveTo.Service1).GetField("_ipaApi", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(svc, api)
+        Return svc
+    End Function
+
+    ''' <summary>Runs the named loop of the service on a thread until done() holds or the time is up, then ends it.</summary>
+    Private Shared Function RunLoop(svc As JalveTo.Service1, loopName As String, done As Func(Of Boolean), seconds As Integer) As Boolean
+        Dim m = GetType(JalveTo.Service1).GetMethod(loopName, BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim t As New Thread(Sub()
+                                Try
+                                    m.Invoke(svc, Nothing)
+                                Catch ex As Exception
+                                End Try
+                            End Sub) With {.IsBackground = True}
+        t.Start()
+        Dim until = DateTime.Now.AddSeconds(seconds)
+        Dim ok = False
+        While DateTime.Now < until
+            Thread.Sleep(500)
+            If done() Then ok = True : Exit While
+        End While
+        t.Abort()
+        Return ok
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "t007-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Return dir
+    End Function
+
+    Private Shared Sub WritePng(file As String)
+        Using bmp As New Drawing.Bitmap(40, 60)
+            bmp.Save(file, Drawing.Imaging.ImageFormat.Png)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BoxSync_StoresTheFilesOfABoxInputFolderAsNewDocumentsOfThatBox()
+        Dim accountID As Integer
+        Dim api = db.LoggedIn(accountID)
+        Dim store = NewFolder(), input = NewFolder()
+        Directory.CreateDirectory(Path.Combine(store, "7"))
+        db.Run(db.Name, "INSERT INTO Account (ID, usercode, maxdocfolder, maxindocfolder) VALUES (" & accountID & ", '7', 0, '" & store & "')",
+               "INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (" & accountID & ", 'Eingang', '" & input & "')")
+        Dim boxID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = " & accountID))
+        WritePng(Path.Combine(input, "invoice.png"))
+
+        Dim stored = RunLoop(Service(api), "StartBoxSyncStateMachine",
+                             Function() CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = " & accountID)) > 0, 30)
+
+        Assert.True(stored)
+        Assert.Equal("invoice.png", CStr(db.Scalar("SELECT originalname FROM Doc WHERE accountID = " & accountID)))
+        Assert.Equal(boxID, CInt(db.Scalar("SELECT isinbox FROM Doc WHERE accountID = " & accountID)))
+        Assert.Equal(1000000, CInt(db.Scalar("SELECT status FROM Doc WHERE accountID = " & accountID)))
+        Thread.Sleep(500)
+        Assert.False(File.Exists(Path.Combine(input, "invoice.png")))
+    End Sub
+
+    <Fact>
+    Public Sub BoxSync_LeavesAFileThatTheDocStoreRefusesInTheInputFolder()
+        Dim accountID As Integer
+        Dim api = db.LoggedIn(accountID)
+        Dim input = NewFolder()
+        ' no Account row: the DocStore has no folder for this account, so AddFileToDocStore fails
+        db.Run(db.Name, "INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (" & accountID & ", 'Eingang', '" & input & "')")
+        WritePng(Path.Combine(input, "letter.png"))
+
+        RunLoop(Service(api), "StartBoxSyncStateMachine", Function() False, 13)
+
+        Assert.True(File.Exists(Path.Combine(input, "letter.png")))
+        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = " & accountID)))
+    End Sub
+End Class
