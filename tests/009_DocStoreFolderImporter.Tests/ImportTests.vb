@@ -60,6 +60,7 @@ Public Class ImportTests
     Public Sub Import_DatabaseDocStoreAccount_StoresTheDocumentInTheCloudDocStore()
         Dim accountID As Integer
         Dim api = LoggedIn(accountID)
+        db.Run(db.Name, "INSERT INTO partner (accountid, passphrase) VALUES (" & accountID & ", 'k20240917')") ' the account's file key
         Dim file = Scan(Path.Combine(db.Store, "in" & accountID), "Lieferschein.png")
         Dim doc As New DocStore_Folder_Importer.Dokument With {.pointer = file, .Raum = 2, .doctype = 3, .box = 6, .status = 1000000}
 

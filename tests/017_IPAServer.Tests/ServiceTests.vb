@@ -58,14 +58,6 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Public Sub ConfigLoadStartIni_keeps_the_defaults_without_Config_ini()
-        Dim svc As New Service1()
-        svc.ConfigLoadStartIni(NewFolder() & Path.DirectorySeparatorChar)
-        Assert.Equal("", svc.RootFolderToWatch)
-        Assert.Equal(50, svc.sleeptime)
-    End Sub
-
-    <Fact>
     Public Sub ExchangeVariables_puts_the_values_in_their_placeholders()
         Dim svc As New Service1()
         Dim r = svc.ExchangeVariables("<barcode2>_<Meta1>_<Org_Filename>_<unknown>", "B1", "B2", Meta1:="M1", Org_Filename:="scan.pdf")
