@@ -139,6 +139,9 @@ CREATE TABLE IF NOT EXISTS documents (
   isinbox INT NULL, IsInWorkflow INT NULL, IsInDocTypes INT NULL, inSubfolder VARCHAR(255) NULL, dropboxpath VARCHAR(1024) NULL, thumbnailpath VARCHAR(1024) NULL,
   isinroom INT NULL, IsInViewDataset INT NULL
 );
+-- the documents' status view that the status loops read (GetAllDocsWithStatus, IPA_API.5); documents hold no user
+CREATE OR REPLACE VIEW VI_documents AS
+  SELECT ID, status AS status_ext, accountsID AS account_ext, NULL AS user_ext FROM documents;
 CREATE TABLE IF NOT EXISTS doctext (docID INT NOT NULL, text LONGTEXT NULL, headertext TEXT NULL);
 CREATE TABLE IF NOT EXISTS histDoc (accountID INT NOT NULL, userID INT NULL, timestamp DATETIME NULL, editID INT NULL, additionalinfo TEXT NULL);
 CREATE TABLE IF NOT EXISTS Documents_Locking (

@@ -113,7 +113,7 @@ Partial Public Class IPA_API
             Dim procResult3 = queryandgetID("INSERT INTO cloud_doc_file_detail_text ( detail_text, cloud_doc_file_detail_id_link, account_id_link ) VALUES ( " &
                                             "'" & escape4sql(fulltext) & "' ," &
                                             "'" & procResult2.ResultList(0) & "' ," &
-                                            "'" & escape4sql(headertext) & "'" &
+                                            "'" & AccountID & "'" &
                                             " );", 2)
             If Not procResult3.Success Then
                 result = procResult3

@@ -199,10 +199,12 @@ Partial Public Class GdPicturePDF
     End Sub
 
     ' ---- barcodes ----
-    Private Sub DrawMatrix(m As Common.BitMatrix, x As Single, y As Single, moduleSize As Double, fore As Color, back As Color?)
+    ' moduleInPoints: the module size is in points (1/72 inch) whatever the measurement unit (026 places its
+    ' DataMatrix/QR codes of module size 5 70 mm apart, 004 its DataMatrix of module size 8 on a label).
+    Private Sub DrawMatrix(m As Common.BitMatrix, x As Single, y As Single, moduleSize As Double, fore As Color, back As Color?, Optional moduleInPoints As Boolean = False)
         Draw(Sub(g)
                  Dim origin = ToTopLeftPoint(x, y)
-                 Dim ms = moduleSize * U
+                 Dim ms = If(moduleInPoints, moduleSize, moduleSize * U)
                  Dim top = If(_origin = PdfOrigin.PdfOriginTopLeft, origin.Y, origin.Y - m.Height * ms)
                  If back.HasValue Then g.DrawRectangle(New XSolidBrush(XColor.FromArgb(back.Value.A, back.Value.R, back.Value.G, back.Value.B)), origin.X, top, m.Width * ms, m.Height * ms)
                  Dim br As New XSolidBrush(XColor.FromArgb(fore.A, fore.R, fore.G, fore.B))
@@ -228,14 +230,14 @@ Partial Public Class GdPicturePDF
 
     Public Function DrawBarcodeQrCode(data As String, encodingMode As BarcodeQREncodingMode, level As BarcodeQRErrorCorrectionLevel, version As Integer, quietZone As Integer,
                                       moduleSize As Single, left As Single, top As Single, foreColor As Color, backColor As Color) As GdPictureStatus
-        Return Run(Sub() DrawMatrix(QrMatrix(data, level, quietZone), left, top, moduleSize, foreColor, backColor))
+        Return Run(Sub() DrawMatrix(QrMatrix(data, level, quietZone), left, top, moduleSize, foreColor, backColor, True))
     End Function
 
     Public Function DrawBarcodeDataMatrix(data As String, encodingMode As BarcodeDataMatrixEncodingMode, version As BarcodeDataMatrixVersion, moduleSize As Integer,
                                           left As Single, top As Single, color As Color) As GdPictureStatus
         Return Run(Sub()
                        Dim m = New Datamatrix.DataMatrixWriter().encode(data, BarcodeFormat.DATA_MATRIX, 0, 0)
-                       DrawMatrix(m, left, top, moduleSize / 10.0, color, Nothing)
+                       DrawMatrix(m, left, top, moduleSize, color, Nothing, True)
                    End Sub)
     End Function
 
