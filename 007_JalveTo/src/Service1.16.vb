@@ -73,7 +73,7 @@ Partial Public Class Service1
         If _ipaApi.GetAllLockedDocs().ResultList.Contains(docID) Then Return
         Dim doc As DocObject = _ipaApi.GetDocInfo(docID)
         doc.status = newStatus
-        Dim result = _ipaApi.EditDoc(docID, doc, _ipaApi.GetDocText(docID))
+        Dim result = _ipaApi.EditDoc(docID, doc, New DocTextObject) ' no text: EditDoc changes the status only
         Logger.Debug("DocSyncStateMachine: doc " & docID & " -> " & newStatus & ": " & result.Success)
     End Sub
 

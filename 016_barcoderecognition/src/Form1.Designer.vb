@@ -485,7 +485,7 @@ Partial Class Form1
         Me.Barcode1DType1048576CheckBox.Name = "Barcode1DType1048576CheckBox"
         Me.Barcode1DType1048576CheckBox.Size = New System.Drawing.Size(51, 17)
         Me.Barcode1DType1048576CheckBox.TabIndex = 17
-        Me.Barcode1DType1048576CheckBox.Text = "Ean2"
+        Me.Barcode1DType1048576CheckBox.Text = "ADD2"
         Me.Barcode1DType1048576CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType524288CheckBox
@@ -495,7 +495,7 @@ Partial Class Form1
         Me.Barcode1DType524288CheckBox.Name = "Barcode1DType524288CheckBox"
         Me.Barcode1DType524288CheckBox.Size = New System.Drawing.Size(51, 17)
         Me.Barcode1DType524288CheckBox.TabIndex = 16
-        Me.Barcode1DType524288CheckBox.Text = "ISSN"
+        Me.Barcode1DType524288CheckBox.Text = "ADD5"
         Me.Barcode1DType524288CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType262144CheckBox
@@ -505,7 +505,7 @@ Partial Class Form1
         Me.Barcode1DType262144CheckBox.Name = "Barcode1DType262144CheckBox"
         Me.Barcode1DType262144CheckBox.Size = New System.Drawing.Size(55, 17)
         Me.Barcode1DType262144CheckBox.TabIndex = 15
-        Me.Barcode1DType262144CheckBox.Text = "Ean13"
+        Me.Barcode1DType262144CheckBox.Text = "UPC-E"
         Me.Barcode1DType262144CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType131072CheckBox
@@ -515,7 +515,7 @@ Partial Class Form1
         Me.Barcode1DType131072CheckBox.Name = "Barcode1DType131072CheckBox"
         Me.Barcode1DType131072CheckBox.Size = New System.Drawing.Size(54, 17)
         Me.Barcode1DType131072CheckBox.TabIndex = 14
-        Me.Barcode1DType131072CheckBox.Text = "Ean8"
+        Me.Barcode1DType131072CheckBox.Text = "EAN8"
         Me.Barcode1DType131072CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType65536CheckBox
@@ -525,7 +525,7 @@ Partial Class Form1
         Me.Barcode1DType65536CheckBox.Name = "Barcode1DType65536CheckBox"
         Me.Barcode1DType65536CheckBox.Size = New System.Drawing.Size(55, 17)
         Me.Barcode1DType65536CheckBox.TabIndex = 13
-        Me.Barcode1DType65536CheckBox.Text = "UpcE"
+        Me.Barcode1DType65536CheckBox.Text = "UPC-A"
         Me.Barcode1DType65536CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType32768CheckBox
@@ -535,7 +535,7 @@ Partial Class Form1
         Me.Barcode1DType32768CheckBox.Name = "Barcode1DType32768CheckBox"
         Me.Barcode1DType32768CheckBox.Size = New System.Drawing.Size(60, 17)
         Me.Barcode1DType32768CheckBox.TabIndex = 12
-        Me.Barcode1DType32768CheckBox.Text = "UpcA"
+        Me.Barcode1DType32768CheckBox.Text = "EAN13"
         Me.Barcode1DType32768CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType16384CheckBox
@@ -545,7 +545,7 @@ Partial Class Form1
         Me.Barcode1DType16384CheckBox.Name = "Barcode1DType16384CheckBox"
         Me.Barcode1DType16384CheckBox.Size = New System.Drawing.Size(63, 17)
         Me.Barcode1DType16384CheckBox.TabIndex = 11
-        Me.Barcode1DType16384CheckBox.Text = "EanExp"
+        Me.Barcode1DType16384CheckBox.Text = "Code93"
         Me.Barcode1DType16384CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType4096CheckBox
@@ -555,7 +555,7 @@ Partial Class Form1
         Me.Barcode1DType4096CheckBox.Name = "Barcode1DType4096CheckBox"
         Me.Barcode1DType4096CheckBox.Size = New System.Drawing.Size(69, 17)
         Me.Barcode1DType4096CheckBox.TabIndex = 9
-        Me.Barcode1DType4096CheckBox.Text = "DataBar"
+        Me.Barcode1DType4096CheckBox.Text = "Code128"
         Me.Barcode1DType4096CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType256CheckBox
@@ -565,7 +565,7 @@ Partial Class Form1
         Me.Barcode1DType256CheckBox.Name = "Barcode1DType256CheckBox"
         Me.Barcode1DType256CheckBox.Size = New System.Drawing.Size(96, 17)
         Me.Barcode1DType256CheckBox.TabIndex = 8
-        Me.Barcode1DType256CheckBox.Text = "Interleaved25"
+        Me.Barcode1DType256CheckBox.Text = "DataLogic 2of5"
         Me.Barcode1DType256CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType128CheckBox
@@ -575,7 +575,7 @@ Partial Class Form1
         Me.Barcode1DType128CheckBox.Name = "Barcode1DType128CheckBox"
         Me.Barcode1DType128CheckBox.Size = New System.Drawing.Size(73, 17)
         Me.Barcode1DType128CheckBox.TabIndex = 7
-        Me.Barcode1DType128CheckBox.Text = "Industrial"
+        Me.Barcode1DType128CheckBox.Text = "BCD Matrix"
         Me.Barcode1DType128CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType64CheckBox
@@ -585,7 +585,7 @@ Partial Class Form1
         Me.Barcode1DType64CheckBox.Name = "Barcode1DType64CheckBox"
         Me.Barcode1DType64CheckBox.Size = New System.Drawing.Size(72, 17)
         Me.Barcode1DType64CheckBox.TabIndex = 6
-        Me.Barcode1DType64CheckBox.Text = "Standard"
+        Me.Barcode1DType64CheckBox.Text = "Codabar"
         Me.Barcode1DType64CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType32CheckBox
@@ -595,7 +595,7 @@ Partial Class Form1
         Me.Barcode1DType32CheckBox.Name = "Barcode1DType32CheckBox"
         Me.Barcode1DType32CheckBox.Size = New System.Drawing.Size(63, 17)
         Me.Barcode1DType32CheckBox.TabIndex = 5
-        Me.Barcode1DType32CheckBox.Text = "Matrix"
+        Me.Barcode1DType32CheckBox.Text = "Code39"
         Me.Barcode1DType32CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType16CheckBox
@@ -605,7 +605,7 @@ Partial Class Form1
         Me.Barcode1DType16CheckBox.Name = "Barcode1DType16CheckBox"
         Me.Barcode1DType16CheckBox.Size = New System.Drawing.Size(75, 17)
         Me.Barcode1DType16CheckBox.TabIndex = 4
-        Me.Barcode1DType16CheckBox.Text = "Codabar"
+        Me.Barcode1DType16CheckBox.Text = "Matrix 2of5"
         Me.Barcode1DType16CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType8CheckBox
@@ -615,7 +615,7 @@ Partial Class Form1
         Me.Barcode1DType8CheckBox.Name = "Barcode1DType8CheckBox"
         Me.Barcode1DType8CheckBox.Size = New System.Drawing.Size(65, 17)
         Me.Barcode1DType8CheckBox.TabIndex = 3
-        Me.Barcode1DType8CheckBox.Text = "EAN128"
+        Me.Barcode1DType8CheckBox.Text = "IATA 2of5"
         Me.Barcode1DType8CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType4CheckBox
@@ -625,7 +625,7 @@ Partial Class Form1
         Me.Barcode1DType4CheckBox.Name = "Barcode1DType4CheckBox"
         Me.Barcode1DType4CheckBox.Size = New System.Drawing.Size(100, 17)
         Me.Barcode1DType4CheckBox.TabIndex = 2
-        Me.Barcode1DType4CheckBox.Text = "Code128 (auto)"
+        Me.Barcode1DType4CheckBox.Text = "Interleaved 2of5"
         Me.Barcode1DType4CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType2CheckBox
@@ -635,7 +635,7 @@ Partial Class Form1
         Me.Barcode1DType2CheckBox.Name = "Barcode1DType2CheckBox"
         Me.Barcode1DType2CheckBox.Size = New System.Drawing.Size(86, 17)
         Me.Barcode1DType2CheckBox.TabIndex = 1
-        Me.Barcode1DType2CheckBox.Text = "Code93 (full)"
+        Me.Barcode1DType2CheckBox.Text = "Inverted 2of5"
         Me.Barcode1DType2CheckBox.UseVisualStyleBackColor = True
         '
         'Barcode1DType1CheckBox
@@ -645,7 +645,7 @@ Partial Class Form1
         Me.Barcode1DType1CheckBox.Name = "Barcode1DType1CheckBox"
         Me.Barcode1DType1CheckBox.Size = New System.Drawing.Size(89, 17)
         Me.Barcode1DType1CheckBox.TabIndex = 0
-        Me.Barcode1DType1CheckBox.Text = "Code39 (full)"
+        Me.Barcode1DType1CheckBox.Text = "Industrial 2of5"
         Me.Barcode1DType1CheckBox.UseVisualStyleBackColor = True
         '
         'ScanCountLabel

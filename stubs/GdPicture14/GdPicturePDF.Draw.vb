@@ -78,6 +78,8 @@ Partial Public Class GdPicturePDF
     ' ---- text and shapes ----
     ''' <summary>Text with its baseline starting at (x, y).</summary>
     Public Function DrawText(fontResName As String, x As Single, y As Single, text As String) As GdPictureStatus
+        ' an empty text adds no content stream (an empty one is written as a broken flate stream)
+        If String.IsNullOrEmpty(text) Then _stat = GdPictureStatus.OK : Return _stat
         Return Run(Sub() Draw(Sub(g)
                                   Dim p = ToTopLeftPoint(x, y)
                                   g.DrawString(If(text, ""), FontOf(fontResName), New XSolidBrush(_fillColor), p.X, p.Y, XStringFormats.BaseLineLeft)

@@ -85,4 +85,29 @@ Public Class DocStoreServiceTests
         Assert.True(File.Exists(Path.Combine(input, "letter.png")))
         Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = " & accountID)))
     End Sub
+    ''' <summary>A document as 020 keeps it on MariaDB: read from documents (and VI_documents), edited in doc.</summary>
+    Private Sub AddDocument(accountID As Integer, docID As Integer, status As Integer)
+        db.Run(db.Name, "INSERT INTO documents (ID, accountsID, originalname, createdate, status, createhash, isinbox, IsInWorkflow, IsInDocTypes, inSubfolder, dropboxpath, thumbnailpath, isinroom, IsInViewDataset) " &
+               "VALUES (" & docID & ", " & accountID & ", 'scan.pdf', NOW(), " & status & ", 'h', 0, 0, 0, '0', '', '', 0, 0)",
+               "INSERT INTO doc (ID, accountID, originalname, status) VALUES (" & docID & ", " & accountID & ", 'scan.pdf', " & status & ")")
+    End Sub
+
+    <Fact>
+    Public Sub DocSync_HandsAwaitingDocumentsOnToTheTemplateMatching()
+        Dim accountID As Integer
+        Dim api = db.LoggedIn(accountID)
+        Dim awaiting = 700000 + accountID * 10, locked = awaiting + 1, other = awaiting + 2
+        AddDocument(accountID, awaiting, 2220000)
+        AddDocument(accountID, locked, 1220000)
+        AddDocument(accountID, other, 1020000)
+        db.Run(db.Name, "INSERT INTO Documents_Locking (fk_DocumentID, fk_AccountID) VALUES (" & locked & ", " & accountID & ")")
+
+        Dim moved = RunLoop(Service(api), "StartDocSyncStateMachine",
+                            Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & awaiting)) <> 2220000, 25)
+
+        Assert.True(moved)
+        Assert.Equal(2222000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & awaiting)))
+        Assert.Equal(1220000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & locked)))
+        Assert.Equal(1020000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & other)))
+    End Sub
 End Class

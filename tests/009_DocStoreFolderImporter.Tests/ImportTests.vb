@@ -67,7 +67,7 @@ Public Class ImportTests
         Dim res = Import(api, doc)
 
         Assert.True(res.Success, res.ResultMessage & res.ExceptionMessage)
-        Assert.Equal("Lieferschein.png|6|3|2", CStr(db.Scalar("SELECT CONCAT_WS('|', originalname, box_id_link, doctype_id_link, room_id_link) FROM cloud_doc_file WHERE id = " & CInt(res.ResultMessage) & " AND account_id_link = " & accountID)))
+        Assert.Equal("Lieferschein.png|6|3|2|1000000", CStr(db.Scalar("SELECT CONCAT_WS('|', originalname, box_id_link, doctype_id_link, room_id_link, processing_state) FROM cloud_doc_file WHERE id = " & CInt(res.ResultMessage) & " AND account_id_link = " & accountID)))
     End Sub
 
     <Fact>

@@ -25,6 +25,7 @@ Public Class AddInDb
         RoomID = Insert("INSERT INTO rooms (roomname, accountid) VALUES ('Vertrieb', " & AccountID & ")")
         BoxID = Insert("INSERT INTO boxes (Boxname, accountid) VALUES ('Eingang', " & AccountID & ")")
         AkteID = Insert("INSERT INTO akten (accountid, OwnerID, Name) VALUES (" & AccountID & ", " & UserID & ", 'Kunde A')")
+        Run(Name, "INSERT INTO partner (accountid, passphrase) VALUES (" & AccountID & ", 'k7')")
         Run(Name, "INSERT INTO akten_accounts (ObjectID, AccountID) VALUES (" & AkteID & ", " & AccountID & ")")
     End Sub
 

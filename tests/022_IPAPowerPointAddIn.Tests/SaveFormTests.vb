@@ -3,17 +3,18 @@ Imports IPA_PowerPointAddIn
 Imports P = DocumentFormat.OpenXml.Presentation
 Imports A = DocumentFormat.OpenXml.Drawing
 
-''' <summary>The add-in as PowerPoint runs it: the host's application with an open presentation, ThisAddIn started,
-''' the ribbon opening SaveForm on a database of this run; the form driven through its own buttons.</summary>
+''' <summary>The add-in as PowerPoint runs it: the host's application with an open presentation, ThisAddIn started, the
+''' ribbon opening SaveForm on a database of this run; the form driven through its own buttons.</summary>
 Public Class SaveFormTests
     Implements IClassFixture(Of AddInDb)
 
     Private ReadOnly db As AddInDb
     Private ReadOnly app As New Microsoft.Office.Interop.PowerPoint.Application()
+    Private ReadOnly name As String = "Vortrag" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".pptx"
 
     Public Sub New(fixture As AddInDb)
         db = fixture
-        Dim file = Path.Combine(Path.GetTempPath(), "Vortrag" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".pptx")
+        Dim file = Path.Combine(Path.GetTempPath(), name)
         Using doc = PresentationDocument.Create(file, DocumentFormat.OpenXml.PresentationDocumentType.Presentation)
             Dim part = doc.AddPresentationPart()
             Dim slide = part.AddNewPart(Of SlidePart)("rId2")
@@ -24,8 +25,12 @@ Public Class SaveFormTests
         Dim addIn As New ThisAddIn(app)
     End Sub
 
-    Private Shared Function Find(Of T As Control)(form As Form, name As String) As T
-        Return CType(form.Controls.Find(name, True)(0), T)
+    Private Shared Function Find(Of T As Control)(form As Form, controlName As String) As T
+        Return CType(form.Controls.Find(controlName, True)(0), T)
+    End Function
+
+    Private Shared Function Items(form As Form, comboName As String) As String()
+        Return Find(Of ComboBox)(form, comboName).Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray()
     End Function
 
     ''' <summary>Answers every message box the form shows with the given button.</summary>
@@ -40,24 +45,125 @@ Public Class SaveFormTests
         Return t
     End Function
 
-    Private Shared Sub SetToken(token As String)
+    Private Shared Sub StoreToken(token As String)
         My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\IT-SCom\IPA-Suite\DesktopClient", "1", pelvozo.encryption.StringVerschlusseln.StringVerschluesseln(token, "<TOKEN_DECRYPTION_KEY>"))
     End Sub
 
+    Private Function LoggedInRibbon() As Ribbon1
+        Dim ipa = db.Api()
+        Assert.True(ipa.AuthAsUserWithToken("anna", "pw-anna", db.Token))
+        Dim rbn As New Ribbon1(ipa)
+        rbn.SetLogin("anna", "pw-anna")
+        Return rbn
+    End Function
+
+    ''' <summary>The stored file of this test's presentation: its row and its first chunk (base64).</summary>
+    Private Function Stored(fileName As String) As (Room As Object, Box As Object, Bytes As String)
+        Dim id = db.Scalar("SELECT id FROM cloud_doc_file WHERE originalname = '" & fileName & "'")
+        If id Is Nothing Then Return (Nothing, Nothing, Nothing)
+        Return (db.Scalar("SELECT room_id_link FROM cloud_doc_file WHERE id = " & id), db.Scalar("SELECT box_id_link FROM cloud_doc_file WHERE id = " & id),
+                CStr(db.Scalar("SELECT bytes FROM cloud_doc_file_chunk WHERE cloud_doc_file_id_link = " & id)))
+    End Function
+
     <Fact>
-    Public Sub Probe()
+    Public Sub LogIn_WithTheStoredTokenUnlocksTheDialogAndTellsTheRibbon()
         Dim rbn As New Ribbon1(db.Api())
-        SetToken(db.Token)
-        Using form = rbn.NewSaveForm(), t = Answering(DialogResult.OK)
+        StoreToken(db.Token)
+        Using form = rbn.NewSaveForm()
             form.Show()
+            Assert.False(Find(Of Button)(form, "PdfSaveBtn").Enabled)
             Find(Of TextBox)(form, "user_txbx").Text = "anna"
             Find(Of TextBox)(form, "passwd_txbx").Text = "pw-anna"
             Find(Of Button)(form, "lgn_btn").PerformClick()
-            Console.WriteLine(Find(Of Button)(form, "PdfSaveBtn").Enabled)
-            For Each c In {"DoctypeCBX", "RaumCBX", "BoxCBX", "AkteCBX"}
-                Console.WriteLine(c & ": " & String.Join("|", Find(Of ComboBox)(form, c).Items.Cast(Of Object)))
-            Next
-            Console.WriteLine(File.ReadAllText(ThisAddIn.LogFile))
+            Assert.True(Find(Of Button)(form, "PdfSaveBtn").Enabled)
+            Assert.False(Find(Of Button)(form, "lgn_btn").Enabled)
+            Assert.Contains(db.DoctypeID & " : Angebot", Items(form, "DoctypeCBX"))
         End Using
+        ' the ribbon keeps the log-in: the next dialog opens logged in
+        Using form = rbn.NewSaveForm()
+            Assert.Equal("anna", Find(Of TextBox)(form, "user_txbx").Text)
+            Assert.True(Find(Of Button)(form, "DOCXSaveBtn").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogIn_WithAWrongTokenOrPasswordKeepsTheDialogLocked()
+        Dim rbn As New Ribbon1(db.Api())
+        For Each attempt In {(Token:="no-such-token", Password:="pw-anna"), (Token:=db.Token, Password:="wrong")}
+            StoreToken(attempt.Token)
+            Using form = rbn.NewSaveForm(), answer = Answering(DialogResult.OK)
+                form.Show()
+                Find(Of TextBox)(form, "user_txbx").Text = "anna"
+                Find(Of TextBox)(form, "passwd_txbx").Text = attempt.Password
+                Find(Of Button)(form, "lgn_btn").PerformClick()
+                Assert.True(Find(Of Button)(form, "lgn_btn").Enabled)
+                Assert.False(Find(Of Button)(form, "PdfSaveBtn").Enabled)
+                Assert.Empty(Items(form, "DoctypeCBX"))
+            End Using
+        Next
+        Using form = rbn.NewSaveForm()
+            Assert.True(Find(Of Button)(form, "lgn_btn").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Open_FillsTheNameAndDoctypesAndStopsAtTheFirstListThatFails()
+        Dim logStart = If(IO.File.Exists(ThisAddIn.LogFile), New FileInfo(ThisAddIn.LogFile).Length, 0)
+        Using form = LoggedInRibbon().NewSaveForm()
+            form.Show()
+            Assert.Equal(name, Find(Of TextBox)(form, "FIlenameBox").Text)
+            Assert.Equal({db.DoctypeID & " : Angebot"}, Items(form, "DoctypeCBX"))
+            ' GetRoomList is a T-SQL procedure call that MariaDB refuses: the lists after it stay empty
+            Assert.Empty(Items(form, "RaumCBX"))
+            Assert.Empty(Items(form, "BoxCBX"))
+        End Using
+        Dim log = IO.File.ReadAllText(ThisAddIn.LogFile).Substring(CInt(logStart))
+        Assert.Contains("FEHLER Fehler beim Holen der Räume", log)
+        Assert.Contains("FEHLER GUI konnte nicht mit Daten aus der Datenbank gefüllt werden", log)
+    End Sub
+
+    ''' <summary>The room, box and case-file lists as PrepareGUI fills them on a server that runs GetRoomList and GetBoxList
+    ''' (T-SQL procedures MariaDB has not): "ID : name", with the "Keine Box" and "Keine Akte" entries first.</summary>
+    Private Sub FillTheListsTheProceduresWouldFill(form As Form, box As Integer)
+        Dim rooms = Find(Of ComboBox)(form, "RaumCBX"), boxes = Find(Of ComboBox)(form, "BoxCBX"), akten = Find(Of ComboBox)(form, "AkteCBX")
+        rooms.Items.Add(db.RoomID & " : Vertrieb") : rooms.SelectedIndex = 0
+        boxes.Items.AddRange({"Keine Box", db.BoxID & " : Eingang"}) : boxes.SelectedIndex = box
+        akten.Items.Add("Keine Akte") : akten.SelectedIndex = 0
+    End Sub
+
+    <Fact>
+    Public Sub SavePdf_StoresTheExportedPresentationInTheChosenBox()
+        Using form = LoggedInRibbon().NewSaveForm(), answer = Answering(DialogResult.OK)
+            form.Show()
+            FillTheListsTheProceduresWouldFill(form, box:=1)
+            Find(Of Button)(form, "PdfSaveBtn").PerformClick()
+        End Using
+        Dim file = Stored(name & ".pdf")
+        Assert.Equal(CObj(db.RoomID), file.Room)
+        Assert.Equal(CObj(db.BoxID), file.Box)
+        Assert.StartsWith("%PDF", Text.Encoding.ASCII.GetString(Convert.FromBase64String(file.Bytes)))
+        Assert.False(IO.File.Exists(Path.Combine(Path.GetTempPath(), name & ".pdf")))
+        Assert.Equal(1, app.Presentations.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SavePptx_AsksThenStoresThePresentationAndClosesIt()
+        Using form = LoggedInRibbon().NewSaveForm(), answer = Answering(DialogResult.No)
+            form.Show()
+            FillTheListsTheProceduresWouldFill(form, box:=0)
+            Find(Of Button)(form, "DOCXSaveBtn").PerformClick()
+        End Using
+        Assert.Null(Stored(name & ".pptx").Bytes)
+        Assert.Equal(1, app.Presentations.Count)
+
+        Using form = LoggedInRibbon().NewSaveForm(), answer = Answering(DialogResult.Yes)
+            form.Show()
+            FillTheListsTheProceduresWouldFill(form, box:=0)
+            Find(Of Button)(form, "DOCXSaveBtn").PerformClick()
+        End Using
+        Dim file = Stored(name & ".pptx")
+        Assert.Null(file.Box)
+        Assert.StartsWith("PK", Text.Encoding.ASCII.GetString(Convert.FromBase64String(file.Bytes)))
+        Assert.Equal(0, app.Presentations.Count)
     End Sub
 End Class
