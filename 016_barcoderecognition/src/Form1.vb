@@ -865,8 +865,8 @@ Partial Public Class Form1
                 End If
                 File.Copy(inputPDF, backupFolder)
                 Viewer.CloseDocument()
-                GdPicturePDF.CloseDocument()
                 Dim statusRecreate As GdPictureStatus = GdPicturePDF.SaveToFile(inputPDF, True)
+                GdPicturePDF.CloseDocument()
                 If statusRecreate <> GdPictureStatus.OK Then
                     MsgBox("Saving issue : " & statusRecreate.ToString & " (" & CInt(statusRecreate) & ")")
                     If File.Exists(backupFolder) Then

@@ -61,7 +61,7 @@ Partial Class Service1
                 End If
 
 
-                Pop3Client.UseBestLogin(c.username, AES_Decrypt(c.password, "YOUR_DECRYPTION_KEY"))
+                Pop3Client.UseBestLogin(c.username, AES_Decrypt(c.password, "Remove"))
 
                 ' There are many ways of accessing the folders:
                 ' - Poll all emails and then extract those that you need, the default

@@ -117,14 +117,14 @@ Partial Public Class Service1
 
                             Logging("Try: Vor dem einloggen", "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
 
-                            ImapClient.UseBestLogin(Email.username, AES_Decrypt(Email.password, "AES_KEY_PLACEHOLDER"))
+                            ImapClient.UseBestLogin(Email.username, AES_Decrypt(Email.password, "Remove"))
                             Logging("Try: Nach dem einloggen", "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
                             ImapClient.SelectInbox()
 
                         Catch ex As Exception
                             Logging("Catch: Vor dem einloggen", "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
 
-                            ImapClient.Login(Email.username, AES_Decrypt(Email.password, "AES_KEY_PLACEHOLDER"))
+                            ImapClient.Login(Email.username, AES_Decrypt(Email.password, "Remove"))
                             Logging("Catch: Nach dem einloggen", "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
                             ImapClient.SelectInbox()
 

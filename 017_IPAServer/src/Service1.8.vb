@@ -625,7 +625,7 @@ Partial Public Class Service1
 
 
                 Dim accessTokenDecryptByte As Byte() = System.Convert.FromBase64String(c.Dropbox_AccessToken)
-                Dim accessTokenHash As Byte() = System.Text.Encoding.UTF8.GetBytes("69965")
+                Dim accessTokenHash As Byte() = System.Text.Encoding.UTF8.GetBytes("w9OO2x4kEslq1jh0eWfu")
                 accessTokenHash = System.Security.Cryptography.SHA256.Create().ComputeHash(accessTokenHash)
                 Dim accessTokenDecryptedByte As Byte() = pelvozo.encryption.encryption.AES_Decrypt(accessTokenDecryptByte, accessTokenHash)
                 Dropbox_AccessToken = System.Text.Encoding.UTF8.GetString(accessTokenDecryptedByte)
@@ -647,7 +647,7 @@ Partial Public Class Service1
                 Try
                     If c.Ftp_userpass <> "" Then
                         Dim ftpuserpassDecryptByte As Byte() = System.Convert.FromBase64String(c.Ftp_userpass)
-                        Dim ftpuserpassHash As Byte() = System.Text.Encoding.UTF8.GetBytes("69965")
+                        Dim ftpuserpassHash As Byte() = System.Text.Encoding.UTF8.GetBytes("w9OO2x4kEslq1jh0eWfu")
                         ftpuserpassHash = System.Security.Cryptography.SHA256.Create().ComputeHash(ftpuserpassHash)
                         Dim ftpuserpassDecryptedByte As Byte() = pelvozo.encryption.encryption.AES_Decrypt(ftpuserpassDecryptByte, ftpuserpassHash)
                         ftp_UserEncrypted = System.Text.Encoding.UTF8.GetString(ftpuserpassDecryptedByte)

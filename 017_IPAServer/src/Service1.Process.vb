@@ -58,11 +58,18 @@ Partial Public Class Service1
     ''' <summary>
     ''' PDF: fixed page splitting, OCR, barcode stamp, PDF/A, then WriteBack of each part. The splitting
     ''' reads the original's path from TempPath\pdf\name.xml and writes one name_pNNNN.xml per part.
+    ''' With barcode separation the original becomes a TIFF in its own folder (barcodes are read on
+    ''' TIFF pages) and comes back through the queue as a TIFF job.
     ''' </summary>
     Public Sub ProcessPdfJob(fileName As String)
         Dim full As String = TempPath & "\" & fileName
         Dim baseName As String = Path.GetFileNameWithoutExtension(fileName)
         Dim parts As New List(Of String)
+
+        If BarcodeSplitting Then
+            ConvertUPFRONTToTiff_v6(SourceFileWhenProcessStarts, fileName)
+            Return
+        End If
 
         If FixedPageSplitting Then
             Directory.CreateDirectory(TempPath & "\pdf")
@@ -94,8 +101,13 @@ Partial Public Class Service1
         Next
     End Sub
 
-    ''' <summary>TIFF: barcode values and splitting, then OCR (or image-only PDF) and WriteBack.</summary>
+    ''' <summary>TIFF: barcode separation, barcode values, then OCR (or image-only PDF) and WriteBack.</summary>
     Public Sub ProcessTiffJob(fileName As String)
+        If BarcodeSplitting Then
+            SplitTiffByBarcode(fileName)
+            ' Split: the parts wait in TempPath under their own names and the whole file is gone.
+            If Not File.Exists(TempPath & "\" & fileName) Then Return
+        End If
         For bc As Integer = 1 To 7
             Dim value As String = CStr(BC_Sub_v6(fileName, bc))
             Select Case bc
@@ -109,9 +121,9 @@ Partial Public Class Service1
             End Select
         Next
         If ocrActive Then
-            OCR_TIF(fileName)
+            OCR_TIF(TempPath & "\" & fileName)
         Else
-            NO_OCR_TIF(fileName)
+            NO_OCR_TIF(TempPath & "\" & fileName)
         End If
         WriteBack(fileName, "PDF")
     End Sub

@@ -12,10 +12,10 @@ Partial Public Class IPA_API
         If localdb = True Then
             datalist = QueryArray("select text, headertext, doctextid as id, docid from logic_doctext where docid= " & docid & " and accountid= " & AccountID & "", 1)
 
-            DocText.ID = datalist.Item(0)
-            DocText.DocID = datalist.Item(1)
-            DocText.text = datalist.Item(2)
-            DocText.headertext = datalist.Item(3)
+            DocText.ID = datalist.Item(2)
+            DocText.DocID = datalist.Item(3)
+            DocText.text = datalist.Item(0)
+            DocText.headertext = datalist.Item(1)
         End If
         Return DocText
     End Function

@@ -11,6 +11,7 @@ Partial Public Class GdPictureImaging
         Public Corners As Point()
         Public Skew As Single
         Public HasChecksum As Boolean
+        Public Modules As Size ' columns x rows of a Data Matrix or QR symbol (empty when not measured)
     End Class
 
     Private ReadOnly _hits As New Dictionary(Of String, List(Of BarcodeHit))
@@ -60,7 +61,7 @@ Partial Public Class GdPictureImaging
                                     reader.Options.TryInverted = tryInverted
                                     reader.Options.PossibleFormats = formats.Distinct().ToList()
                                     reader.Options.TryHarder = bestQuality
-                                    Dim found = FindCodes(reader, part)
+                                    Dim found = FindCodes(reader, part, maxCount)
                                     For Each res In found
                                         If maxCount > 0 AndAlso Hits(kind).Count >= maxCount Then Exit For
                                         Dim h As New BarcodeHit With {.Value = res.Text, .HasChecksum = True}
@@ -72,6 +73,7 @@ Partial Public Class GdPictureImaging
                                             Dim y0 = CInt(pts.Min(Function(p) p.Y)) + r.Top + off.Y, y1 = CInt(pts.Max(Function(p) p.Y)) + r.Top + off.Y
                                             h.Corners = {New Point(x0, y0), New Point(x1, y0), New Point(x0, y1), New Point(x1, y1)}
                                             If pts.Length >= 2 Then h.Skew = CSng(Math.Atan2(pts(1).Y - pts(0).Y, pts(1).X - pts(0).X) * 180 / Math.PI)
+                                            h.Modules = SymbolModules(part, res.BarcodeFormat, New Rectangle(x0 - r.Left, y0 - r.Top, x1 - x0, y1 - y0))
                                         Else
                                             h.Corners = New Point(3) {}
                                         End If
@@ -81,11 +83,30 @@ Partial Public Class GdPictureImaging
                             End Sub)
     End Function
 
+    ''' <summary>Module columns x rows of the Data Matrix or QR symbol found in the area: ZXing's detector is run
+    ''' again on the area (widened by half its size) and its sampled grid measured.</summary>
+    Private Shared Function SymbolModules(b As Bitmap, format As BarcodeFormat, area As Rectangle) As Size
+        If format <> BarcodeFormat.DATA_MATRIX AndAlso format <> BarcodeFormat.QR_CODE Then Return Size.Empty
+        Try
+            area.Inflate(Math.Max(area.Width, area.Height) \ 2 + 8, Math.Max(area.Width, area.Height) \ 2 + 8)
+            area.Intersect(New Rectangle(Point.Empty, b.Size))
+            Using crop = Px.Crop(b, area)
+                Dim bits = New BinaryBitmap(New Common.HybridBinarizer(New BitmapLuminanceSource(crop))).BlackMatrix
+                Dim grid = If(format = BarcodeFormat.DATA_MATRIX, New Datamatrix.Internal.Detector(bits).detect(), New QrCode.Internal.Detector(bits).detect())
+                If grid Is Nothing Then Return Size.Empty
+                Return New Size(grid.Bits.Width, grid.Bits.Height)
+            End Using
+        Catch ex As Exception
+            Return Size.Empty
+        End Try
+    End Function
+
     ''' <summary>
     ''' All codes on the bitmap. ZXing's Data Matrix detector looks from the middle of the picture outwards, so when the
-    ''' whole picture gives nothing, overlapping tiles (2x2, 3x3, 4x4) are read too. Each result carries its tile offset.
+    ''' whole picture gives nothing (or fewer than wanted, when wanted > 0), overlapping tiles (2x2 up to 8x8) are read too.
+    ''' Each result carries its tile offset.
     ''' </summary>
-    Private Shared Function FindCodes(reader As BarcodeReader, b As Bitmap) As List(Of Result)
+    Private Shared Function FindCodes(reader As BarcodeReader, b As Bitmap, wanted As Integer) As List(Of Result)
         Dim l As New List(Of Result)
         Dim add = Sub(found As Result(), off As Point)
                       If found Is Nothing Then Return
@@ -95,9 +116,10 @@ Partial Public Class GdPictureImaging
                           l.Add(res)
                       Next
                   End Sub
+        Dim enough = Function() If(wanted > 0, l.Count >= wanted, l.Count > 0)
         add(reader.DecodeMultiple(b), Point.Empty)
-        If l.Count > 0 Then Return l
-        For n = 2 To 4
+        If enough() Then Return l
+        For n = 2 To 8
             Dim tw = b.Width * 2 \ (n + 1), th = b.Height * 2 \ (n + 1)
             For iy = 0 To n - 1
                 For ix = 0 To n - 1
@@ -107,7 +129,7 @@ Partial Public Class GdPictureImaging
                     End Using
                 Next
             Next
-            If l.Count > 0 Then Exit For
+            If enough() Then Exit For
         Next
         Return l
     End Function
@@ -170,12 +192,12 @@ Partial Public Class GdPictureImaging
     Public Function BarcodeDataMatrixReaderGetBarcodeValue(index As Integer) As String
         Return Hit("DM", index).Value
     End Function
-    ''' <summary>ZXing does not report the symbol's module rows/columns: the size of the found area in pixels is given.</summary>
+    ''' <summary>Module rows of the symbol; where the symbol could not be measured, the height of the found area in pixels.</summary>
     Public Function BarcodeDataMatrixReaderGetBarcodeRows(index As Integer) As Integer
-        Dim h = Hit("DM", index) : Return h.Corners(2).Y - h.Corners(0).Y
+        Dim h = Hit("DM", index) : Return If(h.Modules.Height > 0, h.Modules.Height, h.Corners(2).Y - h.Corners(0).Y)
     End Function
     Public Function BarcodeDataMatrixReaderGetBarcodeColumns(index As Integer) As Integer
-        Dim h = Hit("DM", index) : Return h.Corners(1).X - h.Corners(0).X
+        Dim h = Hit("DM", index) : Return If(h.Modules.Width > 0, h.Modules.Width, h.Corners(1).X - h.Corners(0).X)
     End Function
     Public Function BarcodeDataMatrixReaderGetBarcodeX1(i As Integer) As Integer
         Return Hit("DM", i).Corners(0).X
@@ -219,9 +241,9 @@ Partial Public Class GdPictureImaging
     Public Function BarcodeQRReaderGetBarcodeConfidence(index As Integer) As Integer
         Hit("QR", index) : Return If(_stat = GdPictureStatus.OK, 100, 0)
     End Function
-    ''' <summary>QR version from the symbol size is not reported by ZXing: 0 (unknown).</summary>
+    ''' <summary>QR version from the measured symbol size (21 modules = 1, 4 more each version); 0 when not measured.</summary>
     Public Function BarcodeQRReaderGetVersion(index As Integer) As Integer
-        Hit("QR", index) : Return 0
+        Dim h = Hit("QR", index) : Return If(h.Modules.Width >= 21, (h.Modules.Width - 17) \ 4, 0)
     End Function
     Public Function BarcodeQRReaderGetBarcodeX1(i As Integer) As Integer
         Return Hit("QR", i).Corners(0).X

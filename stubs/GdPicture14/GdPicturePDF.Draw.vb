@@ -238,7 +238,9 @@ Partial Public Class GdPicturePDF
     Public Function DrawBarcodeDataMatrix(data As String, encodingMode As BarcodeDataMatrixEncodingMode, version As BarcodeDataMatrixVersion, moduleSize As Integer,
                                           left As Single, top As Single, color As Color) As GdPictureStatus
         Return Run(Sub()
-                       Dim m = New Datamatrix.DataMatrixWriter().encode(data, BarcodeFormat.DATA_MATRIX, 0, 0)
+                       ' the automatic version takes the smallest square symbol (rectangular ones read badly)
+                       Dim hints As New Dictionary(Of EncodeHintType, Object) From {{EncodeHintType.DATA_MATRIX_SHAPE, Datamatrix.Encoder.SymbolShapeHint.FORCE_SQUARE}}
+                       Dim m = New Datamatrix.DataMatrixWriter().encode(data, BarcodeFormat.DATA_MATRIX, 0, 0, hints)
                        DrawMatrix(m, left, top, moduleSize, color, Nothing, True)
                    End Sub)
     End Function

@@ -119,7 +119,7 @@ Namespace Limilabs.Client.IMAP
                 Case "\Seen" : Current.AddFlags(id, MessageFlags.Seen, True)
                 Case "\Deleted" : Current.AddFlags(id, MessageFlags.Deleted, True)
                 Case "\Flagged" : Current.AddFlags(id, MessageFlags.Flagged, True)
-                Case Else : Current.AddLabels(id, New String() {flag.Name}, True)
+                Case Else : Current.AddFlags(id, MessageFlags.None, New HashSet(Of String) From {flag.Name}, True)
             End Select
         End Sub
 

@@ -86,10 +86,11 @@ Public Class DocStoreServiceTests
         Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = " & accountID)))
     End Sub
     ''' <summary>A document as 020 keeps it on MariaDB: read from documents (and VI_documents), edited in doc.</summary>
-    Private Sub AddDocument(accountID As Integer, docID As Integer, status As Integer)
+    Private Sub AddDocument(accountID As Integer, docID As Integer, status As Integer, Optional doctypeID As Integer = 0, Optional text As String = "Rechnung 42")
         db.Run(db.Name, "INSERT INTO documents (ID, accountsID, originalname, createdate, status, createhash, isinbox, IsInWorkflow, IsInDocTypes, inSubfolder, dropboxpath, thumbnailpath, isinroom, IsInViewDataset) " &
-               "VALUES (" & docID & ", " & accountID & ", 'scan.pdf', NOW(), " & status & ", 'h', 0, 0, 0, '0', '', '', 0, 0)",
-               "INSERT INTO doc (ID, accountID, originalname, status) VALUES (" & docID & ", " & accountID & ", 'scan.pdf', " & status & ")")
+               "VALUES (" & docID & ", " & accountID & ", 'scan.pdf', NOW(), " & status & ", 'h', 0, 0, " & doctypeID & ", '0', '', '', 0, 0)",
+               "INSERT INTO doc (ID, accountID, originalname, status) VALUES (" & docID & ", " & accountID & ", 'scan.pdf', " & status & ")",
+               "INSERT INTO logic_doctext (docid, accountid, text, headertext) VALUES (" & docID & ", " & accountID & ", '" & text & "', '" & text & "')")
     End Sub
 
     <Fact>
@@ -109,5 +110,33 @@ Public Class DocStoreServiceTests
         Assert.Equal(2222000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & awaiting)))
         Assert.Equal(1220000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & locked)))
         Assert.Equal(1020000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & other)))
+    End Sub
+    <Fact>
+    Public Sub AwaitingCleanup_ResetsTheLockDigitOfTypedDocumentsThatNoOneHolds()
+        Dim accountID As Integer
+        Dim api = db.LoggedIn(accountID)
+        Dim typed = 800000 + accountID * 10, untyped = typed + 1
+        AddDocument(accountID, typed, 1221500, doctypeID:=3)
+        AddDocument(accountID, untyped, 1221500)
+
+        Dim changed = RunLoop(Service(api), "ProcessDocuments",
+                              Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & typed)) <> 1221500, 20)
+
+        Assert.True(changed)
+        Assert.Equal(1220500, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & typed)))
+        Assert.Equal(1221500, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & untyped)))
+    End Sub
+    <Fact>
+    Public Sub TemplateMatching_SendsADocumentWithoutTextToManualReview()
+        Dim accountID As Integer
+        Dim api = db.LoggedIn(accountID)
+        Dim blank = 600000 + accountID * 10
+        AddDocument(accountID, blank, 1222000, doctypeID:=3, text:="")
+
+        Dim changed = RunLoop(Service(api), "RunDocumentTemplateMatching",
+                              Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & blank)) <> 1222000, 25)
+
+        Assert.True(changed)
+        Assert.Equal(1222200, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & blank)))
     End Sub
 End Class

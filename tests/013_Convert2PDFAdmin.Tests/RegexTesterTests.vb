@@ -55,4 +55,54 @@ Public Class RegexTesterTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub XstTesterReadsTheScanFieldsAndTheUserWithoutAPattern()
+        Dim file = Sample("1,&quot;Benutzer-Netzwerkname&quot;:&quot;mmuster&quot;," & vbLf &
+                          "7,&quot;Scan-&quot;Z Rechnung&quot;,x" & vbLf & "8,&quot;Scan-&quot;Z 4711&quot;,x", ".xst")
+        Using f As New XST_Regex_Test()
+            f.txbRegexPattern.Text = ""
+            f.InterpretASCII(file, "")
+            Assert.Equal("mmuster", f.XST_NetworkUsername)
+            Assert.Equal("Z Rechnung", f._Meta1)
+            Assert.Equal("Z 4711", f._Meta2)
+            Assert.Equal("Meta02: Z 4711", f.Label2.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XstAndPanelPlusTestersJoinTheGroupsOfEachMatchingLine()
+        Dim file = Sample("Kunde: 100 / Beleg: A7" & vbLf & "leer" & vbLf & "Kunde: 200 / Beleg: B8", ".xst")
+        Dim pattern = "Kunde: (\d+) / Beleg: (\w+)"
+        Using f As New XST_Regex_Test()
+            f.txbRegexPattern.Text = pattern
+            f.InterpretASCII(file, pattern)
+            Assert.Equal("100A7", f._Meta1)
+            Assert.Equal("200B8", f._Meta2)
+            Assert.Equal("", f._Meta3)
+        End Using
+        Using f As New PanelPlus_Regex_Test()
+            f.InterpretASCII(file, pattern)
+            Assert.Equal("100A7", f._Meta1)
+            Assert.Equal("200B8", f._Meta2)
+            Assert.Equal("Value:  200B8", f.Label2.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AWrongPatternLeavesTheValuesEmpty()
+        Dim file = Sample("Kunde: 100", ".txt")
+        Using f As New XST_Regex_Test()
+            f._Meta1 = "old"
+            f.txbRegexPattern.Text = "Kunde: (\d+"
+            f.InterpretASCII(file, "Kunde: (\d+")
+            Assert.Equal("", f._Meta1)
+        End Using
+        Using f As New PanelPlus_Regex_Test()
+            f._Meta1 = "old"
+            f.InterpretASCII(file, "Kunde: (\d+")
+            Assert.Equal("", f._Meta1)
+            Assert.Equal("Value:  ", f.Label1.Text)
+        End Using
+    End Sub
+
 End Class

@@ -108,7 +108,7 @@ Public Class SaveFormTests
 
     <Fact>
     Public Sub Open_FillsTheNameAndDoctypesAndStopsAtTheFirstListThatFails()
-        Dim logStart = If(IO.File.Exists(ThisAddIn.LogFile), New FileInfo(ThisAddIn.LogFile).Length, 0)
+        Dim logStart = If(IO.File.Exists(ThisAddIn.LogFile), IO.File.ReadAllLines(ThisAddIn.LogFile).Length, 0)
         Using form = LoggedInRibbon().NewSaveForm()
             form.Show()
             Assert.Equal(name, Find(Of TextBox)(form, "FIlenameBox").Text)
@@ -117,7 +117,7 @@ Public Class SaveFormTests
             Assert.Empty(Items(form, "RaumCBX"))
             Assert.Empty(Items(form, "BoxCBX"))
         End Using
-        Dim log = IO.File.ReadAllText(ThisAddIn.LogFile).Substring(CInt(logStart))
+        Dim log = String.Join(vbLf, IO.File.ReadAllLines(ThisAddIn.LogFile).Skip(logStart))
         Assert.Contains("FEHLER Fehler beim Holen der Räume", log)
         Assert.Contains("FEHLER GUI konnte nicht mit Daten aus der Datenbank gefüllt werden", log)
     End Sub
@@ -162,7 +162,7 @@ Public Class SaveFormTests
             Find(Of Button)(form, "DOCXSaveBtn").PerformClick()
         End Using
         Dim file = Stored(name & ".pptx")
-        Assert.Null(file.Box)
+        Assert.Equal(DBNull.Value, file.Box)
         Assert.StartsWith("PK", Text.Encoding.ASCII.GetString(Convert.FromBase64String(file.Bytes)))
         Assert.Equal(0, app.Presentations.Count)
     End Sub

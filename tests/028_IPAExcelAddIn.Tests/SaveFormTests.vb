@@ -1,6 +1,6 @@
 Imports DocumentFormat.OpenXml.Packaging
-Imports S = DocumentFormat.OpenXml.Spreadsheet
 Imports IPA_ExcelAddIn
+Imports S = DocumentFormat.OpenXml.Spreadsheet
 
 ''' <summary>The add-in as Excel runs it: the host's application with an open workbook, ThisAddIn started, the
 ''' ribbon opening SaveForm on a database of this run; the form driven through its own buttons.</summary>
@@ -106,22 +106,35 @@ Public Class SaveFormTests
     End Sub
 
     <Fact>
-    Public Sub Open_FillsTheNameAndTheListsOfTheAccount()
+    Public Sub Open_FillsTheNameAndDoctypesAndStopsAtTheFirstListThatFails()
+        Dim logStart = If(IO.File.Exists(ThisAddIn.LogFile), IO.File.ReadAllLines(ThisAddIn.LogFile).Length, 0)
         Using form = LoggedInRibbon().NewSaveForm()
             form.Show()
             Assert.Equal(name, Find(Of TextBox)(form, "FIlenameBox").Text)
             Assert.Equal({db.DoctypeID & " : Angebot"}, Items(form, "DoctypeCBX"))
-            Assert.Equal({db.RoomID & " : Vertrieb"}, Items(form, "RaumCBX"))
-            Assert.Equal({"Keine Box", db.BoxID & " : Eingang"}, Items(form, "BoxCBX"))
-            Assert.Equal({"Keine Akte", db.AkteID & " : Kunde A"}, Items(form, "AkteCBX"))
+            ' GetRoomList is a T-SQL procedure call that MariaDB refuses: the lists after it stay empty
+            Assert.Empty(Items(form, "RaumCBX"))
+            Assert.Empty(Items(form, "BoxCBX"))
         End Using
+        Dim log = String.Join(vbLf, IO.File.ReadAllLines(ThisAddIn.LogFile).Skip(logStart))
+        Assert.Contains("FEHLER Fehler beim Holen der Räume", log)
+        Assert.Contains("FEHLER GUI konnte nicht mit Daten aus der Datenbank gefüllt werden", log)
+    End Sub
+
+    ''' <summary>The room, box and case-file lists as PrepareGUI fills them on a server that runs GetRoomList and GetBoxList
+    ''' (T-SQL procedures MariaDB has not): "ID : name", with the "Keine Box" and "Keine Akte" entries first.</summary>
+    Private Sub FillTheListsTheProceduresWouldFill(form As Form, box As Integer)
+        Dim rooms = Find(Of ComboBox)(form, "RaumCBX"), boxes = Find(Of ComboBox)(form, "BoxCBX"), akten = Find(Of ComboBox)(form, "AkteCBX")
+        rooms.Items.Add(db.RoomID & " : Vertrieb") : rooms.SelectedIndex = 0
+        boxes.Items.AddRange({"Keine Box", db.BoxID & " : Eingang"}) : boxes.SelectedIndex = box
+        akten.Items.Add("Keine Akte") : akten.SelectedIndex = 0
     End Sub
 
     <Fact>
     Public Sub SavePdf_StoresTheExportedWorkbookInTheChosenBox()
         Using form = LoggedInRibbon().NewSaveForm(), answer = Answering(DialogResult.OK)
             form.Show()
-            Find(Of ComboBox)(form, "BoxCBX").SelectedIndex = 1
+            FillTheListsTheProceduresWouldFill(form, box:=1)
             Find(Of Button)(form, "PdfSaveBtn").PerformClick()
         End Using
         Dim file = Stored(name & ".pdf")
@@ -136,6 +149,7 @@ Public Class SaveFormTests
     Public Sub SaveXlsx_AsksThenStoresTheWorkbookAndClosesIt()
         Using form = LoggedInRibbon().NewSaveForm(), answer = Answering(DialogResult.No)
             form.Show()
+            FillTheListsTheProceduresWouldFill(form, box:=0)
             Find(Of Button)(form, "DOCXSaveBtn").PerformClick()
         End Using
         Assert.Null(Stored(name & ".xlsx").Bytes)
@@ -143,10 +157,11 @@ Public Class SaveFormTests
 
         Using form = LoggedInRibbon().NewSaveForm(), answer = Answering(DialogResult.Yes)
             form.Show()
+            FillTheListsTheProceduresWouldFill(form, box:=0)
             Find(Of Button)(form, "DOCXSaveBtn").PerformClick()
         End Using
         Dim file = Stored(name & ".xlsx")
-        Assert.Null(file.Box)
+        Assert.Equal(DBNull.Value, file.Box)
         Assert.StartsWith("PK", Text.Encoding.ASCII.GetString(Convert.FromBase64String(file.Bytes)))
         Assert.Equal(0, app.Workbooks.Count)
     End Sub

@@ -1,0 +1,223 @@
+' The barcode reader form (jobs: open an image or PDF, scan it for the chosen barcode families, threshold, filters,
+' blank check). The form opens its file dialog and message boxes: the tests need a display (Xvfb, DISPLAY set),
+' type the file name into the open dialog and close each message box, keeping its text.
+' The pictures with barcodes are made here with ZXing.
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports GdPicture14
+Imports ZXing
+
+Public Class Form1Tests
+
+    ' Runs the action; the open dialog gets fileName and Open, any other new form is closed.
+    ' Returns the texts of the message boxes that opened.
+    Private Shared Function RunDialogs(main As Form, action As Action, Optional fileName As String = Nothing, Optional onForm As Func(Of Form, Boolean) = Nothing) As List(Of String)
+        Dim texts As New List(Of String), seen As New HashSet(Of Form)
+        Using t As New Timer With {.Interval = 200}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot main AndAlso Not seen.Contains(x)).ToList()
+                                       seen.Add(f)
+                                       Dim open = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "Open")
+                                       If open IsNot Nothing AndAlso fileName IsNot Nothing Then
+                                           For Each c In f.Controls.OfType(Of ComboBox)().Where(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown)
+                                               c.Text = fileName
+                                           Next
+                                           open.PerformClick()
+                                       ElseIf onForm Is Nothing OrElse Not onForm(f) Then
+                                           Dim fi = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                           texts.Add(If(fi Is Nothing, f.Text, CStr(fi.GetValue(f))))
+                                           f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return texts
+    End Function
+
+    Private Shared Function Field(Of T)(f As barcode_recognition.Form1, name As String) As T
+        Return CType(GetType(barcode_recognition.Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), T)
+    End Function
+
+    ' A white picture with a QR code, a Data Matrix and a Code 128 at separate places.
+    Private Shared Function MakePicture() As String
+        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
+        Using b As New Bitmap(1200, 800), g = Graphics.FromImage(b)
+            g.Clear(Color.White)
+            Dim put = Sub(format As BarcodeFormat, value As String, x As Integer, y As Integer, w As Integer, h As Integer)
+                          Dim writer As New BarcodeWriter With {.Format = format, .Options = New Common.EncodingOptions With {.Width = w, .Height = h, .Margin = 2}}
+                          Using code = writer.Write(value)
+                              g.DrawImage(code, x, y)
+                          End Using
+                      End Sub
+            put(BarcodeFormat.QR_CODE, "QR-016", 60, 60, 250, 250)
+            put(BarcodeFormat.DATA_MATRIX, "DM-016", 500, 60, 200, 200)
+            put(BarcodeFormat.CODE_128, "C128-016", 100, 500, 600, 150)
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        Return file
+    End Function
+
+    ' Texts of all result entries of the results window, per family button.
+    Private Shared Function ResultTexts() As String
+        Dim r = Application.OpenForms.OfType(Of barcode_recognition.BarcodeResults)().Single()
+        Dim all = ""
+        For Each b In {r.Show1DButton, r.Show2DButton, r.ShowQRButton}.Where(Function(x) x.Enabled)
+            b.PerformClick()
+            all &= String.Join("|", r.ResultsPanel.Controls.OfType(Of barcode_recognition.SingleBarcodeInfo)().Select(Function(s) s.InfoText.Text))
+        Next
+        r.Close()
+        Return all
+    End Function
+
+    <Fact>
+    Public Sub ScanReadsTheChosenFamiliesOfAnOpenedPicture()
+        Dim file = MakePicture()
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file))
+            Assert.Contains("Bit depth", f.ImageInfoLabel.Text)
+            f.OneDBarcodesCheckBox.Checked = True
+            f.Barcode1DType4096CheckBox.Checked = True
+            f.QRCheckBox.Checked = True
+            f.DataMatrixCheckBox.Checked = True
+            f.MaxBarcodesUpDown.Value = 3
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+            Dim found = ResultTexts()
+            Assert.Contains("Value : C128-016", found)
+            Assert.Contains("Barcode1DReaderCode128", found)
+            Assert.Contains("- Version : 1" & Microsoft.VisualBasic.vbLf & "- Value : QR-016", found)
+            Assert.Contains("Value : DM-016", found)
+
+            ' only the chosen families are read (on the picture opened again: the scan outlined the codes in red)
+            RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
+            f.OneDBarcodesCheckBox.Checked = False
+            f.DataMatrixCheckBox.Checked = False
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+            found = ResultTexts()
+            Assert.Contains("Value : QR-016", found)
+            Assert.DoesNotContain("DM-016", found)
+            Assert.DoesNotContain("C128-016", found)
+
+            f.QRCheckBox.Checked = False
+            Assert.Equal({"No barcode type selected."}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub OpenedPdfIsRenderedAndScanned()
+        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".pdf")
+        Dim pdf As New GdPicturePDF()
+        pdf.NewPDF()
+        pdf.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitMillimeter)
+        pdf.SetOrigin(PdfOrigin.PdfOriginTopLeft)
+        pdf.NewPage(210, 297)
+        pdf.DrawBarcodeQrCode("PDF-016", BarcodeQREncodingMode.BarcodeQREncodingModeUndefined, BarcodeQRErrorCorrectionLevel.BarcodeQRErrorCorrectionLevelM, 0, 1, 5, 30, 80, Color.Black, Color.White)
+        pdf.SaveToFile(file, False)
+        pdf.CloseDocument()
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            f.DpiTextBox.Text = "150"
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file))
+            Assert.Equal("1 / 1", f.PageInfoLabel.Text)
+            Assert.Contains("dpi =  150", f.ImageInfoLabel.Text)
+            f.QRCheckBox.Checked = True
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+            Assert.Contains("Value : PDF-016", ResultTexts())
+            Assert.Equal({"Not yet searchable."}, RunDialogs(f, Sub() f.CheckPrivateTagMenuItem.PerformClick()))
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub RecreateRemovesThePageTagAndKeepsABackup()
+        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".pdf")
+        Dim pdf As New GdPicturePDF()
+        pdf.NewPDF()
+        pdf.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitMillimeter)
+        pdf.NewPage(210, 297)
+        pdf.SetPagePrivateTag("IsRecreated", "True")
+        pdf.SaveToFile(file, False)
+        pdf.CloseDocument()
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
+            Dim msgs = RunDialogs(f, Sub() f.DeletePrivateTagMenuItem.PerformClick())
+            Assert.Equal({"PDF re-created !"}, msgs)
+        End Using
+        Assert.True(IO.File.Exists(file & ".backup"))
+        Assert.Equal(GdPictureStatus.OK, pdf.LoadFromFile(file, False))
+        Assert.Equal("", pdf.GetPagePrivateTag("IsRecreated"))
+        pdf.CloseDocument()
+        IO.File.Delete(file)
+        IO.File.Delete(file & ".backup")
+    End Sub
+
+    <Fact>
+    Public Sub FileThatIsNotAnImageLoadsNothing()
+        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
+        IO.File.WriteAllText(file, "not a picture")
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            Dim info = f.ImageInfoLabel.Text
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file))
+            Assert.Equal(0, Field(Of Integer)(f, "_LoadedImageId"))
+            Assert.Equal(info, f.ImageInfoLabel.Text)
+            f.QRCheckBox.Checked = True
+            Assert.Equal({"No barcode detected."}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+            Assert.Empty(Application.OpenForms.OfType(Of barcode_recognition.BarcodeResults)())
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub ThresholdDialogMakesTheImageBitonalOnce()
+        Dim file = MakePicture()
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
+            Dim imaging = Field(Of GdPictureImaging)(f, "GdPictureDocument")
+            Assert.NotEqual(1, imaging.GetBitDepth(Field(Of Integer)(f, "_LoadedImageId")))
+            Dim ok = Function(d As Form)
+                         Dim dlg = TryCast(d, barcode_recognition.Dialog1)
+                         If dlg Is Nothing Then Return False
+                         dlg.OkButton.PerformClick()
+                         Return True
+                     End Function
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.ThresholdSettingsMenuItem.PerformClick(), Nothing, ok))
+            Assert.Equal(1, imaging.GetBitDepth(Field(Of Integer)(f, "_LoadedImageId")))
+            Assert.Equal({"Threshold already applied."}, RunDialogs(f, Sub() f.ThresholdSettingsMenuItem.PerformClick(), Nothing, ok))
+
+            ' the bitonal picture still gives its codes
+            f.QRCheckBox.Checked = True
+            RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick())
+            Assert.Contains("Value : QR-016", ResultTexts())
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub ProcessMenuChangesTheLoadedImageAndBlankCheckCountsBlackPixels()
+        Dim file = MakePicture()
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
+            Dim imaging = Field(Of GdPictureImaging)(f, "GdPictureDocument")
+            Dim id = Function() Field(Of Integer)(f, "_LoadedImageId")
+            f.Scale50MenuItem.PerformClick()
+            Assert.Equal({600, 400}, {imaging.GetWidth(id()), imaging.GetHeight(id())})
+            f.Rotate90MenuItem.PerformClick()
+            Assert.Equal({400, 600}, {imaging.GetWidth(id()), imaging.GetHeight(id())})
+
+            Dim msg = RunDialogs(f, Sub() f.CheckBlankMenuItem.PerformClick()).Single()
+            Assert.StartsWith("The proportion of black pixels is: ", msg)
+            Dim ratio = CSng(msg.Split(" "c)(6))
+            Assert.InRange(ratio, 0.01F, 99.0F)
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+End Class
