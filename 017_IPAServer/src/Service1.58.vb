@@ -78,7 +78,7 @@ Partial Public Class Service1
                     Dim sftp_result_folders As logging.OperationalResult(Of String) = FTPs.CreateFoldersWithChildren(destination_file_path)
                     function_result.ResultMessages.Add("UploadFilesToFTP - sftp_result_folders: = " & sftp_result_folders.Success & " | HasError: " & sftp_result_folders.HasError & " | HasException: " & sftp_result_folders.HasException & " | ExceptionMessage : " & sftp_result_folders.ExceptionMessage)
                     If overwrite_existing_files Then
-                        If FTPs.FileExists(file_name, destination_file_path).Result = "False" Then
+                        If FTPs.FileExists(file_name, destination_file_path).Result = "0" Then
                             ftp_result = FTPs.UploadFile(source_file_path, destination_file_path & "\" & file_name, True, Nothing)
                             function_result.ResultMessages.Add("UploadFilesToFTP ftp_result = " & ftp_result.Success & " | HasError: " & ftp_result.HasError & " | HasException: " & ftp_result.HasException & " | ExceptionMessage : " & ftp_result.ExceptionMessage)
                             If System.IO.File.Exists(Path.GetDirectoryName(source_file_path) & "\" & Path.GetFileNameWithoutExtension(source_file_path) & MetafileExtension) Then
@@ -112,7 +112,7 @@ Partial Public Class Service1
                 Dim sftp_result_folders As logging.OperationalResult(Of String) = FTPs.CreateFoldersWithChildren(destination_file_path)
                 function_result.ResultMessages.Add("UploadFilesToFTP - sftp_result_folders: = " & sftp_result_folders.Success & " | HasError: " & sftp_result_folders.HasError & " | HasException: " & sftp_result_folders.HasException & " | ExceptionMessage : " & sftp_result_folders.ExceptionMessage)
                 If overwrite_existing_files Then
-                    If FTPs.FileExists(file_name, destination_file_path).Result = "False" Then
+                    If FTPs.FileExists(file_name, destination_file_path).Result = "0" Then
                         ftp_result = FTPs.UploadFile(source_file_path, destination_file_path & "\" & file_name, True, Nothing)
                         function_result.ResultMessages.Add("UploadFilesToFTP ftp_result = " & ftp_result.Success & " | HasError: " & ftp_result.HasError & " | HasException: " & ftp_result.HasException & " | ExceptionMessage : " & ftp_result.ExceptionMessage)
                         If System.IO.File.Exists(Path.GetDirectoryName(source_file_path) & "\" & Path.GetFileNameWithoutExtension(source_file_path) & MetafileExtension) Then
@@ -149,7 +149,7 @@ Partial Public Class Service1
                 Dim sftp_result_folders As logging.OperationalResult(Of String) = FTPs.CreateFoldersWithChildren(destination_file_path)
                 function_result.ResultMessages.Add("UploadFilesToFTP - sftp_result_folders: = " & sftp_result_folders.Success & " | HasError: " & sftp_result_folders.HasError & " | HasException: " & sftp_result_folders.HasException & " | ExceptionMessage : " & sftp_result_folders.ExceptionMessage)
                 If overwrite_existing_files Then
-                    If FTPs.FileExists(file_name, destination_file_path).Result = "False" Then
+                    If FTPs.FileExists(file_name, destination_file_path).Result = "0" Then
                         ftp_result = FTPs.UploadFile(source_file_path, destination_file_path & "\" & file_name, True, Nothing)
                         function_result.ResultMessages.Add("UploadFilesToFTP ftp_result = " & ftp_result.Success & " | HasError: " & ftp_result.HasError & " | HasException: " & ftp_result.HasException & " | ExceptionMessage : " & ftp_result.ExceptionMessage)
                         If System.IO.File.Exists(Path.GetDirectoryName(source_file_path) & "\" & Path.GetFileNameWithoutExtension(source_file_path) & MetafileExtension) Then

@@ -93,6 +93,7 @@ Partial Public Class Service1
             If ocrActive Then OCR_PDF(part)
             If AddBarcodeStamp Then AddBarcodeStampSub(part, AddBarcodeStampValue, AddBarcodeStampEveryPage, AddBarcodeStampDistLeft, AddBarcodeStampDistTop, CInt(Val(AddBarcodeStampFaktor)))
             If MakePDFA Then ConvertToPdfA(part)
+            HandToCloudOutputs(part)
             WriteBack(Path.GetFileName(part), "PDF")
             If part <> full Then
                 CleanUp(Path.GetFileName(part))
@@ -126,6 +127,24 @@ Partial Public Class Service1
             NO_OCR_TIF(TempPath & "\" & fileName)
         End If
         WriteBack(fileName, "PDF")
+    End Sub
+
+    ''' <summary>
+    ''' The cloud outputs the folder's configuration switches on get the finished file before WriteBack
+    ''' moves it on: FTP/FTPS/SFTP (UploadFile), Dropbox (UploadToDropBox), SharePoint (UploadToSharePoint).
+    ''' File and folder names may hold the placeholders of ExchangeVariables.
+    ''' </summary>
+    Private Sub HandToCloudOutputs(file As String)
+        Dim ext As String = Path.GetExtension(file)
+        Dim baseName As String = Path.GetFileNameWithoutExtension(If(Org_Filename, file))
+        Dim named = Function(pattern As String) If(String.IsNullOrEmpty(pattern), baseName,
+            ExchangeVariables(pattern, BC1Value, BC2Value, BC3Value, BC4Value, BC5Value, BC6Value, BC7Value, TheFilename:=baseName, Org_Filename:=Org_Filename))
+        If ftp_enabled Then
+            Dim r = UploadFile(file, named(ftp_filename) & ext, ftp_Basefolder & named(ftp_foldername), False, ftp_OverwriteIfExists)
+            Logging("FTP upload of " & file & ": " & String.Join(" / ", r.ResultMessages), "info", MethodBase.GetCurrentMethod().Name)
+        End If
+        If Dropbox_enabled Then UploadToDropBox(file, named(Dropbox_foldername) & "\" & named(Dropbox_filename) & ext, Dropbox_OverwriteIfExists, Dropbox_NewVersionIfExists)
+        If SharePoint_enabled Then UploadToSharePoint(file, named(SharePoint_foldername), named(SharePoint_foldername) & "\" & named(SharePoint_filename) & ext, SharePoint_NewVersionIfExists, SharePoint_OverwriteIfExists)
     End Sub
 
 #End Region

@@ -1,17 +1,11 @@
 Public Class ZzDebug3
     <Fact>
     Public Sub Dbg3()
-        Dim temp = "/tmp/ipa017st/"
-        Directory.CreateDirectory(temp)
-        Using doc As New PdfSharp.Pdf.PdfDocument()
-            doc.AddPage()
-            doc.Save(temp & "doc.pdf")
-        End Using
-        Using p As New GdPicture14.GdPicturePDF()
-            Console.WriteLine("LOAD " & p.LoadFromFile(temp & "doc.pdf", True).ToString())
-            Console.WriteLine("SEL " & p.SelectPage(1).ToString())
-            Console.WriteLine("DRAW " & p.DrawBarcodeQrCode("4711", GdPicture14.BarcodeQREncodingMode.BarcodeQREncodingModeNumeric, GdPicture14.BarcodeQRErrorCorrectionLevel.BarcodeQRErrorCorrectionLevelH, Nothing, 4, 20, 20, System.Drawing.Color.Black).ToString() & " " & p.GetStat().ToString())
-            Console.WriteLine("SAVE " & p.SaveToFile(temp & "doc.pdf").ToString())
-        End Using
+        Dim s As New garnodex.SFTPServer.FtpServer("garnodex", "garnodex_test", "127.0.0.1")
+        Dim r = s.CreateFoldersWithChildren("ipa017_dbg")
+        Console.WriteLine("SFTP " & r.Success & " | " & r.HasError & " | " & r.ResultMessage & " | " & String.Join(";", r.ResultMessages) & " | " & r.ExceptionMessage & " | " & r.Result)
+        Dim f As New garnodex.FTPsServer.FtpServer("garnodex", "garnodex_test", "127.0.0.1")
+        Dim r2 = f.CreateFoldersWithChildren("ipa017_dbg2")
+        Console.WriteLine("FTPS " & r2.Success & " | " & r2.HasError & " | " & r2.ResultMessage & " | " & r2.ExceptionMessage & " | " & r2.Result)
     End Sub
 End Class

@@ -1,0 +1,32 @@
+Imports System.Net
+Imports PdfSharp.Pdf
+
+' The cloud outputs of the temp-folder job (ProcessPdfJob → HandToCloudOutputs → UploadFile) against the
+' local FTP server of tests/021_garnodex.Tests/servers/setup.sh (127.0.0.1:21, garnodex / garnodex_test).
+Public Class ConnectorTests
+
+    Private Shared Function FtpGet(path As String) As Byte()
+        Using c As New WebClient() With {.Credentials = New NetworkCredential("garnodex", "garnodex_test")}
+            Return c.DownloadData("ftp://127.0.0.1/" & path)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub A_finished_pdf_is_uploaded_to_the_configured_ftp_folder_under_its_name()
+        Dim temp = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(temp)
+        Using doc As New PdfDocument()
+            doc.AddPage()
+            doc.Save(temp & "q1.pdf")
+        End Using
+        Dim expected = File.ReadAllBytes(temp & "q1.pdf")
+        Dim folder = "ipa017_" & Guid.NewGuid().ToString("N")
+        Dim svc As New Service1() With {.TempPath = temp, .SourceFileWhenProcessStarts = "/in/box/Rechnung.pdf", .Org_Filename = "Rechnung.pdf", .ocrActive = False,
+            .ftp_enabled = True, .ftp_ServerAddress = "127.0.0.1", .ftp_username = "garnodex", .ftp_UserEncrypted = "garnodex_test",
+            .ftp_foldername = folder, .ftp_filename = "<TheFilename>_<barcode1>", .BC1Value = "4711", .loglevel = "debug", .Logfile = "/tmp/ipa017ftp.log"}
+
+        svc.ProcessPdfJob("q1.pdf")
+
+        Assert.Equal(expected, FtpGet(folder & "/Rechnung_4711.pdf"))
+    End Sub
+End Class
