@@ -75,13 +75,13 @@ Partial Public Class Service1
                     processedVariable = variableToProcess.ToLower()
                 Case "NormalizeDate"
                     Try
-                        processedVariable = OtherFunctions.NormalizeDateFunction(variableToProcess, "ipa_date", 0)("ipa_date")
+                        processedVariable = OtherFunctions.NormalizeDateFunction(variableToProcess, "ipa_date", 0)("periodstart")
                     Catch ex As Exception
                         processedVariable = variableToProcess
                     End Try
                 Case "NormalizeDate_varfield"
                     Try
-                        processedVariable = OtherFunctions.NormalizeDateFunction(variableToProcess, "ipa_date", var2)("ipa_varchar")
+                        processedVariable = OtherFunctions.NormalizeDateFunction(variableToProcess, "ipa_date", var2)("periodend")
                     Catch ex As Exception
                         processedVariable = variableToProcess
                     End Try

@@ -136,15 +136,15 @@ Partial Public Class Service1
     ''' </summary>
     Private Sub HandToCloudOutputs(file As String)
         Dim ext As String = Path.GetExtension(file)
-        Dim baseName As String = Path.GetFileNameWithoutExtension(If(Org_Filename, file))
-        Dim named = Function(pattern As String) If(String.IsNullOrEmpty(pattern), baseName,
+        Dim baseName As String = Path.GetFileNameWithoutExtension(If(String.IsNullOrEmpty(Org_Filename), file, Org_Filename))
+        Dim named = Function(pattern As String, fallback As String) If(String.IsNullOrEmpty(pattern), fallback,
             ExchangeVariables(pattern, BC1Value, BC2Value, BC3Value, BC4Value, BC5Value, BC6Value, BC7Value, TheFilename:=baseName, Org_Filename:=Org_Filename))
         If ftp_enabled Then
-            Dim r = UploadFile(file, named(ftp_filename) & ext, ftp_Basefolder & named(ftp_foldername), False, ftp_OverwriteIfExists)
+            Dim r = UploadFile(file, named(ftp_filename, baseName) & ext, ftp_Basefolder & named(ftp_foldername, ""), False, ftp_OverwriteIfExists)
             Logging("FTP upload of " & file & ": " & String.Join(" / ", r.ResultMessages), "info", MethodBase.GetCurrentMethod().Name)
         End If
-        If Dropbox_enabled Then UploadToDropBox(file, named(Dropbox_foldername) & "\" & named(Dropbox_filename) & ext, Dropbox_OverwriteIfExists, Dropbox_NewVersionIfExists)
-        If SharePoint_enabled Then UploadToSharePoint(file, named(SharePoint_foldername), named(SharePoint_foldername) & "\" & named(SharePoint_filename) & ext, SharePoint_NewVersionIfExists, SharePoint_OverwriteIfExists)
+        If Dropbox_enabled Then UploadToDropBox(file, named(Dropbox_foldername, "") & "\" & named(Dropbox_filename, baseName) & ext, Dropbox_OverwriteIfExists, Dropbox_NewVersionIfExists)
+        If SharePoint_enabled Then UploadToSharePoint(file, named(SharePoint_foldername, ""), named(SharePoint_foldername, "") & "\" & named(SharePoint_filename, baseName) & ext, SharePoint_NewVersionIfExists, SharePoint_OverwriteIfExists)
     End Sub
 
 #End Region

@@ -4,7 +4,6 @@
 ' with output_text, usage with token counts). The answer is built from the request's own text: for every
 ' key of the "ROH-JSON" the user prompt holds, the sentence of the document text that shares most words
 ' with that key's prompt (empty when none does). Tokens are counted as words. No api-key: 401.
-Imports System.IO
 Imports System.Net
 Imports System.Text
 Imports System.Text.RegularExpressions

@@ -4,7 +4,6 @@
 ' token goes with every request as a bearer token. Paths are Dropbox paths ("/a/b", "" = root).
 ' As on Dropbox, creating an existing folder, uploading onto an existing file and moving onto
 ' an existing item are refused.
-Imports System.Xml.Linq
 
 Namespace DotNetBox
     Public Class Metadata

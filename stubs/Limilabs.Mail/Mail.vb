@@ -1,6 +1,5 @@
 ' Stand-in for the Limilabs Mail.dll message classes (not served): the members the callers use,
 ' building and reading MimeKit messages.
-Imports System.IO
 Imports System.Text
 Imports MimeKit
 

@@ -4,7 +4,6 @@
 ' Load and the changes only queue work; ExecuteQuery sends it (HTTP Basic with the context's
 ' credentials) and throws ServerException on a refusal.
 Imports System.Linq.Expressions
-Imports System.Xml.Linq
 
 Namespace Microsoft.SharePoint.Client
     Public Class ClientContext

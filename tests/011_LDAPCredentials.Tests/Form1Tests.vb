@@ -1,7 +1,6 @@
 ' The credential form (jobs: save and test credentials of an environment, 3DES files read by 017).
 ' The form shows message boxes: the tests need a display (Xvfb, DISPLAY set) and close each box as it opens.
 ' The LDAP check runs against the local slapd that .ci/run loads with ../../011_LDAPCredentials/ldap/testdir.ldif.
-Imports System.Windows.Forms
 Imports LDAP_Credentials
 
 Public Class Form1Tests

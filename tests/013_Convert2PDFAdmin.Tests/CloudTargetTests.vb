@@ -18,6 +18,13 @@ Public Class CloudTargetTests
             Catch ex As SocketException
                 Exit Do
             End Try
+            Dim session As New Threading.Thread(Sub() FtpSession(client)) With {.IsBackground = True}
+            session.Start()
+        Loop
+    End Sub
+
+    Private Shared Sub FtpSession(client As TcpClient)
+        Try
             Using c = client, s = c.GetStream(), r As New StreamReader(s), w As New StreamWriter(s) With {.AutoFlush = True, .NewLine = vbCrLf}
                 Dim data As TcpListener = Nothing, user = ""
                 w.WriteLine("220 sink ready")
@@ -49,7 +56,8 @@ Public Class CloudTargetTests
                     End Select
                 Loop
             End Using
-        Loop
+        Catch ex As IOException
+        End Try
     End Sub
 
     Private Shared Function BaseFolders(user As String, password As String) As String()

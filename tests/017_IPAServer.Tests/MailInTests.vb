@@ -86,6 +86,28 @@ Public Class MailInTests
     End Sub
 
     <Fact>
+    Public Sub With_an_archive_folder_the_read_mail_is_moved_there()
+        Dim user = "in" & Guid.NewGuid().ToString("N")
+        Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & user)
+        Directory.CreateDirectory(folder)
+        Deliver(user)
+        Dim mailbox As Email_AltObject = Nothing
+        Dim svc = Setup(user, folder, mailbox)
+        svc.ConfigListe(0).EmailImapMoveToFolder = "Archiv"
+
+        Dim r = ReadMailbox(svc, mailbox)
+
+        Assert.True(r.Success, String.Join("; ", r.ResultMessages) & r.ExceptionMessage)
+        Assert.Single(Directory.GetFiles(folder, "rechnung*.pdf"))
+        Using c = Inbox(user)
+            Assert.Equal(0, c.Inbox.Count)
+            Dim archive = c.GetFolder("Archiv")
+            archive.Open(FolderAccess.ReadOnly)
+            Assert.Equal(1, archive.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub A_pop3_mailbox_hands_pdfs_to_the_watch_folder_and_other_formats_to_the_rejected_folder()
         Dim user = "pop" & Guid.NewGuid().ToString("N")
         Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & user)
