@@ -6,15 +6,17 @@ Imports A = DocumentFormat.OpenXml.Drawing
 ''' <summary>The add-in as PowerPoint runs it: the host's application with an open presentation, ThisAddIn started, the
 ''' ribbon opening SaveForm on a database of this run; the form driven through its own buttons.</summary>
 Public Class SaveFormTests
-    Implements IClassFixture(Of AddInDb)
+    Implements IClassFixture(Of AddInDb), IDisposable
 
     Private ReadOnly db As AddInDb
     Private ReadOnly app As New Microsoft.Office.Interop.PowerPoint.Application()
     Private ReadOnly name As String = "Vortrag" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".pptx"
 
+    Private ReadOnly file As String
+
     Public Sub New(fixture As AddInDb)
         db = fixture
-        Dim file = Path.Combine(Path.GetTempPath(), name)
+        file = Path.Combine(Path.GetTempPath(), name)
         Using doc = PresentationDocument.Create(file, DocumentFormat.OpenXml.PresentationDocumentType.Presentation)
             Dim part = doc.AddPresentationPart()
             Dim slide = part.AddNewPart(Of SlidePart)("rId2")
@@ -23,6 +25,10 @@ Public Class SaveFormTests
         End Using
         app.Presentations.Open(file)
         Dim addIn As New ThisAddIn(app)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(file)
     End Sub
 
     Private Shared Function Find(Of T As Control)(form As Form, controlName As String) As T

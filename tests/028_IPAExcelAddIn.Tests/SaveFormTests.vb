@@ -5,15 +5,19 @@ Imports S = DocumentFormat.OpenXml.Spreadsheet
 ''' <summary>The add-in as Excel runs it: the host's application with an open workbook, ThisAddIn started, the
 ''' ribbon opening SaveForm on a database of this run; the form driven through its own buttons.</summary>
 Public Class SaveFormTests
-    Implements IClassFixture(Of AddInDb)
+    Implements IClassFixture(Of AddInDb), IDisposable
 
     Private ReadOnly db As AddInDb
     Private ReadOnly app As New Microsoft.Office.Interop.Excel.Application()
     Private ReadOnly name As String = "Mappe" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".xlsx"
 
+    Private ReadOnly file As String
+
+    Private ReadOnly file As String
+
     Public Sub New(fixture As AddInDb)
         db = fixture
-        Dim file = Path.Combine(Path.GetTempPath(), name)
+        file = Path.Combine(Path.GetTempPath(), name)
         Using doc = SpreadsheetDocument.Create(file, DocumentFormat.OpenXml.SpreadsheetDocumentType.Workbook)
             Dim part = doc.AddWorkbookPart()
             Dim sheet = part.AddNewPart(Of WorksheetPart)("rId1")
@@ -22,6 +26,14 @@ Public Class SaveFormTests
         End Using
         app.Workbooks.Open(file)
         Dim addIn As New ThisAddIn(app)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(file)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(file)
     End Sub
 
     Private Shared Function Find(Of T As Control)(form As Form, controlName As String) As T
