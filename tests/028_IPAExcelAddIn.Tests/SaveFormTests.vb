@@ -13,8 +13,6 @@ Public Class SaveFormTests
 
     Private ReadOnly file As String
 
-    Private ReadOnly file As String
-
     Public Sub New(fixture As AddInDb)
         db = fixture
         file = Path.Combine(Path.GetTempPath(), name)
@@ -26,10 +24,6 @@ Public Class SaveFormTests
         End Using
         app.Workbooks.Open(file)
         Dim addIn As New ThisAddIn(app)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        IO.File.Delete(file)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
