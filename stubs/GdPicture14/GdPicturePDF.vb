@@ -16,8 +16,8 @@ Partial Public Class GdPicturePDF
     Private _stat As GdPictureStatus = GdPictureStatus.OK
     Private _path As String = ""
     Private _encryptedOnLoad As Boolean
-    ' Defaults follow the callers that set none: zones are read in inches from the top-left corner.
-    Private _unit As PdfMeasurementUnit = PdfMeasurementUnit.PdfMeasurementUnitInch
+    ' Defaults: points, as the library documents; the origin at the top-left corner.
+    Private _unit As PdfMeasurementUnit = PdfMeasurementUnit.PdfMeasurementUnitPoint
     Private _origin As PdfOrigin = PdfOrigin.PdfOriginTopLeft
 
     Public Function GetStat() As GdPictureStatus

@@ -9,6 +9,7 @@ Public Class ZoneOcrTests
         Dim file = Path.Combine(Path.GetTempPath(), "c2pdf013_" & Guid.NewGuid().ToString("N") & ".pdf")
         Using pdf As New GdPicturePDF()
             pdf.NewPDF()
+            pdf.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitInch)
             pdf.NewPage(8.5F, 11.0F)
             Dim font = pdf.AddStandardFont(PdfStandardFont.PdfStandardFontHelveticaBold)
             pdf.SetTextSize(36)

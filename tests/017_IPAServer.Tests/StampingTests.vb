@@ -33,7 +33,7 @@ Public Class StampingTests
         Return temp & "doc.pdf"
     End Function
 
-    <Fact(Skip:="GdPicture14 stand-in measures in inches by default, the library in points: /work/notes/requests-GdPicture14.md")>
+    <Fact>
     Public Sub The_qr_stamp_goes_on_the_first_page_only()
         Dim svc As Service1 = Nothing
         Dim pdf = QueuedPdf(2, svc)
@@ -44,7 +44,7 @@ Public Class StampingTests
         Assert.Equal({"4711", ""}, QrCodesOnPages(pdf))
     End Sub
 
-    <Fact(Skip:="GdPicture14 stand-in measures in inches by default, the library in points: /work/notes/requests-GdPicture14.md")>
+    <Fact>
     Public Sub The_qr_stamp_goes_on_every_page_when_configured()
         Dim svc As Service1 = Nothing
         Dim pdf = QueuedPdf(2, svc)
