@@ -5,7 +5,7 @@ Imports MySqlConnector
 Public Class AddInDb
     Implements IDisposable
 
-    Public ReadOnly Name As String = "t022" & Guid.NewGuid().ToString("N").Substring(0, 12)
+    Public ReadOnly Name As String = "tadd" & Guid.NewGuid().ToString("N").Substring(0, 12)
     Public ReadOnly Secret As String = Guid.NewGuid().ToString("N")
     Public ReadOnly Token As String = Guid.NewGuid().ToString("N")
     Public AccountID, UserID, DoctypeID, RoomID, BoxID, AkteID As Integer
