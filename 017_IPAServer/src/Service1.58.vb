@@ -42,7 +42,7 @@ Partial Public Class Service1
                         End If
                     End If
 
-                    Dim b_result_file_exists As logging.OperationalResult(Of String) = FTPs.CopyFile(file_name, destination_file_path)
+                    Dim b_result_file_exists As logging.OperationalResult(Of String) = FTPs.FileExist(file_name, destination_file_path)
                     function_result.ResultMessages.Add("UploadFilesToFTP - target file exists= " & b_result_file_exists.Success & " | HasError: " & b_result_file_exists.HasError & " | HasException: " & b_result_file_exists.HasException & " | ExceptionMessage : " & b_result_file_exists.ExceptionMessage)
                     If Not b_result_file_exists.Result Then
                         ftp_result = FTPs.UploadFile(source_file_path, destination_file_path & "\" & file_name)

@@ -1,6 +1,6 @@
 ' The set-up tool's database jobs (create from the encrypted definition file, apply the update scripts) and its
 ' encrypted log. Its settings are hidden defaults, so the tests set the module's fields as the command line would.
-' The database tests use the shared MariaDB (127.0.0.1:3306, ipa/ipa_test) and a database of their own.
+' The database tests use the shared MariaDB (127.0.0.1:3306, ipa/ipa_test) and a database of their own (t005_create, t005_update).
 Imports System.Reflection
 Imports DBcfg
 
@@ -14,10 +14,10 @@ Public Class DatabaseUpdaterTests
         GetType(DatabaseUpdater).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, args)
     End Sub
 
-    Private Shared Function Tables(db As String) As List(Of String)
+    Private Shared Function Tables(sql As String) As List(Of String)
         Dim con As New DBConnecter("127.0.0.1", 3306, "ipa", "ipa_test")
         con.testConnection()
-        Return con.GetAllFields("SELECT table_name FROM information_schema.tables WHERE table_schema = '" & db & "' ORDER BY table_name")
+        Return con.GetAllFields(sql)
     End Function
 
     Private Shared Sub Connect(port As String)
@@ -28,10 +28,10 @@ Public Class DatabaseUpdaterTests
         SetField("_activeConnector", Nothing)
     End Sub
 
-    Private Shared Sub Drop(db As String)
+    Private Shared Sub Drop(sql As String)
         Dim con As New DBConnecter("127.0.0.1", 3306, "ipa", "ipa_test")
         con.testConnection()
-        con.execute("DROP DATABASE IF EXISTS " & db)
+        con.execute(sql)
     End Sub
 
     ' the key of the tool's Cryptography is a hidden string (empty here), so the files are encrypted with it
@@ -39,36 +39,36 @@ Public Class DatabaseUpdaterTests
 
     <Fact>
     Public Sub RunCreatesTheDatabaseFromTheEncryptedFileFallingBackToPort3306()
-        Dim db = "t005_" & Guid.NewGuid().ToString("N").Substring(0, 12)
         Dim file = Path.GetTempFileName()
-        IO.File.WriteAllText(file, Crypt.EncryptData("CREATE DATABASE " & db & "; CREATE TABLE " & db & ".kunden (id INT);"))
+        Drop("DROP DATABASE IF EXISTS t005_create")
+        IO.File.WriteAllText(file, Crypt.EncryptData("CREATE DATABASE t005_create; CREATE TABLE t005_create.kunden (id INT);"))
         Try
             Connect("1")
             SetField("_database", file)
             Invoke("Run")
-            Assert.Equal(New List(Of String) From {"kunden"}, Tables(db))
+            Assert.Equal(New List(Of String) From {"kunden"}, Tables("SHOW TABLES FROM t005_create"))
         Finally
-            Drop(db)
+            Drop("DROP DATABASE IF EXISTS t005_create")
             IO.File.Delete(file)
         End Try
     End Sub
 
     <Fact>
     Public Sub RunDatabaseUpdateAppliesTheScriptsInOrderAndStopsAtTheFirstFailure()
-        Dim db = "t005_" & Guid.NewGuid().ToString("N").Substring(0, 12)
+        Drop("DROP DATABASE IF EXISTS t005_update")
         ' the folder "update" beside the program (My.Application.Info.DirectoryPath: here the folder the runner loaded it from)
         Dim updateDir = Path.Combine(Path.GetDirectoryName(GetType(DatabaseUpdater).Assembly.Location), "update")
         Directory.CreateDirectory(updateDir)
         Try
-            IO.File.WriteAllText(Path.Combine(updateDir, "01.sql"), Crypt.EncryptData("CREATE DATABASE " & db & "; CREATE TABLE " & db & ".a (id INT);"))
-            IO.File.WriteAllText(Path.Combine(updateDir, "02.sql"), Crypt.EncryptData("CREATE TABLE " & db & ".b (id INT);"))
-            IO.File.WriteAllText(Path.Combine(updateDir, "03.sql"), Crypt.EncryptData("INSERT INTO " & db & ".missing VALUES (1);"))
-            IO.File.WriteAllText(Path.Combine(updateDir, "04.sql"), Crypt.EncryptData("CREATE TABLE " & db & ".d (id INT);"))
+            IO.File.WriteAllText(Path.Combine(updateDir, "01.sql"), Crypt.EncryptData("CREATE DATABASE t005_update; CREATE TABLE t005_update.a (id INT);"))
+            IO.File.WriteAllText(Path.Combine(updateDir, "02.sql"), Crypt.EncryptData("CREATE TABLE t005_update.b (id INT);"))
+            IO.File.WriteAllText(Path.Combine(updateDir, "03.sql"), Crypt.EncryptData("DROP TABLE t005_update.missing;"))
+            IO.File.WriteAllText(Path.Combine(updateDir, "04.sql"), Crypt.EncryptData("CREATE TABLE t005_update.d (id INT);"))
             Connect("3306")
             Invoke("RunDatabaseUpdate")
-            Assert.Equal(New List(Of String) From {"a", "b"}, Tables(db))
+            Assert.Equal(New List(Of String) From {"a", "b"}, Tables("SHOW TABLES FROM t005_update"))
         Finally
-            Drop(db)
+            Drop("DROP DATABASE IF EXISTS t005_update")
             Directory.Delete(updateDir, True)
         End Try
     End Sub

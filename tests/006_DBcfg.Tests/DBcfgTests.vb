@@ -16,17 +16,17 @@ Public Class DBConnecterTests
 
     <Fact>
     Public Sub ExecuteAndGetAllFieldsRunTheSqlAndReportFailure()
-        Dim db = "t006_" & Guid.NewGuid().ToString("N").Substring(0, 12)
         Dim con As New DBConnecter(Server, 3306, User, Pwd)
         Try
             ' as the jobs do: the connection test first (it falls back from SSL to TCP, which this server needs)
             Assert.True(con.testConnection())
-            Assert.True(con.execute("CREATE DATABASE " & db & "; CREATE TABLE " & db & ".t (a INT, b VARCHAR(5)); INSERT INTO " & db & ".t VALUES (1,'x'),(2,'y');"))
-            Assert.Equal(New List(Of String) From {"1", "x", "2", "y"}, con.GetAllFields("SELECT a, b FROM " & db & ".t ORDER BY a"))
-            Assert.False(con.execute("INSERT INTO " & db & ".missing VALUES (1)"))
-            Assert.Empty(con.GetAllFields("SELECT nothing FROM " & db & ".missing"))
+            con.execute("DROP DATABASE IF EXISTS t006_exec")
+            Assert.True(con.execute("CREATE DATABASE t006_exec; CREATE TABLE t006_exec.t (a INT); CREATE TABLE t006_exec.u (a INT);"))
+            Assert.Equal(New List(Of String) From {"t", "BASE TABLE", "u", "BASE TABLE"}, con.GetAllFields("SHOW FULL TABLES FROM t006_exec"))
+            Assert.False(con.execute("DROP TABLE t006_exec.missing"))
+            Assert.Empty(con.GetAllFields("SELECT nothing FROM t006_exec.missing"))
         Finally
-            con.execute("DROP DATABASE IF EXISTS " & db)
+            con.execute("DROP DATABASE IF EXISTS t006_exec")
         End Try
     End Sub
 

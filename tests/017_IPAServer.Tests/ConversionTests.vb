@@ -26,8 +26,11 @@ Public Class ConversionTests
 
         svc.ConvertInputFormatSaut(folder & "letter.rtf")
 
-        Assert.True(File.Exists(folder & "letter.pdf"))
-        Assert.StartsWith("%PDF", File.ReadAllText(folder & "letter.pdf"))
+        Using pdf = UglyToad.PdfPig.PdfDocument.Open(folder & "letter.pdf")
+            Dim text = pdf.GetPage(1).Text
+            Assert.Contains("Dear customer,", text)
+            Assert.Contains("invoice 4711 attached.", text)
+        End Using
         Assert.False(File.Exists(folder & "letter.rtf"))
     End Sub
 

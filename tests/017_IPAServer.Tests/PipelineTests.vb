@@ -27,28 +27,17 @@ Public Class PipelineTests
         Return Convert.ToBase64String(pelvozo.encryption.encryption.AES_Encrypt(System.Text.Encoding.UTF8.GetBytes(plain), key))
     End Function
 
-    ' An account of its own with one folder configuration (column → value; the numbers and the token the admin
-    ' program always writes), logged in as OnStart does.
-    Friend Shared Function Configure(folder As String, settings As Dictionary(Of String, String)) As Long
-        Dim all As New Dictionary(Of String, String) From {{"AddBarcodeFactorWidth", "1"}, {"folderCounterDigits", "4"}, {"mainCounterDigits", "4"},
-            {"totalpageCounterDigits", "4"}, {"DPIConvert2TIF", "200"}, {"Dropbox_AccessToken", AdminEncrypted("")}}
-        For Each kv In settings
-            all(kv.Key) = kv.Value
-        Next
-        settings = all
+    ' An account of its own with one folder configuration that splits at the barcode "SEPARATOR" (the numbers and the
+    ' token the admin program always writes), logged in as OnStart does.
+    Friend Shared Function Configure(folder As String) As Long
         Dim name = "ipa017_" & Guid.NewGuid().ToString("N")
         Dim hash As String
         Using h = System.Security.Cryptography.SHA512.Create()
             hash = String.Concat(h.ComputeHash(System.Text.Encoding.UTF8.GetBytes("pw017")).Select(Function(b) b.ToString("x2")))
         End Using
         Dim account = Sql("INSERT INTO accounts (accountname, password) VALUES (@p0, @p1)", name, hash)
-        Dim cols = New List(Of String) From {"_Id", "FolderToWatch"}
-        Dim vals = New List(Of Object) From {account.ToString(), folder}
-        For Each kv In settings
-            cols.Add(kv.Key)
-            vals.Add(kv.Value)
-        Next
-        Sql("INSERT INTO konfig_alt (" & String.Join(", ", cols) & ") VALUES (" & String.Join(", ", cols.Select(Function(c, i) "@p" & i)) & ")", vals.ToArray())
+        Sql("INSERT INTO konfig_alt (_Id, FolderToWatch, AddBarcodeFactorWidth, folderCounterDigits, mainCounterDigits, totalpageCounterDigits, DPIConvert2TIF, Dropbox_AccessToken, BarcodeSplitting, BarcodeValue) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9)",
+            account.ToString(), folder, "1", "4", "4", "4", "100", AdminEncrypted(""), "1", "SEPARATOR")
         Dim api As New ipa_api.sellenex.ipadbconnect.IPA_API()
         Assert.True(api.SetLocalDB("127.0.0.1", 3306, "ipatoken", "ipatoken", "ipadb", False), "MariaDB on 127.0.0.1:3306 (ipatoken, ipadb)")
         Assert.True(api.Authenticate(name, "pw017"))
@@ -116,7 +105,7 @@ Public Class PipelineTests
         ScannedPdf(original, "QR:SEPARATOR", "INVOICE 4711")
         File.Copy(original, temp & "scan.pdf")
         File.WriteAllText(temp & "scan.tmp", original)
-        Dim account = Configure(watched, New Dictionary(Of String, String) From {{"BarcodeSplitting", "1"}, {"BarcodeValue", "SEPARATOR"}, {"DPIConvert2TIF", "100"}})
+        Dim account = Configure(watched)
         Try
             Dim svc As New Service1() With {.TempPath = temp}
 

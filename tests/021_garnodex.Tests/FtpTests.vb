@@ -10,7 +10,7 @@ Public Class FtpTests
         Assert.True(ftp.CreateFoldersWithChildren(folder).Success)
         Assert.True(ftp.UploadFile(localFile, folder & "/report.txt").Success)
 
-        Assert.True(ftp.CopyFile("report.txt", folder).Result)
+        Assert.True(ftp.FileExist("report.txt", folder).Result)
         Assert.Equal("ftp upload", Download(FtpUri & "/" & folder & "/report.txt"))
         Assert.Contains(folder, ftp.GetRootFolders().ResultList)
     End Sub
@@ -30,7 +30,7 @@ Public Class FtpTests
     <Fact>
     Public Sub MissingFileAndWrongPasswordAreReported()
         Dim ftp As New FtpServer.FtpServer(User, Password, FtpUri)
-        Assert.False(ftp.CopyFile("missing.txt", UniqueName("none")).Result)
+        Assert.False(ftp.FileExist("missing.txt", UniqueName("none")).Result)
 
         Dim refused = New FtpServer.FtpServer(User, "wrong", FtpUri).CreateFoldersWithChildren(UniqueName("ftp"))
         Assert.True(refused.HasError)
@@ -53,7 +53,7 @@ Public Class FtpsTests
         Assert.True(ftps.CreateFoldersWithChildren(folder).Success)
         Assert.True(ftps.UploadFile(localFile, folder & "/scan.pdf").Success)
 
-        Assert.True(ftps.CopyFile("scan.pdf", folder).Success)
+        Assert.True(ftps.FileExist("scan.pdf", folder).Success)
         Assert.Equal("ftps upload", Download(FtpUri & "/" & folder & "/scan.pdf"))
         Assert.Contains(folder, ftps.GetRootFolders().ResultList)
     End Sub

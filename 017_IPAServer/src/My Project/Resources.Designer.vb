@@ -1,6 +1,3 @@
-Option Strict On
-Option Explicit On
-
 ' Strongly typed access to My Project/Resources.resx (the texts the mail intake of Service1.12.vb
 ' reads). Texts the sources don't hold are empty; separators, file extensions and the file-name
 ' date format follow from their names and uses.

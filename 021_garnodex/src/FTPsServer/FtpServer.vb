@@ -87,7 +87,7 @@ Public Class FtpServer
 
     End Function
 
-    Public Function CopyFile(fileName As String, ftpFolder As String) As OperationalResult(Of String)
+    Public Function FileExist(fileName As String, ftpFolder As String) As OperationalResult(Of String)
         Dim opr As New OperationalResult(Of String)
 
         Dim ftpRequest As FtpWebRequest = CType(WebRequest.Create(String.Format("{0}{1}/{2}", _uri, ftpFolder, fileName)), FtpWebRequest)

@@ -105,7 +105,7 @@ Public Class FtpServer
 
     End Function
 
-    Public Function CopyFile(ByVal fileName As String, ByVal ftpFolder As String) As OperationalResult(Of Boolean)
+    Public Function FileExist(ByVal fileName As String, ByVal ftpFolder As String) As OperationalResult(Of Boolean)
         Dim request As FtpWebRequest = DirectCast(System.Net.WebRequest.Create(String.Format("{0}/{1}/{2}", _ftpUri, ftpFolder, fileName)), FtpWebRequest)
         request.Credentials = New NetworkCredential(_ftpUserName, _ftpPass)
         request.KeepAlive = True

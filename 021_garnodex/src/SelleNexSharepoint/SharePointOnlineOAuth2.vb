@@ -3,7 +3,6 @@ Imports System.IO
 Imports Newtonsoft.Json.Linq
 Imports Chilkat
 Imports pelvozo.logging
-Imports garnodex.ITSComSharepoint
 
 
 Namespace SelleNexSharepoint
