@@ -60,7 +60,7 @@ Partial Public Class MainWindow
         Try
             usersInBoxListview.Visibility = Visibility.Collapsed
 
-            Dim str As String = c.SelectedItem.Business_Unit.ToString()
+            Dim str As String = c.SelectedItem.Roomname.ToString()
             rooms_cbx.Text = str
             HeaderRaum.Header = CStr(dict("grptitle_room_header")) & ": " & str
             usersInRoomListview.Visibility = Visibility.Visible
@@ -142,7 +142,7 @@ Partial Public Class MainWindow
             Else
                 For Each User In userListview.SelectedItems
                     Dim Username As String = DatabaseConnection.readField("SELECT Username FROM User_Information WHERE User_Information.UserID = " & User.UserId & " AND User_Information.AccountID = " & globalAccountID & ";")
-                    Dim boxname As String = DatabaseConnection.readField("SELECT Boxname FROM Box_Information WHERE Box_Information.BoxID = " & boxListview.SelectedValue.BoxID & " AND Box_Information.AccountID = " & globalAccountID & ";")
+                    Dim boxname As String = DatabaseConnection.readField("SELECT Boxname FROM Box_Information WHERE Box_Information.Boxname = '" & EscapeSql(CStr(boxListview.SelectedValue.Boxname)) & "' AND Box_Information.AccountID = " & globalAccountID & ";")
                     If DatabaseConnection.getAllFields("SELECT * FROM User_in_Box WHERE Username = '" & EscapeSql(Username) & "' AND Boxname = '" & EscapeSql(boxname) & "';").Count > 0 Then
                         diaHostMessageText.Text = dict("Messages_UserInf")
                         diaHostMessage.IsOpen = True
@@ -181,7 +181,7 @@ Partial Public Class MainWindow
             Else
                 For Each user In usersInBoxListview.SelectedItems
                     Dim username As String = DatabaseConnection.readField("SELECT Username FROM User_Information WHERE User_Information.UserID = " & user.UserID & " AND User_Information.AccountID = " & globalAccountID & ";")
-                    Dim boxname As String = DatabaseConnection.readField("SELECT Boxname FROM Box_Information WHERE Box_Information.BoxID = " & boxListview.SelectedValue.BoxID & " AND Box_Information.AccountID = " & globalAccountID & ";")
+                    Dim boxname As String = DatabaseConnection.readField("SELECT Boxname FROM Box_Information WHERE Box_Information.Boxname = '" & EscapeSql(CStr(boxListview.SelectedValue.Boxname)) & "' AND Box_Information.AccountID = " & globalAccountID & ";")
                     DatabaseConnection.execute("DELETE FROM User_in_Box WHERE User_in_Box.Username = '" & EscapeSql(username) & "' AND User_in_Box.Boxname = '" & EscapeSql(boxname) & "';")
                 Next
                 LoadBoxUsers()

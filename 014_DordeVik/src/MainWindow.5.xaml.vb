@@ -291,7 +291,7 @@ Partial Public Class MainWindow
                         doctypename = doct.Name
                     End If
                 Next
-                names.Add(doctypename & ": " & temp.Name & ": " & temp.anker1 & ": " & temp.anker2 & ";;" & temp.ID)
+                names.Add(doctypename & ": " & temp.Name & ": " & temp.anker1 & ": " & temp.anker2 & "|" & temp.ID)
             Next
 
             names.Sort()

@@ -94,6 +94,7 @@ Public Class MainWindow
     Private Sub bgwIpaDocs_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwIpaDocs.RunWorkerCompleted
         Try
             gridBusyIndicator.Visibility = Visibility.Collapsed
+            treeGridDocs.DataContext = GlobalValues.IPA_Docs.docs
 
         Catch ex As Exception
             MessageBox.Show("bgwIpaDocs.ProgressChanged - " + ex.Message, "Body Proc", MessageBoxButton.OK, MessageBoxImage.Error)

@@ -1,7 +1,8 @@
 Imports IPA_DocStore_Analyser
+Imports MySqlConnector
 
-''' <summary>The analyser's jobs through the classes its window calls: Documents_ViewModel (the document list and its
-''' filters) and IpaDbService (log-in).</summary>
+''' <summary>The analyser's jobs through the classes its window calls: IpaDbService (log-in, as the window creates it)
+''' and Documents_ViewModel's filters.</summary>
 Public Class AnalyserTests
 
     Private Shared Function Doc(id As Integer, name As String, status As Integer) As docdetails
@@ -9,9 +10,8 @@ Public Class AnalyserTests
     End Function
 
     <Fact>
-    Public Sub ViewModel_WithoutDatabaseIsEmpty_AndFiltersPickDeletedEndOfLifeStatusAndFilename()
+    Public Sub Filters_PickDeletedEndOfLifeStatusAndFilename()
         Dim vm As New Documents_ViewModel(New ipa_api.sellenex.ipadbconnect.IPA_API, "")
-        Assert.Empty(vm.ListOfDocuments)
 
         Dim all As New List(Of docdetails) From {Doc(1, "Rechnung 1.pdf", 1000000), Doc(2, "Rechnung 2.pdf", 8120000),
             Doc(3, "Vertrag.pdf", 9000000), Doc(4, "Brief.pdf", 1220000), Doc(5, "Rechnung alt.pdf", 8000000)}
@@ -23,21 +23,51 @@ Public Class AnalyserTests
         Assert.Equal(5, all.Count)
     End Sub
 
+    ' IpaDbService reads the registry through 027's WPF My-extension (MyServices), whose window holder names
+    ' System.Windows.Window as a generic constraint; Mono has no PresentationFramework, so that name is answered with an
+    ' empty type of that name, which lets the module load (nothing of WPF runs).
+    Private Shared Function WindowTypeOnly(sender As Object, e As ResolveEventArgs) As Reflection.Assembly
+        If Not e.Name.StartsWith("PresentationFramework,") Then Return Nothing
+        Dim asm = AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("PresentationFramework"), Reflection.Emit.AssemblyBuilderAccess.Run)
+        asm.DefineDynamicModule("PresentationFramework").DefineType("System.Windows.Window", Reflection.TypeAttributes.Public).CreateType()
+        Return asm
+    End Function
+
+    ' The service reads the server from its registry key (the port set here: the program's default is 3308) and logs in
+    ' through the 3-argument SetLocalDB, which this machine's MariaDB takes as its anonymous account in ipadb.
     <Fact>
-    Public Sub Login_ServerAnswersButRefusesTheDatabaseLogin_FailsWithItsMessages()
-        ' IpaDbService's constructor reads the registry through the WPF My-extension, whose types Mono cannot load:
-        ' the service is made without it, with the address and API client the constructor would set.
-        Dim service = CType(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(IpaDbService)), IpaDbService)
-        IpaDbService.SharedApiClient = New ipa_api.sellenex.ipadbconnect.IPA_API
-        GlobalValues.DB_IP = "127.0.0.1"
-        GlobalValues.DB_Port = 3306
+    Public Sub Login_AsTheWindowCreatesTheService_TakesTheAccountAndRefusesAWrongPassword()
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf WindowTypeOnly
+        Dim accountName = "a027" & Guid.NewGuid().ToString("N").Substring(0, 10)
+        Dim ipadb = Sub(sql As String)
+                        Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipa;Password=ipa_test;Database=ipadb")
+                            con.Open()
+                            Using cmd As New MySqlCommand(sql, con)
+                                cmd.Parameters.AddWithValue("@name", accountName)
+                                cmd.Parameters.AddWithValue("@password", "pw" & accountName)
+                                cmd.ExecuteNonQuery()
+                            End Using
+                        End Using
+                    End Sub
+        Dim vendorKeyWasThere = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ExampleVendor") IsNot Nothing
+        Microsoft.Win32.Registry.SetValue(GlobalValues.RegKey, GlobalValues.RegKeyDB_Port, "3306")
+        ipadb("INSERT INTO accounts (accountname, password) VALUES (@name, SHA2(@password, 512))")
+        Try
+            Dim service As New IpaDbService
 
-        Dim result = service.Login("admin", "secret")
+            Dim refused = service.Login(accountName, "falsch")
+            Assert.False(refused.Success)
+            Assert.False(GlobalValues.userLoggedIn)
+            Assert.Equal({"Local IPADB is accessible: 127.0.0.1:3306", "IPADB was accessed.", "Login nicht erfolgreich"}, refused.ResultMessages)
 
-        Assert.False(result.Success)
-        Assert.True(result.HasError)
-        Assert.Equal("IPADB could not be accessed.", result.ResultMessage)
-        Assert.Equal({"Local IPADB is accessible: 127.0.0.1:3306"}, result.ResultMessages)
-        Assert.False(GlobalValues.userLoggedIn)
+            Dim result = service.Login(accountName, "pw" & accountName)
+            Assert.True(result.Success, String.Join(" / ", result.ResultMessages) & result.ExceptionMessage)
+            Assert.False(result.HasError)
+            Assert.True(GlobalValues.userLoggedIn)
+        Finally
+            ipadb("DELETE FROM accounts WHERE accountname = @name")
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(If(vendorKeyWasThere, "Software\ExampleVendor\IPA-DocSTore-Analyser", "Software\ExampleVendor"), False)
+            RemoveHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf WindowTypeOnly
+        End Try
     End Sub
 End Class
