@@ -55,15 +55,17 @@ Public Class GlobalSettings
     Public Shared AzureOpenAiMaxExtractedTextChars As Integer = 200000
     Public Shared AzureOpenAiSendExtractedTextAlways As Boolean = True
 
-    ' Werte aus den appSettings der .config-Datei (Schlüssel = Feldname) ersetzen die Vorgaben oben,
-    ' damit Ordner, Konfigurationsdateien und Server-Adressen ohne neues Kompilat gesetzt werden können.
+    ' Werte aus den appSettings der .config-Datei (Schlüssel = Feldname) ersetzen die Vorgaben oben, aber nur
+    ' für Ordner, Dateien und Server-Adressen: Lizenz-, Budget- und KI-Zugangsfelder bleiben unerreichbar.
+    Private Shared ReadOnly EinstellbareFelder As String() = {"RA_Folder_Posteingang", "BenutzerIniPfad", "TempBasisOrdner",
+        "ProzessordnerKonfigurationFile", "BudgetWebhookNotifierJson", "IPA_RA_TemplateXmlOrdner", "IPA_RA_SerializedDocumentTemplate",
+        "IPA_RA_SerializedSubfolder", "IPA_RA_StateOrdner", "IPA_Logdatei_Ordner", "DbConfigurationFile",
+        "webhookUrl_AiOverlimit", "webhookUrl_WarningAiOverlimit", "LizenzsperrUrl", "AzureOpenAiBaseUri"}
+
     Shared Sub New()
         Dim werte = System.Configuration.ConfigurationManager.AppSettings
-        For Each schluessel As String In werte.AllKeys
-            Dim feld = GetType(GlobalSettings).GetField(schluessel, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
-            If feld IsNot Nothing AndAlso Not feld.IsLiteral Then
-                feld.SetValue(Nothing, Convert.ChangeType(werte(schluessel), feld.FieldType, Globalization.CultureInfo.InvariantCulture))
-            End If
+        For Each schluessel As String In werte.AllKeys.Intersect(EinstellbareFelder)
+            GetType(GlobalSettings).GetField(schluessel).SetValue(Nothing, werte(schluessel))
         Next
     End Sub
 

@@ -206,9 +206,7 @@ Public Class TempDokumentProcessor
                                                 {"AI_MonthDate", "Relevant month is the current month"},
                                                 {"EmailTo", GlobalSettings.EmailFuerKundenNachrichten},
                                                 {"licensekey", GlobalSettings.LicensekeyString},
-                                                {"Email", GlobalSettings.LicenseLicensedUserEmail},
-                                                {"InputCostEmbedding", res_total.TotalPages},
-                                                {"SumInputCostsMessages", res_total.AccountName}
+                                                {"Email", GlobalSettings.LicenseLicensedUserEmail}
                                             }), GlobalSettings.WebhookUrl_WarningAiOverlimit).Wait
 
                 WorkingLogger.LogError("Es werden keine AI Abfragen an OpenAI gemacht, da für den aktuellen Monat die Kosten größer als das Budget sind!")

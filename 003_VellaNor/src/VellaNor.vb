@@ -201,9 +201,7 @@ Public Class VellaNor
                         {"Threshold", "100"},
                         {"Email", GlobalSettings.EmailFuerKundenNachrichten},
                         {"LicenseKey", GlobalSettings.LicensekeyString},
-                        {"LicenseEmail", GlobalSettings.LicenseLicensedUserEmail},
-                        {"endtime", CStr(costItem.TotalPages)},
-                        {"Von", CStr(costItem.AccountName)}
+                        {"LicenseEmail", GlobalSettings.LicenseLicensedUserEmail}
                     }
                     Hilfsfunktionen.SendJsonToWebhook(JsonConvert.SerializeObject(_payload), GlobalSettings.webhookUrl_WarningAiOverlimit).Wait()
                     WorkingLogger.LogError("Der Dienst wird nicht gestartet.")

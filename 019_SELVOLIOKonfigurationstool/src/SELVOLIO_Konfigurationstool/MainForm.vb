@@ -3,6 +3,7 @@ Imports System.ComponentModel
 Namespace SELVOLIO_Konfigurationstool
 Public Class MainForm
 
+    ' Die Pfade werden mit Path.GetFullPath gebildet: Mono liest Backslashes nur in absoluten Pfaden als Trenner.
     Private Const StandardConfigPfad As String = "C:\sellenex\IPA-Suite\selvolio\SELVOLIO_ProzessordnerKonfiguration.json"
     Private Const TemplateOrdner As String = "C:\sellenex\IPA-Suite\selvolio"
     Private Const StandardBasisordner As String = "C:\ra\e-fach\"
@@ -69,7 +70,7 @@ Public Class MainForm
         _txtConfigDatei = New TextBox With {
             .Dock = DockStyle.Fill,
             .Margin = New Padding(0, 0, 8, 6),
-            .Text = StandardConfigPfad
+            .Text = System.IO.Path.GetFullPath(StandardConfigPfad)
         }
 
         _btnConfigDatei = New Button With {
@@ -321,7 +322,7 @@ Public Class MainForm
                .OrdnerName = x.OrdnerName,
                .Typ = BereinigeLeereDbNullWerte(x.Typ),
                .SerializedDocumentTemplatePfad = BereinigeLeereDbNullWerte(x.SerializedDocumentTemplatePfad),
-               .SelvoLioTemplateXmlPfad = VollerPfad(TypOptionen.GetSelvoLioTemplateXmlPfad(x.Typ))
+               .SelvoLioTemplateXmlPfad = TypOptionen.GetSelvoLioTemplateXmlPfad(x.Typ)
              }).
                OrderBy(Function(x) x.OrdnerName).
                ToList()
@@ -389,7 +390,7 @@ Public Class MainForm
                     .OrdnerName = x.OrdnerName,
                     .Typ = BereinigeLeereDbNullWerte(x.Typ),
                     .SerializedDocumentTemplatePfad = BereinigeLeereDbNullWerte(x.SerializedDocumentTemplatePfad),
-                    .SelvoLioTemplateXmlPfad = VollerPfad(TypOptionen.GetSelvoLioTemplateXmlPfad(x.Typ))
+                    .SelvoLioTemplateXmlPfad = TypOptionen.GetSelvoLioTemplateXmlPfad(x.Typ)
                 }).
                 OrderBy(Function(x) x.OrdnerName).
                 ToList()
@@ -521,7 +522,7 @@ Public Class MainForm
             Return String.Empty
         End If
 
-        Return System.IO.Path.Combine("C:\sellenex\IPA-Suite\selvolio", "SELVOLIO_GF_" & ordnerName.Trim() & ".serialized document template")
+        Return System.IO.Path.GetFullPath(System.IO.Path.Combine("C:\sellenex\IPA-Suite\selvolio", "SELVOLIO_GF_" & ordnerName.Trim() & ".serialized document template"))
     End Function
 
     Private Sub OnGridDataError(sender As Object, e As DataGridViewDataErrorEventArgs)
@@ -667,15 +668,6 @@ Public Class MainForm
         Return String.Empty
     End Function
 
-    ' Der Dienst liest den Basis-XML-Pfad aus seinem eigenen Arbeitsverzeichnis: daher absolut speichern.
-    Private Function VollerPfad(relativerPfad As String) As String
-        If String.IsNullOrWhiteSpace(relativerPfad) Then
-            Return String.Empty
-        End If
-
-        Return System.IO.Path.GetFullPath(relativerPfad)
-    End Function
-
     Private Function BereinigeLeereDbNullWerte(wert As String) As String
         If wert Is Nothing Then
             Return String.Empty
@@ -689,7 +681,7 @@ Public Class MainForm
     End Sub
 
     Private Sub OnSqlKonfigurationClick(sender As Object, e As EventArgs)
-        Using dialog As New SqlKonfigurationForm("C:\sellenex\IPA-Suite\selvolio\SELVOLIO_SqlKonfiguration.json")
+        Using dialog As New SqlKonfigurationForm(System.IO.Path.GetFullPath("C:\sellenex\IPA-Suite\selvolio\SELVOLIO_SqlKonfiguration.json"))
             dialog.ShowDialog(Me)
         End Using
     End Sub

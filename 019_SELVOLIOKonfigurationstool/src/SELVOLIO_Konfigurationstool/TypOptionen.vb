@@ -28,6 +28,7 @@ Public NotInheritable Class TypOptionen
         End Select
     End Function
 
+    ' Volle Pfade (auch für den Dienst): Mono liest Backslashes nur in absoluten Pfaden als Trenner.
     Public Shared Function GetSelvoLioTemplateXmlPfad(typ As String) As String
         Dim suffix As String = GetTemplateSuffix(typ)
 
@@ -35,7 +36,7 @@ Public NotInheritable Class TypOptionen
             Return String.Empty
         End If
 
-        Return "Vorlagen\SELVOLIO\selvolio_template_" & suffix & ".xml"
+        Return System.IO.Path.GetFullPath("Vorlagen\SELVOLIO\selvolio_template_" & suffix & ".xml")
     End Function
 
     Public Shared Function GetBasisSerializedTemplatePfad(typ As String) As String
@@ -45,7 +46,7 @@ Public NotInheritable Class TypOptionen
             Return String.Empty
         End If
 
-        Return "Vorlagen\Basis\templates_serialized_" & suffix & ".xml"
+        Return System.IO.Path.GetFullPath("Vorlagen\Basis\templates_serialized_" & suffix & ".xml")
     End Function
 End Class
 End Namespace
