@@ -62,12 +62,15 @@ Public Class SaveFormTests
         Return rbn
     End Function
 
-    ''' <summary>The stored file of this test's workbook: its row and its first chunk (base64).</summary>
-    Private Function Stored(fileName As String) As (Room As Object, Box As Object, Bytes As String)
-        Dim id = db.Scalar("SELECT id FROM cloud_doc_file WHERE originalname = '" & fileName & "'")
+    ''' <summary>The stored file of this test's workbook: its row and its bytes, read back whole (one chunk at this size)
+    ''' and checked against the file the add-in saved.</summary>
+    Private Function Stored(fileName As String) As (Room As Object, Box As Object, Bytes As Byte())
+        Dim id = db.Scalar("SELECT id FROM cloud_doc_file WHERE originalname = @p0", fileName)
         If id Is Nothing Then Return (Nothing, Nothing, Nothing)
-        Return (db.Scalar("SELECT room_id_link FROM cloud_doc_file WHERE id = " & id), db.Scalar("SELECT box_id_link FROM cloud_doc_file WHERE id = " & id),
-                CStr(db.Scalar("SELECT bytes FROM cloud_doc_file_chunk WHERE cloud_doc_file_id_link = " & id)))
+        Dim bytes = Convert.FromBase64String(CStr(db.Scalar("SELECT bytes FROM cloud_doc_file_chunk WHERE cloud_doc_file_id_link = @p0", id)))
+        ' the MD5 that AddFileToCloudDocStore took of the saved file
+        Assert.Equal(CStr(db.Scalar("SELECT md5 FROM cloud_doc_file WHERE id = @p0", id)), String.Concat(Security.Cryptography.MD5.Create().ComputeHash(bytes).Select(Function(b) b.ToString("x2"))))
+        Return (db.Scalar("SELECT room_id_link FROM cloud_doc_file WHERE id = @p0", id), db.Scalar("SELECT box_id_link FROM cloud_doc_file WHERE id = @p0", id), bytes)
     End Function
 
     <Fact>
@@ -146,7 +149,7 @@ Public Class SaveFormTests
         Dim file = Stored(name & ".pdf")
         Assert.Equal(CObj(db.RoomID), file.Room)
         Assert.Equal(CObj(db.BoxID), file.Box)
-        Assert.StartsWith("%PDF", Text.Encoding.ASCII.GetString(Convert.FromBase64String(file.Bytes)))
+        Assert.StartsWith("%PDF", Text.Encoding.ASCII.GetString(file.Bytes))
         Assert.False(IO.File.Exists(Path.Combine(Path.GetTempPath(), name & ".pdf")))
         Assert.Equal(1, app.Workbooks.Count)
     End Sub
@@ -168,7 +171,7 @@ Public Class SaveFormTests
         End Using
         Dim file = Stored(name & ".xlsx")
         Assert.Equal(DBNull.Value, file.Box)
-        Assert.StartsWith("PK", Text.Encoding.ASCII.GetString(Convert.FromBase64String(file.Bytes)))
+        Assert.StartsWith("PK", Text.Encoding.ASCII.GetString(file.Bytes))
         Assert.Equal(0, app.Workbooks.Count)
     End Sub
 End Class

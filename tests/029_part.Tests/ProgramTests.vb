@@ -1,8 +1,8 @@
 ' The migration's background job: it runs IPA_API's two conversions (files, then versions) on the logged-in API,
 ' writes their messages to its log file beside the program and keeps the outcome for the final message.
-' Main logs in through the 3-argument SetLocalDB, whose fixed token gives no database login here, and needs a
-' terminal; the tests log the program's own API instance in through 020's 6-argument SetLocalDB instead, on a
-' database of their own (020's schema) on the shared MariaDB (127.0.0.1:3306, ipa/ipa_test).
+' Main logs in through the 3-argument SetLocalDB (the server's anonymous account, whose session starts in ipadb) and
+' needs a terminal; the tests log the program's own API instance in through 020's 6-argument SetLocalDB instead, on a
+' database of their own (020's schema) on the shared MariaDB (127.0.0.1:3306, as ipatoken).
 Imports System.Reflection
 Imports System.Security.Cryptography
 Imports System.Text
@@ -16,27 +16,27 @@ Public Class ProgramTests
     Public Sub New()
         Dim schema = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ipadb_schema.sql")).
             Replace("CREATE DATABASE IF NOT EXISTS ipadb", "CREATE DATABASE " & db).Replace("USE ipadb;", "USE " & db & ";")
-        Sql(schema, "CREATE USER '" & db & "'@'localhost' IDENTIFIED BY '" & db & "'", "CREATE USER '" & db & "'@'%' IDENTIFIED BY '" & db & "'",
-            "GRANT ALL ON " & db & ".* TO '" & db & "'@'localhost'", "GRANT ALL ON " & db & ".* TO '" & db & "'@'%'")
+        Sql(Nothing, schema)
     End Sub
 
-    Private Shared Sub Sql(ParamArray statements As String())
-        Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipa;Password=ipa_test;AllowUserVariables=true")
-            con.Open()
-            For Each s In statements
-                Using cmd As New MySqlCommand(s, con)
-                    cmd.ExecuteNonQuery()
-                End Using
+    ' Runs one statement in the given database; the values go in as its parameters @p0, @p1, ...
+    Private Shared Sub Sql(database As String, statement As String, ParamArray values As Object())
+        Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipa;Password=ipa_test;AllowUserVariables=true" & If(database Is Nothing, "", ";Database=" & database)),
+              cmd As New MySqlCommand(statement, con)
+            For i = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
             Next
+            con.Open()
+            cmd.ExecuteNonQuery()
         End Using
     End Sub
 
     ' An account, logged in on the migrator's own API instance.
     Private Sub LogIn()
         Dim hash = String.Concat(SHA512.Create().ComputeHash(Encoding.UTF8.GetBytes("pw024")).Select(Function(b) b.ToString("x2")))
-        Sql("INSERT INTO " & db & ".accounts (id, accountname, accountmail, password, max_clients) VALUES (1, 'demo024', 'demo024@example.org', '" & hash & "', 1)")
+        Sql(db, "INSERT INTO accounts (id, accountname, accountmail, password, max_clients) VALUES (1, 'demo024', 'demo024@example.org', @p0, 1)", hash)
         Dim api = CType(Field("dbApi").GetValue(Nothing), ipa_api.sellenex.ipadbconnect.IPA_API)
-        Assert.True(api.SetLocalDB("127.0.0.1", 3306, db, db, db, False))
+        Assert.True(api.SetLocalDB("127.0.0.1", 3306, "ipatoken", "ipatoken", db, False))
         Assert.True(api.Authenticate("demo024", "pw024"))
     End Sub
 
@@ -58,7 +58,7 @@ Public Class ProgramTests
         File.Delete(log)
         Assert.False(RunWork())
         Assert.False(File.Exists(log))
-        Sql("INSERT INTO " & db & ".partner (accountid, passphrase) VALUES (1, 'k12345678')")
+        Sql(db, "INSERT INTO partner (accountid, passphrase) VALUES (1, 'k12345678')")
         Assert.True(RunWork())
         Dim text = File.ReadAllText(log)
         Assert.Contains("bytesResultString", text)
@@ -67,7 +67,7 @@ Public Class ProgramTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         MySqlConnection.ClearAllPools()
-        Sql("DROP USER IF EXISTS '" & db & "'@'localhost'", "DROP USER IF EXISTS '" & db & "'@'%'", "DROP DATABASE IF EXISTS " & db)
+        Sql(Nothing, "DROP DATABASE IF EXISTS " & db)
     End Sub
 
 End Class

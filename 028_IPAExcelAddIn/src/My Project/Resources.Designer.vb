@@ -2,9 +2,6 @@
 ' The project's resources (My.Resources): the logo, a blank placeholder image.
 '------------------------------------------------------------------------------
 
-Option Strict On
-Option Explicit On
-
 Namespace My.Resources
 
     <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
