@@ -125,20 +125,20 @@ CREATE TABLE IF NOT EXISTS ViewObjects (
 CREATE TABLE IF NOT EXISTS Account (ID INT PRIMARY KEY, usercode VARCHAR(64) NOT NULL DEFAULT '0', maxdocfolder INT NOT NULL DEFAULT 0, maxindocfolder VARCHAR(1024) NULL);
 CREATE TABLE IF NOT EXISTS Doc (
   ID INT AUTO_INCREMENT PRIMARY KEY, accountID INT NOT NULL, originalname VARCHAR(1024) NULL, insertdate DATETIME NULL, status INT NULL,
-  md5 VARCHAR(64) NULL, isinbox INT NULL, isinroom INT NULL, isinworkflow VARCHAR(64) NULL, doctypesID INT NULL, usercode VARCHAR(64) NULL,
+  md5 VARCHAR(64) NULL, isinbox INT NULL, isinroom INT NULL, isinworkflow VARCHAR(64) NULL DEFAULT '0', doctypesID INT NULL, usercode VARCHAR(64) NULL,
   filename VARCHAR(255) NULL, encryptedfilename VARCHAR(255) NULL
 );
 CREATE TABLE IF NOT EXISTS doc (
   ID INT AUTO_INCREMENT PRIMARY KEY, accountID INT NOT NULL, originalname VARCHAR(1024) NULL, insertdate DATETIME NULL, status INT NULL,
-  md5 VARCHAR(64) NULL, isinbox INT NULL, isinroom INT NULL, isinworkflow VARCHAR(64) NULL, doctypesID INT NULL, usercode VARCHAR(64) NULL,
+  md5 VARCHAR(64) NULL, isinbox INT NULL, isinroom INT NULL, isinworkflow VARCHAR(64) NULL DEFAULT '0', doctypesID INT NULL, usercode VARCHAR(64) NULL,
   filename VARCHAR(255) NULL, encryptedfilename VARCHAR(255) NULL
 );
 CREATE TABLE IF NOT EXISTS _Docs (ID INT AUTO_INCREMENT PRIMARY KEY, Account INT NOT NULL, originalname VARCHAR(1024) NULL, createdate DATETIME NULL, status INT NOT NULL DEFAULT 0);
-CREATE TABLE IF NOT EXISTS documents (
-  ID INT AUTO_INCREMENT PRIMARY KEY, accountsID INT NOT NULL, originalname VARCHAR(1024) NULL, createdate DATETIME NULL, status INT NULL, createhash VARCHAR(255) NULL,
-  isinbox INT NULL, IsInWorkflow INT NULL, IsInDocTypes INT NULL, inSubfolder VARCHAR(255) NULL, dropboxpath VARCHAR(1024) NULL, thumbnailpath VARCHAR(1024) NULL,
-  isinroom INT NULL, IsInViewDataset INT NULL
-);
+-- the documents that GetDocInfo (IPA_API.6) and VI_documents read are the rows of doc, which AddFileToDocStore and the status writers
+-- (EditDoc, MoveDocTo*) write: the docstore folder (usercode), file and thumbnail names stand for the subfolder and paths
+CREATE OR REPLACE VIEW documents AS
+  SELECT ID, accountID AS accountsID, originalname, insertdate AS createdate, status, md5 AS createhash, isinbox, isinworkflow AS IsInWorkflow,
+  doctypesID AS IsInDocTypes, usercode AS inSubfolder, filename AS dropboxpath, encryptedfilename AS thumbnailpath, isinroom, NULL AS IsInViewDataset FROM doc;
 -- the documents' status view that the status loops read (GetAllDocsWithStatus, IPA_API.5); documents hold no user
 CREATE OR REPLACE VIEW VI_documents AS
   SELECT ID, status AS status_ext, accountsID AS account_ext, NULL AS user_ext FROM documents;
@@ -762,7 +762,9 @@ CREATE TABLE IF NOT EXISTS dms2_deleted_files (
 CREATE TABLE IF NOT EXISTS metadata (id INT AUTO_INCREMENT PRIMARY KEY, value TEXT NULL, metadatatemplateid INT NULL, metadatasetid INT NULL);
 CREATE TABLE IF NOT EXISTS metadatatemplate (id INT AUTO_INCREMENT PRIMARY KEY, metadatageroupid INT NULL);
 CREATE TABLE IF NOT EXISTS metadataset (id INT AUTO_INCREMENT PRIMARY KEY, metadatageroupid INT NULL);
-CREATE TABLE IF NOT EXISTS logic_doctext (doctextid INT AUTO_INCREMENT PRIMARY KEY, docid INT NOT NULL, accountid INT NOT NULL, text LONGTEXT NULL, headertext TEXT NULL);
+-- the text that GetDocText (IPA_API.7) reads is the one that AddFileToDocStore and EditDoc write to doctext, with its document's account
+CREATE OR REPLACE VIEW logic_doctext AS
+  SELECT t.docID AS doctextid, t.docID AS docid, d.accountID AS accountid, t.text, t.headertext FROM doctext t JOIN doc d ON d.ID = t.docID;
 
 -- documents of a box (.39 GetAllDocsInBox)
 CREATE TABLE IF NOT EXISTS Dokumente (id INT AUTO_INCREMENT PRIMARY KEY, pid INT NULL, name VARCHAR(1024) NULL, cdate DATETIME NULL, deleted INT NOT NULL DEFAULT 0);
@@ -786,7 +788,8 @@ CREATE TABLE IF NOT EXISTS docs.customers (
   smtp_host VARCHAR(255) NULL, smtp_port VARCHAR(16) NULL, `ssl` INT NOT NULL DEFAULT 0, smtp_user VARCHAR(255) NULL, stdemail VARCHAR(255) NULL,
   smtp_password VARCHAR(255) NULL, authtype VARCHAR(64) NULL, oauth2 TEXT NULL
 );
-CREATE TABLE IF NOT EXISTS docs.versions (version VARCHAR(64) NOT NULL);
+CREATE TABLE IF NOT EXISTS docs.versions (version VARCHAR(64) NOT NULL PRIMARY KEY);
+INSERT IGNORE INTO docs.versions VALUES ('1.0.0.0');
 CREATE TABLE IF NOT EXISTS docs.log (id INT AUTO_INCREMENT PRIMARY KEY, timestamp DATETIME NULL, loginfo TEXT NULL, mariadb VARCHAR(64) NULL, customerinfo INT NOT NULL);
 CREATE TABLE IF NOT EXISTS docs.doctype (id INT AUTO_INCREMENT PRIMARY KEY, customerinfo INT NOT NULL, ablaufdatum INT NULL);
 CREATE TABLE IF NOT EXISTS docs.templates (id INT AUTO_INCREMENT PRIMARY KEY, customerinfo INT NOT NULL, name VARCHAR(255) NULL);

@@ -1,4 +1,4 @@
-' Members that other parts call on IPA_API and that stood nowhere (issue 4), written from their callers
+' Members that other parts call on IPA_API and that stood nowhere, written from their callers
 ' and the members beside them: SetLocalDB with credentials (024), SetConfig_Alt (013 Form1.5),
 ' ReadCustomerContacts (013 form1.48), ConvertFileDocStoreToDBDocStore (024).
 

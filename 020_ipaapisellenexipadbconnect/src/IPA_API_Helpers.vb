@@ -1,4 +1,4 @@
-' Joins the helper names that the IPA_API fragments call to the helpers the class writes (issue 4):
+' Joins the helper names that the IPA_API fragments call to the helpers the class writes:
 ' every query helper runs its SQL through db / dbLogging (mode 1 = read, 2 = execute); the escape,
 ' quote and Boolean helpers point at Replace_Escapespace, sqlize and BooleanToint; hidden strings hand on to stubs/HiddenStrings.
 

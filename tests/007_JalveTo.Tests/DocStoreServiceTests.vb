@@ -55,18 +55,16 @@ Public Class DocStoreServiceTests
         Dim api = db.LoggedIn(accountID)
         Dim store = NewFolder(), input = NewFolder()
         Directory.CreateDirectory(Path.Combine(store, "7"))
-        db.Run(db.Name, "INSERT INTO Account (ID, usercode, maxdocfolder, maxindocfolder) VALUES (" & accountID & ", '7', 0, '" & store & "')",
-               "INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (" & accountID & ", 'Eingang', '" & input & "')")
-        Dim boxID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = " & accountID))
+        db.Run("INSERT INTO Account (ID, usercode, maxdocfolder, maxindocfolder) VALUES (@p0, '7', 0, @p1)", accountID, store)
+        db.Run("INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (@p0, 'Eingang', @p1)", accountID, input)
+        Dim boxID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = @p0", accountID))
         WritePng(Path.Combine(input, "invoice.png"))
 
         Dim stored = RunLoop(Service(api), "StartBoxSyncStateMachine",
-                             Function() CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = " & accountID)) > 0, 30)
+                             Function() CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = @p0", accountID)) > 0, 30)
 
         Assert.True(stored)
-        Assert.Equal("invoice.png", CStr(db.Scalar("SELECT originalname FROM Doc WHERE accountID = " & accountID)))
-        Assert.Equal(boxID, CInt(db.Scalar("SELECT isinbox FROM Doc WHERE accountID = " & accountID)))
-        Assert.Equal(1000000, CInt(db.Scalar("SELECT status FROM Doc WHERE accountID = " & accountID)))
+        Assert.Equal("invoice.png|" & boxID & "|1000000", CStr(db.Scalar("SELECT CONCAT_WS('|', originalname, isinbox, status) FROM Doc WHERE accountID = @p0", accountID)))
         Thread.Sleep(500)
         Assert.False(File.Exists(Path.Combine(input, "invoice.png")))
     End Sub
@@ -77,20 +75,19 @@ Public Class DocStoreServiceTests
         Dim api = db.LoggedIn(accountID)
         Dim input = NewFolder()
         ' no Account row: the DocStore has no folder for this account, so AddFileToDocStore fails
-        db.Run(db.Name, "INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (" & accountID & ", 'Eingang', '" & input & "')")
+        db.Run("INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (@p0, 'Eingang', @p1)", accountID, input)
         WritePng(Path.Combine(input, "letter.png"))
 
         RunLoop(Service(api), "StartBoxSyncStateMachine", Function() False, 13)
 
         Assert.True(File.Exists(Path.Combine(input, "letter.png")))
-        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = " & accountID)))
+        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Doc WHERE accountID = @p0", accountID)))
     End Sub
-    ''' <summary>A document as 020 keeps it on MariaDB: read from documents (and VI_documents), edited in doc.</summary>
+    ''' <summary>A document as AddFileToDocStore leaves it in doc (which the lists and GetDocInfo read), with its text.</summary>
     Private Sub AddDocument(accountID As Integer, docID As Integer, status As Integer, Optional doctypeID As Integer = 0, Optional text As String = "Rechnung 42")
-        db.Run(db.Name, "INSERT INTO documents (ID, accountsID, originalname, createdate, status, createhash, isinbox, IsInWorkflow, IsInDocTypes, inSubfolder, dropboxpath, thumbnailpath, isinroom, IsInViewDataset) " &
-               "VALUES (" & docID & ", " & accountID & ", 'scan.pdf', NOW(), " & status & ", 'h', 0, 0, " & doctypeID & ", '0', '', '', 0, 0)",
-               "INSERT INTO doc (ID, accountID, originalname, status) VALUES (" & docID & ", " & accountID & ", 'scan.pdf', " & status & ")",
-               "INSERT INTO logic_doctext (docid, accountid, text, headertext) VALUES (" & docID & ", " & accountID & ", '" & text & "', '" & text & "')")
+        db.Run("INSERT INTO doc (ID, accountID, originalname, insertdate, status, md5, doctypesID, usercode, filename) VALUES (@p0, @p1, 'scan.pdf', NOW(), @p2, 'h', @p3, '0', 'f.jpg')",
+               docID, accountID, status, doctypeID)
+        db.Run("INSERT INTO doctext (docID, text, headertext) VALUES (@p0, @p1, @p1)", docID, text)
     End Sub
 
     <Fact>
@@ -101,15 +98,15 @@ Public Class DocStoreServiceTests
         AddDocument(accountID, awaiting, 2220000)
         AddDocument(accountID, locked, 1220000)
         AddDocument(accountID, other, 1020000)
-        db.Run(db.Name, "INSERT INTO Documents_Locking (fk_DocumentID, fk_AccountID) VALUES (" & locked & ", " & accountID & ")")
+        db.Run("INSERT INTO Documents_Locking (fk_DocumentID, fk_AccountID) VALUES (@p0, @p1)", locked, accountID)
 
         Dim moved = RunLoop(Service(api), "StartDocSyncStateMachine",
-                            Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & awaiting)) <> 2220000, 25)
+                            Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", awaiting)) <> 2220000, 25)
 
         Assert.True(moved)
-        Assert.Equal(2222000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & awaiting)))
-        Assert.Equal(1220000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & locked)))
-        Assert.Equal(1020000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & other)))
+        Assert.Equal(2222000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", awaiting)))
+        Assert.Equal(1220000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", locked)))
+        Assert.Equal(1020000, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", other)))
     End Sub
     <Fact>
     Public Sub AwaitingCleanup_ResetsTheLockDigitOfTypedDocumentsThatNoOneHolds()
@@ -120,11 +117,11 @@ Public Class DocStoreServiceTests
         AddDocument(accountID, untyped, 1221500)
 
         Dim changed = RunLoop(Service(api), "ProcessDocuments",
-                              Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & typed)) <> 1221500, 20)
+                              Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", typed)) <> 1221500, 20)
 
         Assert.True(changed)
-        Assert.Equal(1220500, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & typed)))
-        Assert.Equal(1221500, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & untyped)))
+        Assert.Equal(1220500, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", typed)))
+        Assert.Equal(1221500, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", untyped)))
     End Sub
     <Fact>
     Public Sub TemplateMatching_SendsADocumentWithoutTextToManualReview()
@@ -134,9 +131,44 @@ Public Class DocStoreServiceTests
         AddDocument(accountID, blank, 1222000, doctypeID:=3, text:="")
 
         Dim changed = RunLoop(Service(api), "RunDocumentTemplateMatching",
-                              Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & blank)) <> 1222000, 25)
+                              Function() CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", blank)) <> 1222000, 25)
 
         Assert.True(changed)
-        Assert.Equal(1222200, CInt(db.Scalar("SELECT status FROM doc WHERE ID = " & blank)))
+        Assert.Equal(1222200, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", blank)))
+    End Sub
+End Class
+
+''' <summary>The service from its start: OnStart reads the database address from Mono's registry, logs in through 020's
+''' 3-argument SetLocalDB (taken by the server's anonymous account, whose session starts in ipadb: see .ci/run) with the
+''' account it uses when the registry holds none, writes its version and queues its loops.</summary>
+Public Class ServiceStartTests
+    <Fact>
+    Public Sub OnStart_LogsInWithTheDefaultAccount_AndItsLoopsStoreABoxFile()
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\IPA\Local", "ip", "127.0.0.1")
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\IPA\Local", "modus", "3306")
+        Dim input = Path.Combine(Path.GetTempPath(), "t007-start-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(input)
+        ' the account data: the default log-in of Service1.2.vb, its customer row, the passphrase of its DocStore key, a box
+        Dim accountID = CInt(IpaDb.ScalarIn("ipadb", "INSERT INTO accounts (accountname, accountmail, password) VALUES ('administrator', 'a@example.org', @p0); SELECT LAST_INSERT_ID();",
+                                            IpaDb.PasswordHash("<DEFAULT_PASSWORD>")))
+        IpaDb.RunIn("ipadb", "INSERT INTO docs.customers (customerinfo) VALUES (@p0); INSERT INTO partner (accountid, passphrase) VALUES (@p0, 'start-test'); " &
+                    "INSERT INTO ipa_boxes (account_id, box_name, inputpath) VALUES (@p0, 'Eingang', @p1)", accountID, input)
+        Using bmp As New Drawing.Bitmap(40, 60)
+            bmp.Save(Path.Combine(input, "start.png"), Drawing.Imaging.ImageFormat.Png)
+        End Using
+        Try
+            GetType(JalveTo.Service1).GetMethod("OnStart", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(New JalveTo.Service1(), {New String() {"info"}})
+
+            Assert.Equal(GetType(JalveTo.Service1).Assembly.GetName().Version.ToString(),
+                         CStr(IpaDb.ScalarIn("ipadb", "SELECT version FROM docs.customers WHERE customerinfo = @p0", accountID)))
+            Dim until = DateTime.Now.AddSeconds(40)
+            While File.Exists(Path.Combine(input, "start.png")) AndAlso DateTime.Now < until
+                Thread.Sleep(500)
+            End While
+            Assert.Equal(1000000, CInt(IpaDb.ScalarIn("ipadb", "SELECT processing_state FROM cloud_doc_file WHERE account_id_link = @p0 AND originalname = 'start.png'", accountID)))
+        Finally
+            IpaDb.RunIn("ipadb", "DELETE FROM accounts WHERE id = @p0; DELETE FROM docs.customers WHERE customerinfo = @p0; DELETE FROM partner WHERE accountid = @p0; " &
+                        "DELETE FROM ipa_boxes WHERE account_id = @p0; DELETE FROM cloud_doc_file WHERE account_id_link = @p0; DELETE FROM accountsettings WHERE ForAccount = @p0; DELETE FROM docs.log WHERE customerinfo = @p0", accountID)
+        End Try
     End Sub
 End Class

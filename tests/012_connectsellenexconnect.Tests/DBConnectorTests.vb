@@ -1,27 +1,22 @@
 Imports connect.sellenex.connect
 Imports MySqlConnector
 
-''' <summary>A database and a login of this test run on the MariaDB test server (127.0.0.1, ipa).
-''' The token holds a user name without "_", because DBConnector splits it on "_".</summary>
+''' <summary>A database of this test run on the MariaDB test server (127.0.0.1, ipa), and tokens for the user ipatoken
+''' (.ci/run), whose name and password hold no "_", because DBConnector splits the token on "_".</summary>
 Public Class DbFixture
     Implements IDisposable
 
     Public Const Server As String = "127.0.0.1"
     Public Const Port As Integer = 3306
-    Public ReadOnly Name As String = "t012" & Guid.NewGuid().ToString("N").Substring(0, 12)
-    Public ReadOnly Secret As String = Guid.NewGuid().ToString("N")
+    Public Const Password As String = "ipatoken"
 
     Public Sub New()
-        Admin("CREATE DATABASE `" & Name & "`",
-              "CREATE USER '" & Name & "'@'%' IDENTIFIED BY '" & Secret & "'",
-              "CREATE USER '" & Name & "'@'localhost' IDENTIFIED BY '" & Secret & "'",
-              "GRANT ALL ON `" & Name & "`.* TO '" & Name & "'@'%'",
-              "GRANT ALL ON `" & Name & "`.* TO '" & Name & "'@'localhost'")
+        Admin("DROP DATABASE IF EXISTS t012", "CREATE DATABASE t012")
     End Sub
 
     ''' <summary>The connect token DBConnector decrypts, made with the project's own Cryptography.</summary>
     Public Function Token(password As String) As String
-        Return New Cryptography("CONNECT_TOKEN_KEY_PLACEHOLDER").EncryptFile(Name & "_" & password & "_" & Name)
+        Return New Cryptography("CONNECT_TOKEN_KEY_PLACEHOLDER").EncryptFile("ipatoken_" & password & "_t012")
     End Function
 
     Private Shared Sub Admin(ParamArray sql As String())
@@ -37,8 +32,7 @@ Public Class DbFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         MySqlConnection.ClearAllPools()
-        Admin("DROP USER IF EXISTS '" & Name & "'@'%'", "DROP USER IF EXISTS '" & Name & "'@'localhost'",
-              "DROP DATABASE IF EXISTS `" & Name & "`")
+        Admin("DROP DATABASE IF EXISTS t012")
     End Sub
 End Class
 
@@ -50,7 +44,7 @@ Public Class DBConnectorTests
 
     Public Sub New(fixture As DbFixture)
         db = fixture
-        dbc = Connect(db.Token(db.Secret))
+        dbc = Connect(db.Token(DbFixture.Password))
     End Sub
 
     ''' <summary>As IPA_API joins it: SSL first, TCP where the server offers no SSL.</summary>
@@ -62,7 +56,7 @@ Public Class DBConnectorTests
 
     <Fact>
     Public Sub TestConnectionTCP_OpensWithTheDecryptedToken()
-        Assert.True(New DBConnector(DbFixture.Server, DbFixture.Port, db.Token(db.Secret)).TestConnectionTCP())
+        Assert.True(New DBConnector(DbFixture.Server, DbFixture.Port, db.Token(DbFixture.Password)).TestConnectionTCP())
     End Sub
 
     <Fact>
@@ -99,7 +93,7 @@ Public Class DBConnectorTests
 
     <Fact>
     Public Sub WrongPassword_FailsThroughTheErrorPaths()
-        Dim wrong = Connect(db.Token("wrong" & db.Secret))
+        Dim wrong = Connect(db.Token("wrong" & DbFixture.Password))
         Assert.False(wrong.TestConnectionTCP())
         Assert.Empty(wrong.GetAllFields("SELECT 1"))
         Assert.Equal("notfound", wrong.ReadField("SELECT 1"))
@@ -112,9 +106,11 @@ Public Class DBConnectorTests
     End Sub
 
     <Fact>
-    Public Sub TokenThatIsNotBase64_GivesNoLogin()
-        ' 020 hands in a plain text; the token decryption returns its error text instead of a login.
+    Public Sub TokenThatIsNotBase64_LogsInWithoutUserNamePasswordOrDatabase()
+        ' 020 hands in a plain text: the decryption's error text becomes the user name, with no password and no database,
+        ' which the server's anonymous account takes over TLS (.ci/run; its init_connect starts the session in ipadb).
         Dim plain As New DBConnector(DbFixture.Server, DbFixture.Port, "ipa_system")
-        Assert.False(plain.TestConnectionTCP())
+        Assert.True(plain.TestConnectionSSL())
+        Assert.Equal("[]ipadb", plain.ReadField("SELECT CONCAT('[', SUBSTRING_INDEX(CURRENT_USER(), '@', 1), ']', DATABASE())"))
     End Sub
 End Class

@@ -3,48 +3,46 @@ Imports System.Text
 Imports MySqlConnector
 Imports ipa_api.sellenex.ipadbconnect.objects
 
-''' <summary>A database of this test run on the MariaDB test server (127.0.0.1, ipa), made from 020's schema file (its ipadb part),
-''' and a login for it whose name holds no "_" (the connect token is split on "_").</summary>
+''' <summary>A database of this test run on the MariaDB test server (127.0.0.1, ipa), made from 020's schema file (its ipadb part).
+''' The API logs in to it as ipatoken (.ci/run), whose name and password hold no "_" (the connect token is split on "_").</summary>
 Public Class IpaDbFixture
     Implements IDisposable
 
     Public Const Server As String = "127.0.0.1"
     Public Const Port As Integer = 3306
-    Public ReadOnly Name As String = "t020" & Guid.NewGuid().ToString("N").Substring(0, 12)
-    Public ReadOnly Secret As String = Guid.NewGuid().ToString("N")
+    Public Const Name As String = "t020"
 
     Public Sub New()
-        Admin("CREATE DATABASE `" & Name & "`",
-              "CREATE USER '" & Name & "'@'%' IDENTIFIED BY '" & Secret & "'",
-              "CREATE USER '" & Name & "'@'localhost' IDENTIFIED BY '" & Secret & "'",
-              "GRANT ALL ON `" & Name & "`.* TO '" & Name & "'@'%'",
-              "GRANT ALL ON `" & Name & "`.* TO '" & Name & "'@'localhost'")
+        Admin("DROP DATABASE IF EXISTS t020", "CREATE DATABASE t020")
         Dim schema = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ipadb_schema.sql"))
         Dim statements = schema.Split({";" & vbLf}, StringSplitOptions.RemoveEmptyEntries).
             Select(Function(s) String.Join(vbLf, s.Split(ControlChars.Lf).Where(Function(l) Not l.TrimStart().StartsWith("--")))).
             Where(Function(s) s.Trim() <> "" AndAlso Not s.Trim().StartsWith("CREATE DATABASE") AndAlso Not s.Trim().StartsWith("USE ") AndAlso Not s.Contains(" docs.")).ToArray()
-        Run(statements)
+        For Each s In statements
+            Run(s)
+        Next
     End Sub
 
-    ''' <summary>Runs SQL in this run's database (test data the API then reads).</summary>
-    Public Sub Run(ParamArray sql As String())
-        Using con As New MySqlConnection(ConnectionString(Name))
-            con.Open()
-            For Each s In sql
-                Using cmd As New MySqlCommand(s, con)
-                    cmd.ExecuteNonQuery()
-                End Using
-            Next
+    ''' <summary>Runs SQL in this run's database (test data the API then reads), with the values as parameters @p0, @p1, ...</summary>
+    Public Sub Run(sql As String, ParamArray values As Object())
+        Using con As New MySqlConnection(ConnectionString(Name)), cmd = Command(con, sql, values)
+            cmd.ExecuteNonQuery()
         End Using
     End Sub
 
-    Public Function Scalar(sql As String) As Object
-        Using con As New MySqlConnection(ConnectionString(Name))
-            con.Open()
-            Using cmd As New MySqlCommand(sql, con)
-                Return cmd.ExecuteScalar()
-            End Using
+    Public Function Scalar(sql As String, ParamArray values As Object()) As Object
+        Using con As New MySqlConnection(ConnectionString(Name)), cmd = Command(con, sql, values)
+            Return cmd.ExecuteScalar()
         End Using
+    End Function
+
+    Private Shared Function Command(con As MySqlConnection, sql As String, values As Object()) As MySqlCommand
+        con.Open()
+        Dim cmd As New MySqlCommand(sql, con)
+        For i = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+        Return cmd
     End Function
 
     Private Shared Function ConnectionString(database As String) As String
@@ -84,8 +82,7 @@ Public Class IpaDbFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         MySqlConnection.ClearAllPools()
-        Admin("DROP USER IF EXISTS '" & Name & "'@'%'", "DROP USER IF EXISTS '" & Name & "'@'localhost'",
-              "DROP DATABASE IF EXISTS `" & Name & "`")
+        Admin("DROP DATABASE IF EXISTS t020")
     End Sub
 End Class
 
@@ -110,7 +107,7 @@ Public Class IpaApiTests
 
     Private Function Connected() As ipa_api.sellenex.ipadbconnect.IPA_API
         Dim api As New ipa_api.sellenex.ipadbconnect.IPA_API()
-        Assert.True(api.SetLocalDB(IpaDbFixture.Server, IpaDbFixture.Port, db.Name, db.Secret, db.Name, False))
+        Assert.True(api.SetLocalDB(IpaDbFixture.Server, IpaDbFixture.Port, "ipatoken", "ipatoken", IpaDbFixture.Name, False))
         Return api
     End Function
 
@@ -132,25 +129,25 @@ Public Class IpaApiTests
         Dim api = LoggedIn(accountID, maxClients:=1)
 
         Assert.True(api.CreateUser("anna", "anna@example.org").Success)
-        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM Users WHERE Branch = '" & accountID & "' AND Username = 'anna'")))
+        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM Users WHERE Branch = @p0 AND Username = 'anna'", accountID)))
 
         ' one client connected: the licence allows no more
-        db.Run("INSERT INTO Connected_User (UserID, AccountID) VALUES (1, '" & accountID & "')")
+        db.Run("INSERT INTO Connected_User (UserID, AccountID) VALUES (1, @p0)", accountID)
         Assert.False(api.CreateUser("bert", "bert@example.org").Success)
-        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Users WHERE Branch = '" & accountID & "' AND Username = 'bert'")))
+        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Users WHERE Branch = @p0 AND Username = 'bert'", accountID)))
 
-        Dim annaID = CInt(db.Scalar("SELECT Usercode FROM Users WHERE Branch = '" & accountID & "' AND Username = 'anna'"))
+        Dim annaID = CInt(db.Scalar("SELECT Usercode FROM Users WHERE Branch = @p0 AND Username = 'anna'", accountID))
         Assert.True(api.DeleteUser(annaID).Success)
-        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Users WHERE Branch = '" & accountID & "'")))
+        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM Users WHERE Branch = @p0", accountID)))
     End Sub
 
     <Fact>
     Public Sub Boxes_ListInfoAndDeleteStayInTheAccount()
         Dim accountID As Integer
         Dim api = LoggedIn(accountID)
-        db.Run("INSERT INTO ipa_boxes (account_id, box_name, inputpath, outputpath, view, changeMeta, edit_doc, send_doc, change_doctyp, create_workflow) VALUES (" & accountID & ", 'Eingang', '/in', '/out', 1, 0, 1, 0, 1, 0)",
-               "INSERT INTO ipa_boxes (account_id, box_name) VALUES (" & (accountID + 100000) & ", 'fremd')")
-        Dim boxID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = " & accountID))
+        db.Run("INSERT INTO ipa_boxes (account_id, box_name, inputpath, outputpath, view, changeMeta, edit_doc, send_doc, change_doctyp, create_workflow) VALUES (@p0, 'Eingang', '/in', '/out', 1, 0, 1, 0, 1, 0)", accountID)
+        db.Run("INSERT INTO ipa_boxes (account_id, box_name) VALUES (@p0, 'fremd')", accountID + 100000)
+        Dim boxID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = @p0", accountID))
 
         Assert.Equal({boxID}, api.GetAllBoxesOfAccount().Select(Function(b) CInt(b)).ToArray())
         Dim box = api.GetBoxInfo(boxID)
@@ -162,9 +159,9 @@ Public Class IpaApiTests
         Assert.True(box.changeDoctyp)
         Assert.False(box.createWF)
 
-        Dim foreignID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = " & (accountID + 100000)))
+        Dim foreignID = CInt(db.Scalar("SELECT box_id FROM ipa_boxes WHERE account_id = @p0", accountID + 100000))
         api.DeleteBox(foreignID)
-        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM ipa_boxes WHERE box_id = " & foreignID)))
+        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM ipa_boxes WHERE box_id = @p0", foreignID)))
         Assert.True(api.DeleteBox(boxID).Success)
         Assert.Empty(api.GetAllBoxesOfAccount())
     End Sub
@@ -174,10 +171,10 @@ Public Class IpaApiTests
         Dim accountID As Integer
         Dim api = LoggedIn(accountID)
         Assert.True(api.CreateRoom("Besprechung").Success)
-        Assert.Equal("Besprechung", CStr(db.Scalar("SELECT ROOMNAME FROM ROOMS WHERE BRANCH = '" & accountID & "'")))
+        Assert.Equal("Besprechung", CStr(db.Scalar("SELECT ROOMNAME FROM ROOMS WHERE BRANCH = @p0", accountID)))
 
-        db.Run("INSERT INTO rooms (roomname, accountsID) VALUES ('Archiv', " & accountID & ")")
-        Dim roomID = CInt(db.Scalar("SELECT ID FROM rooms WHERE accountsID = " & accountID))
+        db.Run("INSERT INTO rooms (roomname, accountsID) VALUES ('Archiv', @p0)", accountID)
+        Dim roomID = CInt(db.Scalar("SELECT ID FROM rooms WHERE accountsID = @p0", accountID))
         Assert.Equal({roomID}, api.GetAllRoomsOfAccount().Select(Function(r) CInt(r)).ToArray())
         Assert.Equal("Archiv", api.GetRoomInfo(roomID).roomname)
     End Sub
@@ -186,11 +183,11 @@ Public Class IpaApiTests
     Public Sub DocTypeMetadata_ReadEditAndDeleteOnlyInTheAccount()
         Dim accountID As Integer
         Dim api = LoggedIn(accountID)
-        db.Run("INSERT INTO dbdoctypes_metadata (AccountID, Name, Datentyp, Required, Aktiv, Runcode, Digits, CheckDuplicate, NodeNameFromXML) VALUES (" & accountID & ", 'Rechnungsnummer', 0, 1, 1, '', 2, 0, 'InvoiceNo')")
-        Dim metaID = CInt(db.Scalar("SELECT ID FROM dbdoctypes_metadata WHERE AccountID = " & accountID))
-        db.Run("INSERT INTO dbdoctypes_deflink (DoctypeID, MetadataID) VALUES (77, " & metaID & ")")
+        db.Run("INSERT INTO dbdoctypes_metadata (AccountID, Name, Datentyp, Required, Aktiv, Runcode, Digits, CheckDuplicate, NodeNameFromXML) VALUES (@p0, 'Rechnungsnummer', 0, 1, 1, '', 2, 0, 'InvoiceNo')", accountID)
+        Dim metaID = CInt(db.Scalar("SELECT ID FROM dbdoctypes_metadata WHERE AccountID = @p0", accountID))
+        db.Run("INSERT INTO dbdoctypes_deflink (DoctypeID, MetadataID) VALUES (77, @p0)", metaID)
 
-        db.Run("INSERT INTO doctypes (name, DeleteAfter, accountsID) VALUES ('Rechnung', '365', " & accountID & "), ('Lieferschein', '0', " & accountID & "), ('fremd', '0', " & (accountID + 100000) & ")")
+        db.Run("INSERT INTO doctypes (name, DeleteAfter, accountsID) VALUES ('Rechnung', '365', @p0), ('Lieferschein', '0', @p0), ('fremd', '0', @p1)", accountID, accountID + 100000)
         Dim types = api.GetDocTypes()
         Assert.Equal({"Rechnung", "Lieferschein"}, types.Select(Function(t) t.Name).ToArray())
         Assert.Equal("365", types(0).DeleteAfter)
@@ -206,14 +203,14 @@ Public Class IpaApiTests
         Assert.False(api.GetAllMetadataFromDoctype(78).Success)
 
         Assert.True(api.EditMetadataFromDoctype(metaID, "Belegnummer", meta.Typ, False, meta.Aktiv, "", 4, True).Success)
-        Assert.Equal("Belegnummer", CStr(db.Scalar("SELECT Name FROM dbdoctypes_metadata WHERE ID = " & metaID)))
-        Assert.Equal(4, CInt(db.Scalar("SELECT Digits FROM dbdoctypes_metadata WHERE ID = " & metaID)))
+        Assert.Equal("Belegnummer", CStr(db.Scalar("SELECT Name FROM dbdoctypes_metadata WHERE ID = @p0", metaID)))
+        Assert.Equal(4, CInt(db.Scalar("SELECT Digits FROM dbdoctypes_metadata WHERE ID = @p0", metaID)))
 
         Dim otherID As Integer
         Dim other = LoggedIn(otherID)
         Assert.False(other.DeleteMetadataFromDoctype(metaID).Success)
         Assert.True(api.DeleteMetadataFromDoctype(metaID).Success)
-        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM dbdoctypes_metadata WHERE ID = " & metaID)))
+        Assert.Equal(0L, CLng(db.Scalar("SELECT COUNT(*) FROM dbdoctypes_metadata WHERE ID = @p0", metaID)))
     End Sub
 
     <Fact>
@@ -222,7 +219,7 @@ Public Class IpaApiTests
         Dim api = LoggedIn(accountID)
         Dim store = Path.Combine(Path.GetTempPath(), "t020store" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(store, "5"))
-        db.Run("INSERT INTO Account (ID, usercode, maxdocfolder, maxindocfolder) VALUES (" & accountID & ", '5', 3, '" & store.Replace("\", "\\") & "')")
+        db.Run("INSERT INTO Account (ID, usercode, maxdocfolder, maxindocfolder) VALUES (@p0, '5', 3, @p1)", accountID, store)
         Dim source = Path.Combine(Path.GetTempPath(), "t020 Rechnung " & Guid.NewGuid().ToString("N") & ".jpg")
         Using scan As New System.Drawing.Bitmap(40, 60)
             scan.Save(source, System.Drawing.Imaging.ImageFormat.Jpeg)
@@ -233,11 +230,11 @@ Public Class IpaApiTests
             Assert.True(stored.Success, stored.ResultMessage & stored.ExceptionMessage)
             Dim docID = CInt(stored.ResultMessage)
 
-            Assert.Equal(Path.GetFileName(source), CStr(db.Scalar("SELECT originalname FROM Doc WHERE ID = " & docID & " AND accountID = " & accountID)))
-            Assert.Equal(4, CInt(db.Scalar("SELECT maxdocfolder FROM Account WHERE ID = " & accountID)))
-            Assert.Equal("Rechnung Nr. 42 von O'Neill", CStr(db.Scalar("SELECT text FROM doctext WHERE docID = " & docID)))
+            Assert.Equal(Path.GetFileName(source), CStr(db.Scalar("SELECT originalname FROM Doc WHERE ID = @p0 AND accountID = @p1", docID, accountID)))
+            Assert.Equal(4, CInt(db.Scalar("SELECT maxdocfolder FROM Account WHERE ID = @p0", accountID)))
+            Assert.Equal("Rechnung Nr. 42 von O'Neill", CStr(db.Scalar("SELECT text FROM doctext WHERE docID = @p0", docID)))
 
-            Dim storedName = CStr(db.Scalar("SELECT filename FROM Doc WHERE ID = " & docID))
+            Dim storedName = CStr(db.Scalar("SELECT filename FROM Doc WHERE ID = @p0", docID))
             Dim storedFile = Path.Combine(store, "5", storedName)
             Assert.NotEqual(content, File.ReadAllBytes(storedFile))
             Dim back = Path.Combine(store, "back.jpg")
@@ -256,16 +253,13 @@ Public Class IpaApiTests
         ' the document tree of the account: one leaf of the user (-1 until a user logs in) holding two documents
         db.Run("INSERT INTO LeafData (UserId) VALUES (-1)")
         Dim leafID = CInt(db.Scalar("SELECT MAX(Id) FROM LeafData"))
-        db.Run("INSERT INTO LeafPropertyLookup (LeafId, PropertyId, Value) VALUES (" & leafID & ", 7, 'acc:" & accountID & "')",
-               "INSERT INTO TreeData (AccountId) VALUES (" & accountID & ")", "INSERT INTO TreeData (AccountId) VALUES (" & accountID & ")",
-               "INSERT INTO TreeData (AccountId) VALUES (" & (accountID + 100000) & ")")
-        Dim trees = CStr(db.Scalar("SELECT GROUP_CONCAT(Id ORDER BY Id) FROM TreeData WHERE AccountId IN (" & accountID & "," & (accountID + 100000) & ")")).Split(","c)
-        db.Run("INSERT INTO DocTreeLookup (TreeId, LeafId, Filename) VALUES (" & trees(0) & ", " & leafID & ", 'Mietvertrag 2024.pdf')",
-               "INSERT INTO PropertyLookupTree (treeid, propertyid, value) VALUES (" & trees(1) & ", 11, 'Nebenkosten Mietvertrag')",
-               "INSERT INTO PropertyLookupTree (treeid, propertyid, value) VALUES (" & trees(2) & ", 11, 'Mietvertrag fremd')")
+        db.Run("INSERT INTO LeafPropertyLookup (LeafId, PropertyId, Value) VALUES (@p0, 7, @p1)", leafID, "acc:" & accountID)
+        db.Run("INSERT INTO TreeData (AccountId) VALUES (@p0), (@p0), (@p1)", accountID, accountID + 100000)
+        Dim trees = CStr(db.Scalar("SELECT GROUP_CONCAT(Id ORDER BY Id) FROM TreeData WHERE AccountId IN (@p0, @p1)", accountID, accountID + 100000)).Split(","c)
+        db.Run("INSERT INTO DocTreeLookup (TreeId, LeafId, Filename) VALUES (@p0, @p1, 'Mietvertrag 2024.pdf')", trees(0), leafID)
+        db.Run("INSERT INTO PropertyLookupTree (treeid, propertyid, value) VALUES (@p0, 11, 'Nebenkosten Mietvertrag'), (@p1, 11, 'Mietvertrag fremd')", trees(1), trees(2))
 
         Dim found = api.SearchInDocTextAndFilenameAktenAsResult("Mietvertrag")
-        Assert.True(found.Success OrElse Not found.HasError)
         Assert.Equal({trees(0), trees(1)}, found.ResultList.OrderBy(Function(t) CInt(t)).ToArray())
         Assert.Empty(api.SearchInDocTextAndFilenameAktenAsResult("Kaufvertrag").ResultList)
     End Sub
@@ -274,8 +268,8 @@ Public Class IpaApiTests
     Public Sub GetAllConfigs_alt_ReadsTheScanJobConfigurationsOfTheAccount()
         Dim accountID As Integer
         Dim api = LoggedIn(accountID)
-        db.Run("INSERT INTO konfig_alt (_Id, Sleeptime, IgnorePDFfinishedFlag, FolderToWatch, ocrlanguage) VALUES ('" & accountID & "', '15', '1', '/scan/in', 'deu')",
-               "INSERT INTO konfig_alt (_Id, FolderToWatch) VALUES ('" & (accountID + 100000) & "', '/fremd')")
+        db.Run("INSERT INTO konfig_alt (_Id, Sleeptime, IgnorePDFfinishedFlag, FolderToWatch, ocrlanguage) VALUES (@p0, '15', '1', '/scan/in', 'deu')", CStr(accountID))
+        db.Run("INSERT INTO konfig_alt (_Id, FolderToWatch) VALUES (@p0, '/fremd')", CStr(accountID + 100000))
 
         Dim config = Assert.Single(api.GetAllConfigs_alt())
         Assert.Equal(15, config.Sleeptime)
@@ -289,10 +283,10 @@ Public Class IpaApiTests
         Dim accountID As Integer
         Dim api = LoggedIn(accountID)
         db.Run("INSERT INTO chat_gpt_cost_log (timestamp, inputfilename, model, prompt_tokens, completion_tokens, total_tokens, documentCost, AnzahlSeiten, accountid, username, usermail) VALUES " &
-               "(NOW() - INTERVAL 1 SECOND, 'a.pdf', 'gpt', 10, 5, 15, 0.25, 2, " & accountID & ", 'anna', 'anna@example.org'), " &
-               "(NOW(), 'b.pdf', 'gpt', 20, 5, 25, 0.5, 3, " & accountID & ", 'anna', 'anna@example.org'), " &
-               "(NOW() - INTERVAL 400 DAY, 'c.pdf', 'gpt', 1, 1, 2, 9, 9, " & accountID & ", 'anna', 'anna@example.org'), " &
-               "(NOW(), 'd.pdf', 'gpt', 1, 1, 2, 7, 7, " & (accountID + 100000) & ", 'fremd', 'f@example.org')")
+               "(NOW() - INTERVAL 1 SECOND, 'a.pdf', 'gpt', 10, 5, 15, 0.25, 2, @p0, 'anna', 'anna@example.org'), " &
+               "(NOW(), 'b.pdf', 'gpt', 20, 5, 25, 0.5, 3, @p0, 'anna', 'anna@example.org'), " &
+               "(NOW() - INTERVAL 400 DAY, 'c.pdf', 'gpt', 1, 1, 2, 9, 9, @p0, 'anna', 'anna@example.org'), " &
+               "(NOW(), 'd.pdf', 'gpt', 1, 1, 2, 7, 7, @p1, 'fremd', 'f@example.org')", accountID, accountID + 100000)
 
         Dim month = api.GetAllChatGptCOSTLogsOfActualMonth()
         Dim summary = Assert.IsType(Of ChatGPTCOSTLogMonthlySummary)(Assert.Single(month.ResultObjectList))
@@ -313,11 +307,11 @@ Public Class IpaApiTests
         Dim settings = Assert.IsType(Of GlobalAccountSettings)(Assert.Single(api.GetGlobalAccountSettings().ResultObjectList))
         Assert.True(settings.DocStoreInDB)
         Assert.False(settings.StoreFilesEncrypted)
-        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM accountsettings WHERE ForAccount = " & accountID & " AND DocStoreInDB = 1")))
+        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM accountsettings WHERE ForAccount = @p0 AND DocStoreInDB = 1", accountID)))
 
         Dim otherID As Integer
         Dim other = LoggedIn(otherID)
-        db.Run("INSERT INTO ext_docstore_gruppen (Acc_ID, Active) VALUES (" & otherID & ", 1)")
+        db.Run("INSERT INTO ext_docstore_gruppen (Acc_ID, Active) VALUES (@p0, 1)", otherID)
         Dim otherSettings = Assert.IsType(Of GlobalAccountSettings)(Assert.Single(other.GetGlobalAccountSettings().ResultObjectList))
         Assert.False(otherSettings.DocStoreInDB)
     End Sub

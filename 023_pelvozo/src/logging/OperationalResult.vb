@@ -13,6 +13,12 @@ Namespace logging
         Public Property ResultList As New List(Of String)
         Public Property ResultObjectList As New List(Of Object)
         Public Property Result As T
+        ''' <summary>The result's message: ResultMessage, or ExceptionMessage where no ResultMessage was set.</summary>
+        Public ReadOnly Property Message As String
+            Get
+                Return If(String.IsNullOrEmpty(ResultMessage), ExceptionMessage, ResultMessage)
+            End Get
+        End Property
     End Class
 
 End Namespace
