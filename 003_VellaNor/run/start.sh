@@ -28,4 +28,4 @@ CONFIG
 if [ -f "$lock" ] && ! kill -0 "$(cat "$lock" 2>/dev/null)" 2>/dev/null; then rm -f "$lock"; fi
 cd "$bin"
 echo "log: $data/log/tasklog.txt"
-MONO_IOMAP=all exec mono-service --no-daemon -l:"$lock" VellaNor.exe "${1:-DEBUG}"
+MONO_IOMAP=all LANG=en_US.ISO-8859-1 exec mono-service --no-daemon -l:"$lock" VellaNor.exe "${1:-DEBUG}"

@@ -10,4 +10,4 @@ mkdir -p /etc/mono/registry/LocalMachine/software/obvizo/ipa /tmp/ipa017/in
 cp "$here/ipa-registry-values.xml" /etc/mono/registry/LocalMachine/software/obvizo/ipa/values.xml
 cp "$here/Config.ini" "${bin}Config.ini"
 cd "$bin"
-MONO_IOMAP=all exec mono-service --no-daemon -l:/tmp/ipa017.lock IPA-Server.exe "${1:-debug}"
+MONO_IOMAP=all LANG=en_US.ISO-8859-1 exec mono-service --no-daemon -l:/tmp/ipa017.lock IPA-Server.exe "${1:-debug}"
