@@ -159,7 +159,7 @@ Public Class ZoneOCRSelector
             Else
                 BlankConfidence = 0
             End If
-            Select Case txbSelectedOCRZone.Text
+            Select Case "PDFTRON" & txbSelectedOCRZone.Text
                 Case "PDFTRON1"
                     Form1.txbOCRZone1Coordinates.Text = OCRZoneleft & "|" & OCRZonetop & "|" & OCRZonewidth & "|" & OCRZoneheight & "|" & ActualPage & "|" & BlankConfidence.ToString
                     Form1.txbOCRZone1RegEx.Text = txbPattern.Text
@@ -258,7 +258,7 @@ Public Class ZoneOCRSelector
                 End If
                 Exit Sub
             End If
-            Select Case txbSelectedOCRZone.Text
+            Select Case "PDFTRON" & txbSelectedOCRZone.Text
                 Case "PDFTRON1"
                     OCRZoneLanguage = Form1.ddlOCRZone1Language.SelectedItem
                 Case "PDFTRON2"

@@ -72,7 +72,7 @@ Partial Public Class Form1
             lblAiBudget.Text = doppelpunkt & AiBudget & " $"
 
             result = _ipaApi.GetAllChatGptCOSTLogsOfActualMonth()
-            lblAiCost.Text = cost & result.ResultObjectList.Item(0).allCostMonth2.ToString() & " $"
+            lblAiCost.Text = cost & result.ResultObjectList.Item(0).TotalCost.ToString() & " $"
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

@@ -272,7 +272,7 @@ Partial Public Class OCR_routines
 
                 Dim ff As New GdPicturePDF
                 ff.LoadFromFile(temppdf, False)
-                ff.SetMeasurementUnit(PdfMeasurementUnit.Inch)
+                ff.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitInch)
 
                 Dim zoneheight As Single
                 Dim zonewidth As Single
@@ -440,7 +440,7 @@ Partial Public Class OCR_routines
 
                 Dim ff As New GdPicturePDF
                 ff.LoadFromFile(temppdf, False)
-                ff.SetMeasurementUnit(PdfMeasurementUnit.Inch)
+                ff.SetMeasurementUnit(PdfMeasurementUnit.PdfMeasurementUnitInch)
 
                 Dim zoneheight As Single
                 Dim zonewidth As Single

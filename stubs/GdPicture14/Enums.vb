@@ -65,7 +65,6 @@ End Enum
 Public Enum PdfMeasurementUnit
     PdfMeasurementUnitPoint = 0
     PdfMeasurementUnitInch = 1
-    Inch = 1
     PdfMeasurementUnitMillimeter = 2
     PdfMeasurementUnitCentimeter = 3
 End Enum

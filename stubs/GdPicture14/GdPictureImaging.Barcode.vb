@@ -71,7 +71,7 @@ Partial Public Class GdPictureImaging
                                             Dim off = If(res.ResultMetadata IsNot Nothing AndAlso res.ResultMetadata.ContainsKey(ResultMetadataType.OTHER), CType(res.ResultMetadata(ResultMetadataType.OTHER), Point), Point.Empty)
                                             Dim x0 = CInt(pts.Min(Function(p) p.X)) + r.Left + off.X, x1 = CInt(pts.Max(Function(p) p.X)) + r.Left + off.X
                                             Dim y0 = CInt(pts.Min(Function(p) p.Y)) + r.Top + off.Y, y1 = CInt(pts.Max(Function(p) p.Y)) + r.Top + off.Y
-                                            h.Corners = {New Point(x0, y0), New Point(x1, y0), New Point(x0, y1), New Point(x1, y1)}
+                                            h.Corners = {New Point(x0, y0), New Point(x1, y0), New Point(x1, y1), New Point(x0, y1)}
                                             If pts.Length >= 2 Then h.Skew = CSng(Math.Atan2(pts(1).Y - pts(0).Y, pts(1).X - pts(0).X) * 180 / Math.PI)
                                             h.Modules = SymbolModules(part, res.BarcodeFormat, New Rectangle(x0 - r.Left, y0 - r.Top, x1 - x0, y1 - y0))
                                         Else
@@ -104,20 +104,24 @@ Partial Public Class GdPictureImaging
     ''' <summary>
     ''' All codes on the bitmap. ZXing's Data Matrix detector looks from the middle of the picture outwards, so when the
     ''' whole picture gives nothing (or fewer than wanted, when wanted > 0), overlapping tiles (2x2 up to 8x8) are read too.
-    ''' Each result carries its tile offset.
+    ''' A 1D code read in a tile is kept only when it reads alike with the picture around it. Each result carries its
+    ''' tile offset.
     ''' </summary>
     Private Shared Function FindCodes(reader As BarcodeReader, b As Bitmap, wanted As Integer) As List(Of Result)
         Dim l As New List(Of Result)
-        Dim add = Sub(found As Result(), off As Point)
+        Dim add = Sub(found As Result(), tile As Rectangle)
                       If found Is Nothing Then Return
                       For Each res In found
+                          Dim oneD = OneDMap.Any(Function(m) m.Item2 = res.BarcodeFormat)
+                          If oneD Then Upright(res, tile.Width)
                           If l.Any(Function(x) x.Text = res.Text AndAlso x.BarcodeFormat = res.BarcodeFormat) Then Continue For
-                          res.putMetadata(ResultMetadataType.OTHER, off)
+                          If oneD AndAlso tile.Size <> b.Size AndAlso Not ReadsAlike(reader, b, res, tile.Location) Then Continue For
+                          res.putMetadata(ResultMetadataType.OTHER, tile.Location)
                           l.Add(res)
                       Next
                   End Sub
         Dim enough = Function() If(wanted > 0, l.Count >= wanted, l.Count > 0)
-        add(reader.DecodeMultiple(b), Point.Empty)
+        add(reader.DecodeMultiple(b), New Rectangle(Point.Empty, b.Size))
         If enough() Then Return l
         For n = 2 To 8
             Dim tw = b.Width * 2 \ (n + 1), th = b.Height * 2 \ (n + 1)
@@ -125,13 +129,41 @@ Partial Public Class GdPictureImaging
                 For ix = 0 To n - 1
                     Dim tile As New Rectangle(ix * (b.Width - tw) \ (n - 1), iy * (b.Height - th) \ (n - 1), tw, th)
                     Using part = Px.Crop(b, tile)
-                        If part IsNot Nothing Then add(reader.DecodeMultiple(part), tile.Location)
+                        If part IsNot Nothing Then add(reader.DecodeMultiple(part), tile)
                     End Using
                 Next
             Next
             If enough() Then Exit For
         Next
         Return l
+    End Function
+
+    ''' <summary>A 1D code that ZXing found only on the picture turned a quarter (orientation 90 or 270) has its points on
+    ''' the turned picture: they are put back on the picture of the given width.</summary>
+    Private Shared Sub Upright(res As Result, width As Integer)
+        Dim o As Object = Nothing
+        If res.ResultPoints Is Nothing OrElse res.ResultMetadata Is Nothing OrElse Not res.ResultMetadata.TryGetValue(ResultMetadataType.ORIENTATION, o) OrElse CInt(o) Mod 180 = 0 Then Return
+        For i = 0 To res.ResultPoints.Length - 1
+            Dim p = res.ResultPoints(i)
+            If p IsNot Nothing Then res.ResultPoints(i) = New ResultPoint(width - 1 - p.Y, p.X)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Whether the picture around a 1D code read in a tile (the code's length to each side along it) reads as the same
+    ''' code: where a tile edge cut across the bars, the piece reads as a shorter code that the whole does not give.
+    ''' </summary>
+    Private Shared Function ReadsAlike(reader As BarcodeReader, b As Bitmap, res As Result, off As Point) As Boolean
+        Dim pts = If(res.ResultPoints, New ResultPoint() {}).Where(Function(p) p IsNot Nothing).ToArray()
+        If pts.Length < 2 Then Return False
+        Dim x0 = CInt(pts.Min(Function(p) p.X)) + off.X, x1 = CInt(pts.Max(Function(p) p.X)) + off.X
+        Dim y0 = CInt(pts.Min(Function(p) p.Y)) + off.Y, y1 = CInt(pts.Max(Function(p) p.Y)) + off.Y
+        Dim span = Math.Max(x1 - x0, y1 - y0)
+        Dim around = If(x1 - x0 >= y1 - y0, Rectangle.FromLTRB(x0 - span, y0 - span \ 4, x1 + span, y1 + span \ 4), Rectangle.FromLTRB(x0 - span \ 4, y0 - span, x1 + span \ 4, y1 + span))
+        Using part = Px.Crop(b, around)
+            If part Is Nothing Then Return False
+            Return If(reader.DecodeMultiple(part), New Result() {}).Any(Function(x) x.Text = res.Text AndAlso x.BarcodeFormat = res.BarcodeFormat)
+        End Using
     End Function
 
     ' ---- 1D ----

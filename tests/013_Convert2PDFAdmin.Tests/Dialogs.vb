@@ -9,6 +9,8 @@ Friend Class DialogAnswers
     Private ReadOnly tick As New Timer With {.Interval = 300}
     Private ReadOnly texts As New Queue(Of String)
     Public Property Answered As Integer
+    ''' <summary>The texts of the message boxes answered (Mono's message box keeps it in msgbox_text).</summary>
+    Public ReadOnly Property Shown As New List(Of String)
 
     Public Sub New(ParamArray typed() As String)
         For Each t In typed
@@ -37,6 +39,8 @@ Friend Class DialogAnswers
             Dim ok = cs.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "Open" OrElse b.Text = "OK" OrElse b.Text = "Yes")
             If ok Is Nothing Then Continue For
             Answered += 1
+            Dim msg = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If msg IsNot Nothing Then Shown.Add(CStr(msg.GetValue(f)))
             GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ok, {EventArgs.Empty})
         Next
     End Sub

@@ -1,5 +1,8 @@
 ' Zone OCR of the zone selector (ZoneOCRSelector's test button → OCR_functions.OCR_Zone_PicturePDF):
 ' the text inside a rectangle (inches) on page 1 of a PDF. The PDF is made here; OCR runs on tesseract.
+' Form1's "OCR zone n" button opens the selector on the zone's settings; its Save Zone writes them back.
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports Convert2PDF_Admin
 Imports GdPicture14
 
@@ -29,6 +32,42 @@ Public Class ZoneOcrTests
         Assert.False(r.HasError OrElse r.HasException, r.ResultMessage & r.ExceptionMessage)
         Assert.Contains("4711", r.Result)
         Assert.DoesNotContain("9999", r.Result)
+    End Sub
+
+    <Fact>
+    Public Sub AZoneDrawnInTheSelectorIsTestedAndSavedIntoItsZone()
+        Dim file = MadePdf()
+        Dim main = DefaultForm1()
+        main.OCRZoneChosenFile = file
+        main.ddlOCRZone1Language.Items.Add("eng") ' the language lists are empty in this build
+        main.ddlOCRZone1Language.SelectedIndex = 0
+        main.txbOCRZone1RegEx.Text = "\d+"
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main.btnOCRZone1, {EventArgs.Empty})
+        Dim forms = GetType(Form1).Assembly.GetType("Convert2PDF_Admin.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim sel = CType(forms.GetType().GetProperty("ZoneOCRSelector").GetValue(forms), ZoneOCRSelector)
+        Assert.Equal("\d+", sel.txbPattern.Text)
+        sel.txbPattern.Text = "INVOICE (\d+)"
+        sel.txbGroup.Text = "1"
+
+        ' drag over 0.8 to 6.8 inches across and 0.8 to 2.0 down on the shown page
+        Dim v = sel.GdViewer1, dpi = v.HorizontalResolution, z = v.Zoom
+        Dim ox = Math.Max(0, (v.ClientSize.Width - 8.5 * dpi * z) / 2), oy = Math.Max(0, (v.ClientSize.Height - 11 * dpi * z) / 2)
+        Dim at = Function(x As Double, y As Double) New MouseEventArgs(MouseButtons.Left, 1, CInt(ox + x * dpi * z), CInt(oy + y * dpi * z), 0)
+        For Each s In {Tuple.Create("OnMouseDown", at(0.8, 0.8)), Tuple.Create("OnMouseMove", at(6.8, 2.0)), Tuple.Create("OnMouseUp", at(6.8, 2.0))}
+            v.GetType().GetMethod(s.Item1, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(v, {s.Item2})
+        Next
+        Using answers As New DialogAnswers()
+            sel.btnTestResult.PerformClick()
+            Assert.Equal({"4711"}, answers.Shown)
+        End Using
+        sel.btnSaveZone.PerformClick()
+        IO.File.Delete(file)
+        Assert.Equal("INVOICE (\d+)", main.txbOCRZone1RegEx.Text)
+        Assert.Equal("1", main.txbOCRZone1RegExGroup.Text)
+        Dim c = main.txbOCRZone1Coordinates.Text.Split("|"c)
+        Assert.Equal({"1", "0"}, c.Skip(4))
+        Assert.InRange(CDbl(c(0)), 0.75, 0.85)
+        Assert.InRange(CDbl(c(2)), 5.9, 6.1)
     End Sub
 
     <Fact>

@@ -90,6 +90,15 @@ Public Class Form1Tests
             Assert.Contains("Barcode1DReaderCode128", found)
             Assert.Contains("- Version : 1" & Microsoft.VisualBasic.vbLf & "- Value : QR-016", found)
             Assert.Contains("Value : DM-016", found)
+            ' each code is outlined by a frame along its sides: on the QR code's middle row, red at its sides only
+            Dim png = file & ".scanned.png"
+            Field(Of GdPictureImaging)(f, "GdPictureDocument").SaveAsPNG(Field(Of Integer)(f, "_LoadedImageId"), png)
+            Using scanned As New Bitmap(png)
+                Dim red = Enumerable.Range(60, 250).Where(Function(x) scanned.GetPixel(x, 185).R > 150 AndAlso scanned.GetPixel(x, 185).G < 100).ToList()
+                Assert.NotEmpty(red)
+                Assert.DoesNotContain(red, Function(x) x > 150 AndAlso x < 220)
+            End Using
+            IO.File.Delete(png)
 
             ' only the chosen families are read (on the picture opened again: the scan outlined the codes in red)
             RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
@@ -103,6 +112,42 @@ Public Class Form1Tests
 
             f.QRCheckBox.Checked = False
             Assert.Equal({"No barcode type selected."}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub TwoOneDCodesAreReportedOnceEachAndOutlinedInTheViewer()
+        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
+        Using b As New Bitmap(1240, 1754), g = Graphics.FromImage(b)
+            g.Clear(Color.White)
+            For Each c In {Tuple.Create("12345678901231", 150, 200), Tuple.Create("98765432109876", 400, 1200)}
+                Dim writer As New BarcodeWriter With {.Format = BarcodeFormat.ITF, .Options = New Common.EncodingOptions With {.Width = 200, .Height = 80, .Margin = 10}}
+                Using code = writer.Write(c.Item1)
+                    g.DrawImage(code, c.Item2, c.Item3)
+                End Using
+            Next
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
+            f.OneDBarcodesCheckBox.Checked = True
+            f.Barcode1DType4CheckBox.Checked = True
+            f.MaxBarcodesUpDown.Value = 5
+            Assert.Equal(New String() {}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
+            Dim r = Application.OpenForms.OfType(Of barcode_recognition.BarcodeResults)().Single()
+            Dim found = r.ResultsPanel.Controls.OfType(Of barcode_recognition.SingleBarcodeInfo)().Select(Function(s) s.InfoText.Text).ToList()
+            r.Close()
+            Assert.Equal(2, found.Count)
+            Assert.Single(found.Where(Function(t) t.Contains("Value : 12345678901231")))
+            Assert.Single(found.Where(Function(t) t.Contains("Value : 98765432109876")))
+
+            ' the viewer shows the image as the scan left it, with the red outlines
+            Using shown As New Bitmap(f.Viewer.Width, f.Viewer.Height)
+                f.Viewer.DrawToBitmap(shown, New Rectangle(Point.Empty, shown.Size))
+                Assert.Contains(Enumerable.Range(0, shown.Width * shown.Height), Function(i) shown.GetPixel(i Mod shown.Width, i \ shown.Width).R > shown.GetPixel(i Mod shown.Width, i \ shown.Width).G + 40)
+            End Using
         End Using
         IO.File.Delete(file)
     End Sub
