@@ -69,11 +69,10 @@ Partial Public Class GdPictureImaging
                                         Dim pts = If(res.ResultPoints, New ResultPoint() {}).Where(Function(p) p IsNot Nothing).ToArray()
                                         If pts.Length > 0 Then
                                             Dim off = If(res.ResultMetadata IsNot Nothing AndAlso res.ResultMetadata.ContainsKey(ResultMetadataType.OTHER), CType(res.ResultMetadata(ResultMetadataType.OTHER), Point), Point.Empty)
-                                            Dim x0 = CInt(pts.Min(Function(p) p.X)) + r.Left + off.X, x1 = CInt(pts.Max(Function(p) p.X)) + r.Left + off.X
-                                            Dim y0 = CInt(pts.Min(Function(p) p.Y)) + r.Top + off.Y, y1 = CInt(pts.Max(Function(p) p.Y)) + r.Top + off.Y
-                                            h.Corners = {New Point(x0, y0), New Point(x1, y0), New Point(x1, y1), New Point(x0, y1)}
+                                            Dim box = Bounds(pts, New Point(r.Left + off.X, r.Top + off.Y))
+                                            h.Corners = {box.Location, New Point(box.Right, box.Top), New Point(box.Right, box.Bottom), New Point(box.Left, box.Bottom)}
                                             If pts.Length >= 2 Then h.Skew = CSng(Math.Atan2(pts(1).Y - pts(0).Y, pts(1).X - pts(0).X) * 180 / Math.PI)
-                                            h.Modules = SymbolModules(part, res.BarcodeFormat, New Rectangle(x0 - r.Left, y0 - r.Top, x1 - x0, y1 - y0))
+                                            h.Modules = SymbolModules(part, res.BarcodeFormat, New Rectangle(box.Left - r.Left, box.Top - r.Top, box.Width, box.Height))
                                         Else
                                             h.Corners = New Point(3) {}
                                         End If
@@ -149,6 +148,11 @@ Partial Public Class GdPictureImaging
         Next
     End Sub
 
+    ''' <summary>The box around a code's points, moved by the given offset.</summary>
+    Private Shared Function Bounds(pts As ResultPoint(), off As Point) As Rectangle
+        Return Rectangle.FromLTRB(CInt(pts.Min(Function(p) p.X)) + off.X, CInt(pts.Min(Function(p) p.Y)) + off.Y, CInt(pts.Max(Function(p) p.X)) + off.X, CInt(pts.Max(Function(p) p.Y)) + off.Y)
+    End Function
+
     ''' <summary>
     ''' Whether the picture around a 1D code read in a tile (the code's length to each side along it) reads as the same
     ''' code: where a tile edge cut across the bars, the piece reads as a shorter code that the whole does not give.
@@ -156,10 +160,9 @@ Partial Public Class GdPictureImaging
     Private Shared Function ReadsAlike(reader As BarcodeReader, b As Bitmap, res As Result, off As Point) As Boolean
         Dim pts = If(res.ResultPoints, New ResultPoint() {}).Where(Function(p) p IsNot Nothing).ToArray()
         If pts.Length < 2 Then Return False
-        Dim x0 = CInt(pts.Min(Function(p) p.X)) + off.X, x1 = CInt(pts.Max(Function(p) p.X)) + off.X
-        Dim y0 = CInt(pts.Min(Function(p) p.Y)) + off.Y, y1 = CInt(pts.Max(Function(p) p.Y)) + off.Y
-        Dim span = Math.Max(x1 - x0, y1 - y0)
-        Dim around = If(x1 - x0 >= y1 - y0, Rectangle.FromLTRB(x0 - span, y0 - span \ 4, x1 + span, y1 + span \ 4), Rectangle.FromLTRB(x0 - span \ 4, y0 - span, x1 + span \ 4, y1 + span))
+        Dim box = Bounds(pts, off)
+        Dim span = Math.Max(box.Width, box.Height)
+        Dim around = If(box.Width >= box.Height, Rectangle.FromLTRB(box.Left - span, box.Top - span \ 4, box.Right + span, box.Bottom + span \ 4), Rectangle.FromLTRB(box.Left - span \ 4, box.Top - span, box.Right + span \ 4, box.Bottom + span))
         Using part = Px.Crop(b, around)
             If part Is Nothing Then Return False
             Return If(reader.DecodeMultiple(part), New Result() {}).Any(Function(x) x.Text = res.Text AndAlso x.BarcodeFormat = res.BarcodeFormat)
