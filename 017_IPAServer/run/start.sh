@@ -9,5 +9,9 @@ bin="$here/../src/bin/Debug/net48"
 mkdir -p /etc/mono/registry/LocalMachine/software/obvizo/ipa /tmp/ipa017/in
 cp "$here/ipa-registry-values.xml" /etc/mono/registry/LocalMachine/software/obvizo/ipa/values.xml
 cp "$here/Config.ini" "${bin}Config.ini"
+# A run that ended in Environment.Exit (the licence gate) leaves its lock file behind, and mono-service would then
+# not start again: remove the lock unless the process it names is still running.
+lock=/tmp/ipa017.lock
+if [ -f "$lock" ] && ! kill -0 "$(cat "$lock" 2>/dev/null)" 2>/dev/null; then rm -f "$lock"; fi
 cd "$bin"
-MONO_IOMAP=all LANG=en_US.ISO-8859-1 exec mono-service --no-daemon -l:/tmp/ipa017.lock IPA-Server.exe "${1:-debug}"
+MONO_IOMAP=all LANG=en_US.ISO-8859-1 exec mono-service --no-daemon -l:"$lock" IPA-Server.exe "${1:-debug}"

@@ -61,10 +61,12 @@ Partial Public Class GdPictureImaging
                                     reader.Options.TryInverted = tryInverted
                                     reader.Options.PossibleFormats = formats.Distinct().ToList()
                                     reader.Options.TryHarder = bestQuality
+                                    reader.Options.ReturnCodabarStartEnd = True ' Codabar's check counts its start and stop
                                     Dim found = FindCodes(reader, part, maxCount)
                                     For Each res In found
                                         If maxCount > 0 AndAlso Hits(kind).Count >= maxCount Then Exit For
-                                        Dim h As New BarcodeHit With {.Value = res.Text, .HasChecksum = True}
+                                        Dim h As New BarcodeHit With {.Value = res.Text, .HasChecksum = HasCheckCharacter(res.BarcodeFormat, res.Text)}
+                                        If res.BarcodeFormat = BarcodeFormat.CODABAR AndAlso h.Value.Length >= 2 Then h.Value = h.Value.Substring(1, h.Value.Length - 2)
                                         h.Kind = OneDMap.Where(Function(m) m.Item2 = res.BarcodeFormat).Select(Function(m) m.Item1).FirstOrDefault()
                                         Dim pts = If(res.ResultPoints, New ResultPoint() {}).Where(Function(p) p IsNot Nothing).ToArray()
                                         If pts.Length > 0 Then
@@ -80,6 +82,32 @@ Partial Public Class GdPictureImaging
                                     Next
                                 End Using
                             End Sub)
+    End Function
+
+    ''' <summary>
+    ''' Whether the code read ends in a check character: always for the kinds whose check character is mandatory (EAN, UPC,
+    ''' Code 128, Code 93); for Interleaved 2 of 5 (modulo 10, weights 3 and 1 from the right), Code 39 (modulo 43) and
+    ''' Codabar (modulo 16 over all characters, start and stop included) when the last data character checks the rest.
+    ''' </summary>
+    Private Shared Function HasCheckCharacter(format As BarcodeFormat, text As String) As Boolean
+        Select Case format
+            Case BarcodeFormat.EAN_13, BarcodeFormat.EAN_8, BarcodeFormat.UPC_A, BarcodeFormat.UPC_E, BarcodeFormat.CODE_128, BarcodeFormat.CODE_93
+                Return True
+            Case BarcodeFormat.ITF
+                If text.Length < 2 OrElse Not text.All(Function(c) c >= "0"c AndAlso c <= "9"c) Then Return False
+                Dim sum = 0
+                For i = 0 To text.Length - 2
+                    sum += (AscW(text(text.Length - 2 - i)) - 48) * If(i Mod 2 = 0, 3, 1)
+                Next
+                Return (10 - sum Mod 10) Mod 10 = AscW(text(text.Length - 1)) - 48
+            Case BarcodeFormat.CODE_39
+                Dim v = text.Select(Function(c) "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ-. $/+%".IndexOf(c)).ToList()
+                Return v.Count >= 2 AndAlso Not v.Contains(-1) AndAlso v.Take(v.Count - 1).Sum() Mod 43 = v.Last()
+            Case BarcodeFormat.CODABAR
+                Dim v = text.Select(Function(c) "0123456789-$:/.+ABCD".IndexOf(c)).ToList()
+                Return v.Count >= 4 AndAlso Not v.Contains(-1) AndAlso v.Sum() Mod 16 = 0
+        End Select
+        Return False
     End Function
 
     ''' <summary>Module columns x rows of the Data Matrix or QR symbol found in the area: ZXing's detector is run

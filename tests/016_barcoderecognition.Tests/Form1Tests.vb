@@ -140,14 +140,45 @@ Public Class Form1Tests
             Dim found = r.ResultsPanel.Controls.OfType(Of barcode_recognition.SingleBarcodeInfo)().Select(Function(s) s.InfoText.Text).ToList()
             r.Close()
             Assert.Equal(2, found.Count)
-            Assert.Single(found.Where(Function(t) t.Contains("Value : 12345678901231")))
-            Assert.Single(found.Where(Function(t) t.Contains("Value : 98765432109876")))
+            ' ...31 ends in the modulo-10 check digit of the rest, ...76 does not (printed without one)
+            Assert.Contains("Has Checksum : True", found.Single(Function(t) t.Contains("Value : 12345678901231")))
+            Assert.Contains("Has Checksum : False", found.Single(Function(t) t.Contains("Value : 98765432109876")))
 
             ' the viewer shows the image as the scan left it, with the red outlines
             Using shown As New Bitmap(f.Viewer.Width, f.Viewer.Height)
                 f.Viewer.DrawToBitmap(shown, New Rectangle(Point.Empty, shown.Size))
                 Assert.Contains(Enumerable.Range(0, shown.Width * shown.Height), Function(i) shown.GetPixel(i Mod shown.Width, i \ shown.Width).R > shown.GetPixel(i Mod shown.Width, i \ shown.Width).G + 40)
             End Using
+        End Using
+        IO.File.Delete(file)
+    End Sub
+
+    <Fact>
+    Public Sub ZoomedPageScrollsWithTheMouseWheelToItsLowerPart()
+        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
+        Using b As New Bitmap(800, 1200), g = Graphics.FromImage(b)
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Black, 0, 900, 800, 300)
+            b.Save(file, Imaging.ImageFormat.Png)
+        End Using
+        Using f As New barcode_recognition.Form1()
+            f.Show()
+            RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
+            Dim bottomShown = Function()
+                                  Using shown As New Bitmap(f.Viewer.Width, f.Viewer.Height)
+                                      f.Viewer.DrawToBitmap(shown, New Rectangle(Point.Empty, shown.Size))
+                                      Return shown.GetPixel(shown.Width \ 2, f.Viewer.ClientSize.Height - 5).R < 50
+                                  End Using
+                              End Function
+            Assert.True(bottomShown())
+            For n = 1 To 4 : f.Command2.PerformClick() : Next
+            Assert.False(bottomShown())
+            Assert.True(f.Viewer.VerticalScroll.Visible)
+            Dim wheel = GetType(Control).GetMethod("OnMouseWheel", BindingFlags.NonPublic Or BindingFlags.Instance)
+            For n = 1 To 100
+                wheel.Invoke(f.Viewer, {New MouseEventArgs(MouseButtons.None, 0, 10, 10, -120)})
+            Next
+            Assert.True(bottomShown())
         End Using
         IO.File.Delete(file)
     End Sub
