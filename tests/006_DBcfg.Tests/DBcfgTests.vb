@@ -2,6 +2,9 @@
 ' The database tests use the shared MariaDB (127.0.0.1:3306, ipa/ipa_test) and a database of their own.
 Imports DBcfg
 
+' Mono's test host crashed now and then in its class loading with the test classes running side by side: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class DBConnecterTests
 
     Private Const Server As String = "127.0.0.1"
