@@ -41,23 +41,37 @@ Public Class Form1Tests
         Return CType(GetType(barcode_recognition.Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), T)
     End Function
 
-    ' A white picture with a QR code, a Data Matrix and a Code 128 at separate places.
-    Private Shared Function MakePicture() As String
+    ' A white picture of the given size, drawn on by draw, saved as a temporary PNG file.
+    Private Shared Function SavePicture(width As Integer, height As Integer, draw As Action(Of Graphics)) As String
         Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
-        Using b As New Bitmap(1200, 800), g = Graphics.FromImage(b)
+        Using b As New Bitmap(width, height), g = Graphics.FromImage(b)
             g.Clear(Color.White)
-            Dim put = Sub(format As BarcodeFormat, value As String, x As Integer, y As Integer, w As Integer, h As Integer)
-                          Dim writer As New BarcodeWriter With {.Format = format, .Options = New Common.EncodingOptions With {.Width = w, .Height = h, .Margin = 2}}
-                          Using code = writer.Write(value)
-                              g.DrawImage(code, x, y)
-                          End Using
-                      End Sub
-            put(BarcodeFormat.QR_CODE, "QR-016", 60, 60, 250, 250)
-            put(BarcodeFormat.DATA_MATRIX, "DM-016", 500, 60, 200, 200)
-            put(BarcodeFormat.CODE_128, "C128-016", 100, 500, 600, 150)
+            draw(g)
             b.Save(file, Imaging.ImageFormat.Png)
         End Using
         Return file
+    End Function
+
+    ' A white picture with a QR code, a Data Matrix and a Code 128 at separate places.
+    Private Shared Function MakePicture() As String
+        Return SavePicture(1200, 800, Sub(g)
+                                          Dim put = Sub(format As BarcodeFormat, value As String, x As Integer, y As Integer, w As Integer, h As Integer)
+                                                        Dim writer As New BarcodeWriter With {.Format = format, .Options = New Common.EncodingOptions With {.Width = w, .Height = h, .Margin = 2}}
+                                                        Using code = writer.Write(value)
+                                                            g.DrawImage(code, x, y)
+                                                        End Using
+                                                    End Sub
+                                          put(BarcodeFormat.QR_CODE, "QR-016", 60, 60, 250, 250)
+                                          put(BarcodeFormat.DATA_MATRIX, "DM-016", 500, 60, 200, 200)
+                                          put(BarcodeFormat.CODE_128, "C128-016", 100, 500, 600, 150)
+                                      End Sub)
+    End Function
+
+    ' What the viewer of the form shows now.
+    Private Shared Function ViewerShows(f As barcode_recognition.Form1) As Bitmap
+        Dim shown As New Bitmap(f.Viewer.Width, f.Viewer.Height)
+        f.Viewer.DrawToBitmap(shown, New Rectangle(Point.Empty, shown.Size))
+        Return shown
     End Function
 
     ' Texts of all result entries of the results window, per family button.
@@ -118,17 +132,14 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub TwoOneDCodesAreReportedOnceEachAndOutlinedInTheViewer()
-        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
-        Using b As New Bitmap(1240, 1754), g = Graphics.FromImage(b)
-            g.Clear(Color.White)
-            For Each c In {Tuple.Create("12345678901231", 150, 200), Tuple.Create("98765432109876", 400, 1200)}
-                Dim writer As New BarcodeWriter With {.Format = BarcodeFormat.ITF, .Options = New Common.EncodingOptions With {.Width = 200, .Height = 80, .Margin = 10}}
-                Using code = writer.Write(c.Item1)
-                    g.DrawImage(code, c.Item2, c.Item3)
-                End Using
-            Next
-            b.Save(file, Imaging.ImageFormat.Png)
-        End Using
+        Dim file = SavePicture(1240, 1754, Sub(g)
+                                               For Each c In {Tuple.Create("12345678901231", 150, 200), Tuple.Create("98765432109876", 400, 1200)}
+                                                   Dim writer As New BarcodeWriter With {.Format = BarcodeFormat.ITF, .Options = New Common.EncodingOptions With {.Width = 200, .Height = 80, .Margin = 10}}
+                                                   Using code = writer.Write(c.Item1)
+                                                       g.DrawImage(code, c.Item2, c.Item3)
+                                                   End Using
+                                               Next
+                                           End Sub)
         Using f As New barcode_recognition.Form1()
             f.Show()
             RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
@@ -145,8 +156,7 @@ Public Class Form1Tests
             Assert.Contains("Has Checksum : False", found.Single(Function(t) t.Contains("Value : 98765432109876")))
 
             ' the viewer shows the image as the scan left it, with the red outlines
-            Using shown As New Bitmap(f.Viewer.Width, f.Viewer.Height)
-                f.Viewer.DrawToBitmap(shown, New Rectangle(Point.Empty, shown.Size))
+            Using shown = ViewerShows(f)
                 Assert.Contains(Enumerable.Range(0, shown.Width * shown.Height), Function(i) shown.GetPixel(i Mod shown.Width, i \ shown.Width).R > shown.GetPixel(i Mod shown.Width, i \ shown.Width).G + 40)
             End Using
         End Using
@@ -155,18 +165,12 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ZoomedPageScrollsWithTheMouseWheelToItsLowerPart()
-        Dim file = Path.Combine(Path.GetTempPath(), "bc016_" & Guid.NewGuid().ToString("N") & ".png")
-        Using b As New Bitmap(800, 1200), g = Graphics.FromImage(b)
-            g.Clear(Color.White)
-            g.FillRectangle(Brushes.Black, 0, 900, 800, 300)
-            b.Save(file, Imaging.ImageFormat.Png)
-        End Using
+        Dim file = SavePicture(800, 1200, Sub(g) g.FillRectangle(Brushes.Black, 0, 900, 800, 300))
         Using f As New barcode_recognition.Form1()
             f.Show()
             RunDialogs(f, Sub() f.OpenMenuItem.PerformClick(), file)
             Dim bottomShown = Function()
-                                  Using shown As New Bitmap(f.Viewer.Width, f.Viewer.Height)
-                                      f.Viewer.DrawToBitmap(shown, New Rectangle(Point.Empty, shown.Size))
+                                  Using shown = ViewerShows(f)
                                       Return shown.GetPixel(shown.Width \ 2, f.Viewer.ClientSize.Height - 5).R < 50
                                   End Using
                               End Function
