@@ -1,4 +1,7 @@
 ' Addresses of the local test servers started by servers/setup.sh, and small helpers.
+' Mono's configuration and class loading failed now and then with the test classes running side by side: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Module Servers
     Public Const User As String = "garnodex"
     Public Const Password As String = "garnodex_test"

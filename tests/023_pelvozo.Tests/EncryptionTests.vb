@@ -1,6 +1,9 @@
 Imports System.Security.Cryptography
 Imports pelvozo.encryption
 
+' Mono's test host crashed now and then in its class loading with the test classes running side by side: one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class EncryptionTests
 
     <Fact>
