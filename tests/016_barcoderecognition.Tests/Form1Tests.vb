@@ -147,10 +147,8 @@ Public Class Form1Tests
             f.Barcode1DType4CheckBox.Checked = True
             f.MaxBarcodesUpDown.Value = 5
             Assert.Equal(New String() {}, RunDialogs(f, Sub() f.ScanBarcodesMenuItem.PerformClick()))
-            Dim r = Application.OpenForms.OfType(Of barcode_recognition.BarcodeResults)().Single()
-            Dim found = r.ResultsPanel.Controls.OfType(Of barcode_recognition.SingleBarcodeInfo)().Select(Function(s) s.InfoText.Text).ToList()
-            r.Close()
-            Assert.Equal(2, found.Count)
+            Dim found = ResultTexts().Split("|"c)
+            Assert.Equal(2, found.Length)
             ' ...31 ends in the modulo-10 check digit of the rest, ...76 does not (printed without one)
             Assert.Contains("Has Checksum : True", found.Single(Function(t) t.Contains("Value : 12345678901231")))
             Assert.Contains("Has Checksum : False", found.Single(Function(t) t.Contains("Value : 98765432109876")))
