@@ -34,6 +34,7 @@ Public Class Form1
                 MsgBox(StringResolver.LookupString(20860))
             End If
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -42,17 +43,20 @@ Public Class Form1
         Dim entry As New DirectoryEntry(LdapTextBox.Text, domainAndUsername, pwd)
         Try
             Dim obj As Object = entry.NativeObject
-            Dim search As New DirectorySearcher(entry)
-            search.Filter = StringResolver.LookupString(20755) + EscapeLdapFilter(username) + StringResolver.LookupString(20768)
-            search.PropertiesToLoad.Add(StringResolver.LookupString(20782))
-            Dim result As SearchResult = search.FindOne()
-            If result Is Nothing Then
-                Return False
-            End If
-            sAMAccountName = CStr(result.Properties(StringResolver.LookupString(20782))(0))
+            Using search As New DirectorySearcher(entry)
+                search.Filter = StringResolver.LookupString(20755) + EscapeLdapFilter(username) + StringResolver.LookupString(20768)
+                search.PropertiesToLoad.Add(StringResolver.LookupString(20782))
+                Dim result As SearchResult = search.FindOne()
+                If result Is Nothing Then
+                    Return False
+                End If
+                sAMAccountName = CStr(result.Properties(StringResolver.LookupString(20782))(0))
+            End Using
         Catch ex As Exception
             MsgBox(ex.Message)
             Return False
+        Finally
+            entry.Dispose()
         End Try
         Return True
     End Function
@@ -136,6 +140,7 @@ Public Class Form1
                     End If
             End Select
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 End Class
