@@ -420,7 +420,7 @@ Public NotInheritable Class Cryptography
                 End Try
             End If
 
-            retstring = ex.Message
+            retstring = ""
         End Try
 
         Return retstring

@@ -107,7 +107,7 @@ Public Class DBConnectorTests
 
     <Fact>
     Public Sub TokenThatIsNotBase64_LogsInWithoutUserNamePasswordOrDatabase()
-        ' 020 hands in a plain text: the decryption's error text becomes the user name, with no password and no database,
+        ' 020 hands in a plain text: the failed decryption gives an empty user name, with no password and no database,
         ' which the server's anonymous account takes over TLS (.ci/run; its init_connect starts the session in ipadb).
         Dim plain As New DBConnector(DbFixture.Server, DbFixture.Port, "ipa_system")
         Assert.True(plain.TestConnectionSSL())
