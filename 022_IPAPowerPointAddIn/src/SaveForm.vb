@@ -104,6 +104,11 @@ Public Class SaveForm
 
     Private Sub PdfSaveBtn_Click(sender As Object, e As EventArgs) Handles PdfSaveBtn.Click
 
+        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
+            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-PowerPointAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
+        End If
+
         ' Reads the IDs before the export runs, while the combo box selections are still in place.
         Dim guiProperties = GetGUIProperties()
 
@@ -117,6 +122,11 @@ Public Class SaveForm
     End Sub
 
     Private Sub DOCXSaveBtn_Click(sender As Object, e As EventArgs) Handles DOCXSaveBtn.Click
+
+        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
+            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-PowerPointAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
+        End If
 
         ' The PPTX branch saves the open presentation to the temp folder and then closes it in
         ' PowerPoint, so the user must confirm first. Answering No leaves everything unchanged.
