@@ -127,7 +127,7 @@ Namespace Global.ipa_api_service.sellenex.ipadbconnect
 
         Public Function SetVersion(newVersion As String) As OperationalResult(Of String)
             'Which Version can the user afford? Should possibly have a different SQL-Statement for every field possible? => Risk: UserA has a newer version than UserB and accidently reinitiates fields in the db
-            Dim RetBool = LocalTranslatorLogging("UPDATE _accounts SET version='" & EscapeProblematicCharacters(newVersion) & "';", 2)
+            Dim RetBool = LocalTranslatorLogging("UPDATE _accounts SET version='" & EscapeProblematicCharacters(newVersion) & "' WHERE Aid='" & AccountID & "';", 2)
             Return RetBool
         End Function
 
@@ -1601,7 +1601,7 @@ Namespace Global.ipa_api_service.sellenex.ipadbconnect
 
         Public Function WriteVersionUpgradeLog(ByVal currentVersion As String) As OperationalResult(Of String)
             Dim retval As OperationalResult(Of String)
-            Dim checklist As OperationalResult(Of String) = LocalTranslatorLogging(String.Format("SELECT logID FROM _logs WHERE accID='{0}' AND loginfo='Upgraded to Version: {1}';", AccountID, EscapeProblematicCharacters(currentVersion)), 1)
+            Dim checklist As OperationalResult(Of String) = LocalTranslatorLogging(String.Format("SELECT loginfo FROM _log WHERE accID='{0}' AND loginfo='Upgraded to Version: {1}';", AccountID, EscapeProblematicCharacters(currentVersion)), 1)
             If checklist.ResultList.Count = 0 Then
                 'Log-Eintrag
                 Dim tmp = LocalTranslatorLogging("SELECT @@VERSION;", 1)
