@@ -124,7 +124,15 @@ Public Class SaveFormTests
             ' GetRoomList is a T-SQL procedure call that MariaDB refuses: the lists after it stay empty
             Assert.Empty(Items(form, "RaumCBX"))
             Assert.Empty(Items(form, "BoxCBX"))
+            ' with no room to choose, both save buttons say so and store nothing
+            Using answer = Answering(DialogResult.OK)
+                Find(Of Button)(form, "PdfSaveBtn").PerformClick()
+                Find(Of Button)(form, "DOCXSaveBtn").PerformClick()
+            End Using
+            Assert.True(form.Visible)
         End Using
+        Assert.Null(Stored(name & ".pdf").Bytes)
+        Assert.Equal(1, app.Workbooks.Count)
         Dim log = String.Join(vbLf, IO.File.ReadAllLines(ThisAddIn.LogFile).Skip(logStart))
         Assert.Contains("FEHLER Fehler beim Holen der Räume", log)
         Assert.Contains("FEHLER GUI konnte nicht mit Daten aus der Datenbank gefüllt werden", log)
