@@ -50,50 +50,50 @@ Partial Public Class Service1
                         Dim docs_to_process2 As New List(Of DocumentPair)
                         For Each row In doklistren 'doklist
 
-                            Dim doktthsusmitkd As New DocObject
-                            doktthsusmitkd = _ipaApi.GetDocInfo(row)
+                            Dim doc As New DocObject
+                            doc = _ipaApi.GetDocInfo(row)
 
-                            clock = doktthsusmitkd.ID
+                            clock = doc.ID
 
                             'schneller
-                            If _ipaApi.GetAllLockedDocs.ResultList.Contains(doktthsusmitkd.ID) Then
+                            If _ipaApi.GetAllLockedDocs.ResultList.Contains(doc.ID) Then
                                 Continue For
                             Else
-                                Logger.Trace(LNG_StartProcesssingDoc & doktthsusmitkd.ID & " " & doktthsusmitkd.originalname)
+                                Logger.Trace(LNG_StartProcesssingDoc & doc.ID & " " & doc.originalname)
                             End If
 
-                            Dim doktextthsusmitkd As New DocTextObject
-                            doktextthsusmitkd = _ipaApi.GetDocText(doktthsusmitkd.ID)
+                            Dim docText As New DocTextObject
+                            docText = _ipaApi.GetDocText(doc.ID)
 
-                            Dim torid As New OperationalResult(Of String)
-                            If Not String.IsNullOrEmpty(doktextthsusmitkd.text) Then
-                                torid = _ipaApi.GetTemplateMatchesForBothAnkers(doktextthsusmitkd.text)
+                            Dim anchorMatches As New OperationalResult(Of String)
+                            If Not String.IsNullOrEmpty(docText.text) Then
+                                anchorMatches = _ipaApi.GetTemplateMatchesForBothAnkers(docText.text)
                             End If
                             Dim passmatch As Integer = -1
-                            For i = 0 To torid.ResultObjectList.Count - 1
-                                If torid.ResultObjectList(i).doctypesid = doktthsusmitkd.doctypesID Then
+                            For i = 0 To anchorMatches.ResultObjectList.Count - 1
+                                If anchorMatches.ResultObjectList(i).doctypesid = doc.doctypesID Then
                                     passmatch = i
                                 End If
                             Next
-                            If torid.ResultObjectList.Count > 0 AndAlso passmatch <> -1 Then
-                                Logger.Trace(LNG_match_found_2a & torid.ResultObjectList(passmatch).id)
+                            If anchorMatches.ResultObjectList.Count > 0 AndAlso passmatch <> -1 Then
+                                Logger.Trace(LNG_match_found_2a & anchorMatches.ResultObjectList(passmatch).id)
                                 Dim doktemplatematch As New TemplateMatch_Object
-                                doktemplatematch.templateID = torid.ResultObjectList(passmatch).id
+                                doktemplatematch.templateID = anchorMatches.ResultObjectList(passmatch).id
                                 doktemplatematch.confidence = 1
-                                doktemplatematch.docID = doktthsusmitkd.ID
-                                Dim rv = _ipaApi.GetTemplateJoins(doktthsusmitkd.ID)
+                                doktemplatematch.docID = doc.ID
+                                Dim rv = _ipaApi.GetTemplateJoins(doc.ID)
                                 If rv.ResultObjectList.Count = 0 Then
                                     Dim tr = _ipaApi.AddTemplateMatch(doktemplatematch)
                                     If tr.Success Then
                                         Logger.Trace("success=" & tr.Success)
-                                        Dim rr = _ipaApi.AddReportForDocID(doktthsusmitkd.ID, 305, False, "") 'just the affected doc
+                                        Dim rr = _ipaApi.AddReportForDocID(doc.ID, VCPReportDescription.REP_TMPLTID_SETTED_RECLASSIFIED, False, "") 'just the affected doc
 
-                                        Dim lhs = doktthsusmitkd.status.ToString.Substring(0, 4)
-                                        Dim rhs = doktthsusmitkd.status.ToString.Substring(5)
+                                        Dim lhs = doc.status.ToString.Substring(0, 4)
+                                        Dim rhs = doc.status.ToString.Substring(5)
 
-                                        doktthsusmitkd.status = lhs & "2" & rhs 'auf manuellem review
+                                        doc.status = lhs & "2" & rhs 'auf manuellem review
 
-                                        Dim rt = _ipaApi.EditDoc(doktthsusmitkd.ID, doktthsusmitkd, doktextthsusmitkd)
+                                        Dim rt = _ipaApi.EditDoc(doc.ID, doc, docText)
                                         If rt.Success Then
                                             Logger.Trace("success=" & rt.Success)
                                         Else
@@ -109,14 +109,14 @@ Partial Public Class Service1
                                     Dim tr = _ipaApi.EditTemplateMatch(doktemplatematch)
                                     Logger.Trace("success=" & tr.Success)
 
-                                    Dim olstatus = doktthsusmitkd.status
-                                    Dim lhs = doktthsusmitkd.status.ToString.Substring(0, 4)
-                                    Dim rhs = doktthsusmitkd.status.ToString.Substring(5)
+                                    Dim olstatus = doc.status
+                                    Dim lhs = doc.status.ToString.Substring(0, 4)
+                                    Dim rhs = doc.status.ToString.Substring(5)
 
 
-                                    doktthsusmitkd.status = lhs & "2" & rhs 'auf manuellem review
-                                    If doktthsusmitkd.status <> olstatus Then
-                                        Dim rt = _ipaApi.EditDoc(doktthsusmitkd.ID, doktthsusmitkd, doktextthsusmitkd)
+                                    doc.status = lhs & "2" & rhs 'auf manuellem review
+                                    If doc.status <> olstatus Then
+                                        Dim rt = _ipaApi.EditDoc(doc.ID, doc, docText)
                                         If rt.Success Then
                                             Logger.Trace("success=" & rt.Success)
                                         Else
@@ -127,12 +127,12 @@ Partial Public Class Service1
                                     End If
                                 End If
                             Else
-                                If String.IsNullOrEmpty(doktextthsusmitkd.headertext) Then
-                                    Dim lhs = doktthsusmitkd.status.ToString.Substring(0, 4)
-                                    Dim rhs = doktthsusmitkd.status.ToString.Substring(5)
+                                If String.IsNullOrEmpty(docText.headertext) Then
+                                    Dim lhs = doc.status.ToString.Substring(0, 4)
+                                    Dim rhs = doc.status.ToString.Substring(5)
 
-                                    doktthsusmitkd.status = lhs & "2" & rhs 'auf manuellem review
-                                    Dim rt = _ipaApi.EditDoc(doktthsusmitkd.ID, doktthsusmitkd, doktextthsusmitkd)
+                                    doc.status = lhs & "2" & rhs 'auf manuellem review
+                                    Dim rt = _ipaApi.EditDoc(doc.ID, doc, docText)
                                     If rt.Success Then
                                         Logger.Trace("success=" & rt.Success)
                                     Else
@@ -143,8 +143,8 @@ Partial Public Class Service1
                                     Continue For 'dann machen wir nicht weiter sondern lassionierne es
                                 Else
                                     Dim dttp = New DocumentPair
-                                    dttp.docObject = doktthsusmitkd
-                                    dttp.docObjectText = doktextthsusmitkd
+                                    dttp.docObject = doc
+                                    dttp.docObjectText = docText
                                     docs_to_process2.Add(dttp)
                                 End If
                             End If
@@ -154,7 +154,7 @@ Partial Public Class Service1
 
                         'als nächstes für alle die, die noch nix haben.
 
-                        Dim torigesamtkdhh = _ipaApi.GetAllTemplatesWithoutAnchorsButRefHeadertext(True)
+                        Dim headerTemplates = _ipaApi.GetAllTemplatesWithoutAnchorsButRefHeadertext(True)
 
                         For Each dtf In docs_to_process2
                             Logger.Trace("hasthis=" & dtf.docObject.ID)
@@ -167,7 +167,7 @@ Partial Public Class Service1
 
                                 Dim lr As New List(Of String)
 
-                                For Each t In torigesamtkdhh.ResultObjectList
+                                For Each t In headerTemplates.ResultObjectList
                                     If t.doctypesid = doku.doctypesID Then
                                         Dim resu = pelvozo.MachineLearning.DokumentenAehnlichkeitBerechnen.GetSimilarity(t.anchor, doktext.headertext)
                                         lr.Add(Math.Round(resu, 10) & "|" & t.anchor & "|" & t.id)
@@ -199,7 +199,7 @@ Partial Public Class Service1
 
 
                                                 Logger.Trace("success=" & tr.Success & " templatematchid=" & dtf.docObject.ID)
-                                                Dim rr = _ipaApi.AddReportForDocID(doku.ID, 305, False, "") 'just the affected doc
+                                                Dim rr = _ipaApi.AddReportForDocID(doku.ID, VCPReportDescription.REP_TMPLTID_SETTED_RECLASSIFIED, False, "") 'just the affected doc
                                                 If rdoubletemplatereader >= threshold_textlenght Then
                                                     Dim lhs = doku.status.ToString.Substring(0, 4)
                                                     Dim rhs = doku.status.ToString.Substring(5)

@@ -90,9 +90,9 @@ Partial Public Class Service1
                                         Next
                                         If templDoctypeHit.ResultObjectList.Count <> 0 Then
                                             docText = _ipaApi.GetDocText(doc)
-                                            Dim blabla As String = docText.text
-                                            If Not String.IsNullOrEmpty(blabla) Then
-                                                blabla = blabla.Replace("\ ([0-9][0-9][0-9])", ".$1").Replace("\([0-9][0-9][0-9])", ".$1")
+                                            Dim fullText As String = docText.text
+                                            If Not String.IsNullOrEmpty(fullText) Then
+                                                fullText = fullText.Replace("\ ([0-9][0-9][0-9])", ".$1").Replace("\([0-9][0-9][0-9])", ".$1")
 
                                                 Dim currentValues = _ipaApi.GetAllWerteForDocID(doc)
                                                 For Each metadatapair In metadatasOfDocType.ResultObjectList
@@ -144,7 +144,7 @@ Partial Public Class Service1
                                                                 If Not before AndAlso Not after Then
 
 
-                                                                    Dim docHit = Regex.Match(blabla, regexToCheck.RegexDescription)
+                                                                    Dim docHit = Regex.Match(fullText, regexToCheck.RegexDescription)
 
                                                                     Try
                                                                         Dim complHit As String = docHit.Groups(0).Value

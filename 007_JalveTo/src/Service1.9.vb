@@ -124,14 +124,14 @@ Partial Public Class Service1
                                         single_doc.status = 1222910
                                         fullDocText = _ipaApi.GetDocText(doc)
 
-                                        Dim edidirdirdit = _ipaApi.EditDoc(single_doc.ID, single_doc, fullDocText)
+                                        Dim editResult = _ipaApi.EditDoc(single_doc.ID, single_doc, fullDocText)
 
-                                        If edidirdirdit.Success Then
-                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.Success)
+                                        If editResult.Success Then
+                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.Success)
                                         Else
-                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_ERROR" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.HasError)
-                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.HasException)
-                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION_MESSAGE" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.ExceptionMessage)
+                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_ERROR" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.HasError)
+                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.HasException)
+                                            Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION_MESSAGE" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.ExceptionMessage)
 
                                         End If
                                     End If
@@ -443,13 +443,13 @@ Partial Public Class Service1
                             End If
 
                             If single_doc.status <> status_temp Then
-                                Dim edidirdirdit = _ipaApi.EditDoc(single_doc.ID, single_doc, fullDocText)
-                                If edidirdirdit.Success Then
-                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.Success)
+                                Dim editResult = _ipaApi.EditDoc(single_doc.ID, single_doc, fullDocText)
+                                If editResult.Success Then
+                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.Success)
                                 Else
-                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_ERROR" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.HasError)
-                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.HasException)
-                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION_MESSAGE" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & edidirdirdit.ExceptionMessage)
+                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_ERROR" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.HasError)
+                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.HasException)
+                                    Logger.Trace("LG_SERV_DOC_STATUS_CHANGE_FROM_EXCEPTION_MESSAGE" & current_doc & "LG_SERV_DOC_STATUS_CHANGE_TO" & editResult.ExceptionMessage)
 
                                 End If
                             End If
