@@ -194,10 +194,10 @@ Partial Public Class OCR_routines
 
             If cheked.Success = True Then
                 'pdf hat jetzt text, jetzt importieren?
-                Dim residtemp As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
+                Dim pdfTextResult As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
 
-                If residtemp.Success = True Then
-                    olsm.Result = residtemp.ResultMessage
+                If pdfTextResult.Success = True Then
+                    olsm.Result = pdfTextResult.ResultMessage
                     olsm.Success = True
                 Else
                     olsm.HasError = True
@@ -250,10 +250,10 @@ Partial Public Class OCR_routines
 
             If cheked.Success = True Then
                 'pdf hat jetzt text, jetzt importieren?
-                Dim residtemp As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
+                Dim pdfTextResult As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
 
-                If residtemp.Success = True Then
-                    olsm.ResultMessages.Add(residtemp.ResultMessage)
+                If pdfTextResult.Success = True Then
+                    olsm.ResultMessages.Add(pdfTextResult.ResultMessage)
 
                 Else
                     olsm.HasError = True
@@ -297,9 +297,9 @@ Partial Public Class OCR_routines
                 Dim gdoc_computedzone As String = xPos & "~" & yPos & "~" & zonewidth & "~" & zoneheight
 
 
-                Dim ocremai As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite, "", False, False)
+                Dim zoneResult As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite, "", False, False)
 
-                olsm.ResultMessages.Add(ocremai.Result)
+                olsm.ResultMessages.Add(zoneResult.Result)
 
                 ff.CloseDocument()
 
@@ -354,10 +354,10 @@ Partial Public Class OCR_routines
 
             If cheked.Success = True Then
                 'pdf hat jetzt text, jetzt importieren?
-                Dim residtemp As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
+                Dim pdfTextResult As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
 
-                If residtemp.Success = True Then
-                    olsm.ResultMessages.Add(residtemp.ResultMessage)
+                If pdfTextResult.Success = True Then
+                    olsm.ResultMessages.Add(pdfTextResult.ResultMessage)
 
                 Else
                     olsm.HasError = True
@@ -404,10 +404,10 @@ Partial Public Class OCR_routines
 
             Dim didScan As Boolean = False
             Dim threadcount As Integer = 1
-            Dim frei As Integer = Environment.ProcessorCount
+            Dim processorCount As Integer = Environment.ProcessorCount
 
-            If frei > 3 Then
-                threadcount = Math.Round(frei / 2, 0)
+            If processorCount > 3 Then
+                threadcount = Math.Round(processorCount / 2, 0)
             End If
 
 
@@ -418,10 +418,10 @@ Partial Public Class OCR_routines
 
             If didScan = True Then
                 'pdf hat jetzt text, jetzt importieren?
-                Dim residtemp As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
+                Dim pdfTextResult As OperationalResult(Of String) = gd_routines.GetAllTextinPdfFile(temppdf)
 
-                If residtemp.Success = True Then
-                    olsm.ResultMessages.Add(residtemp.ResultMessage)
+                If pdfTextResult.Success = True Then
+                    olsm.ResultMessages.Add(pdfTextResult.ResultMessage)
 
                 Else
                     olsm.HasError = True
@@ -466,9 +466,9 @@ Partial Public Class OCR_routines
                 Dim gdoc_computedzone As String = xPos & "~" & yPos & "~" & zonewidth & "~" & zoneheight
 
 
-                Dim ocremai As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite, "", False, False)
+                Dim zoneResult As OperationalResult(Of String) = ReadZone(temppdf, gdoc_computedzone, Seite, "", False, False)
 
-                olsm.ResultMessages.Add(ocremai.Result)
+                olsm.ResultMessages.Add(zoneResult.Result)
 
                 ff.CloseDocument()
 
