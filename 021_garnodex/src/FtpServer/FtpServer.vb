@@ -172,9 +172,9 @@ Public Class FtpServer
 
                 request.Credentials = New NetworkCredential(_ftpUserName, _ftpPass)
 
-                Dim filess As Byte() = File.ReadAllBytes(filePath)
+                Dim fileBytes As Byte() = File.ReadAllBytes(filePath)
                 Dim newstream As Stream = request.GetRequestStream()
-                newstream.Write(filess, 0, filess.Length)
+                newstream.Write(fileBytes, 0, fileBytes.Length)
                 newstream.Close()
                 newstream.Dispose()
 
@@ -219,7 +219,7 @@ Public Class FtpServer
     ''' </summary>
     Public Function GetRootFolders() As OperationalResult(Of String)
 
-        Dim parahope As New OperationalResult(Of String)
+        Dim rootFolders As New OperationalResult(Of String)
 
         Try
 
@@ -249,22 +249,22 @@ Public Class FtpServer
 
                     If directories(0).Contains("d") Then
 
-                        parahope.ResultList.Add(directories(directories.Length - 1))
+                        rootFolders.ResultList.Add(directories(directories.Length - 1))
                     End If
                 Next
             End If
 
 
-            parahope.Success = True
+            rootFolders.Success = True
 
         Catch ex As Exception
-            parahope.HasException = True
-            parahope.ExceptionMessage = ex.Message
-            parahope.Exception = ex
+            rootFolders.HasException = True
+            rootFolders.ExceptionMessage = ex.Message
+            rootFolders.Exception = ex
         End Try
 
 
-        Return parahope
+        Return rootFolders
     End Function
 
 
