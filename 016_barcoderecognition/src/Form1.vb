@@ -849,9 +849,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub CheckBlankMenuItem_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CheckBlankMenuItem.Click
-        Dim bisBlank As Single
-        GdPictureDocument.IsBlank(_LoadedImageId, 0.0F, False, False, bisBlank)
-        MsgBox("The proportion of black pixels is: " & bisBlank & " pixels.")
+        Dim blackPixelRatio As Single
+        GdPictureDocument.IsBlank(_LoadedImageId, 0.0F, False, False, blackPixelRatio)
+        MsgBox("The proportion of black pixels is: " & blackPixelRatio & " pixels.")
     End Sub
 
     Private Sub DeletePrivateTagMenuItem_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles DeletePrivateTagMenuItem.Click
@@ -859,18 +859,18 @@ Partial Public Class Form1
             If Not String.IsNullOrWhiteSpace(GdPicturePDF.GetPagePrivateTag("IsRecreated")) Then
                 GdPicturePDF.DeletePagePrivateTag("IsRecreated")
                 Dim inputPDF As String = GdPicturePDF.GetInputFilePath()
-                Dim backupFolder As String = inputPDF & ".backup"
-                If File.Exists(backupFolder) Then
-                    File.Delete(backupFolder)
+                Dim backupFile As String = inputPDF & ".backup"
+                If File.Exists(backupFile) Then
+                    File.Delete(backupFile)
                 End If
-                File.Copy(inputPDF, backupFolder)
+                File.Copy(inputPDF, backupFile)
                 Viewer.CloseDocument()
                 Dim statusRecreate As GdPictureStatus = GdPicturePDF.SaveToFile(inputPDF, True)
                 GdPicturePDF.CloseDocument()
                 If statusRecreate <> GdPictureStatus.OK Then
                     MsgBox("Saving issue : " & statusRecreate.ToString & " (" & CInt(statusRecreate) & ")")
-                    If File.Exists(backupFolder) Then
-                        File.Copy(backupFolder, inputPDF, True)
+                    If File.Exists(backupFile) Then
+                        File.Copy(backupFile, inputPDF, True)
                     End If
                 Else
                     Viewer.DisplayFromFile(inputPDF)
