@@ -163,15 +163,15 @@ Partial Public Class Form1
             Me.txbDocstoreUsername.Text = username
             Me.txbDocstorePassword.Text = password
 
-            Dim StartedGivingBirthModules As String = Nothing
+            Dim startMessage As String = Nothing
 
             Logging(My.Resources.started_admin, My.Resources.debug, System.Reflection.MethodBase.GetCurrentMethod().Name)
 
-            StartedGivingBirthModules = My.Resources.application_started_as
-            StartedGivingBirthModules = StartedGivingBirthModules & Environment.UserName & My.Resources.on
-            StartedGivingBirthModules = StartedGivingBirthModules & Now
+            startMessage = My.Resources.application_started_as
+            startMessage = startMessage & Environment.UserName & My.Resources.on
+            startMessage = startMessage & Now
 
-            Logging(My.Resources.modules_loading_information & StartedGivingBirthModules & My.Resources.modules_loading_information_alt_trailer, My.Resources.debug, System.Reflection.MethodBase.GetCurrentMethod().Name)
+            Logging(My.Resources.modules_loading_information & startMessage & My.Resources.modules_loading_information_alt_trailer, My.Resources.debug, System.Reflection.MethodBase.GetCurrentMethod().Name)
 
             If Not System.Globalization.CultureInfo.CurrentCulture.ThreeLetterISOLanguageName = "aaa" Then
                 Anzeigesprache = "ENG"

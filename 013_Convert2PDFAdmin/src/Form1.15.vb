@@ -172,8 +172,8 @@ Partial Public Class Form1
                         If doctype.Name = sender.Text Then
                             Dim metaList = _ipaApi.GetAllMetadataFromDoctype(doctype.ID)
                             For Each meta In CType(metaList.ResultObjectList, List(Of Object))
-                                Dim qn2 As RegexTextFilter
-                                qn2 = New RegexTextFilter(qn2)
+                                Dim metadataFilter As RegexTextFilter
+                                metadataFilter = New RegexTextFilter(metadataFilter)
                                 Dim res1 As New Label
                                 With res1
                                     .Name = "lbl_" & meta.Metadataname
@@ -198,8 +198,8 @@ Partial Public Class Form1
                                 res2.Top = y
                                 Me.pnlIpaMetadata.Controls.Add(res2)
 
-                                qn2.TargetTextBox = New TextBox
-                                With qn2.TargetTextBox
+                                metadataFilter.TargetTextBox = New TextBox
+                                With metadataFilter.TargetTextBox
                                     .Name = "tb_" & meta.Metadataname
                                     .Width = 250
                                     .Margin = New System.Windows.Forms.Padding(0, 0, 0, 0)
@@ -207,9 +207,9 @@ Partial Public Class Form1
                                     .Left = 350
                                     .Top = y
                                 End With
-                                Me.pnlIpaMetadata.Controls.Add(qn2.TargetTextBox)
+                                Me.pnlIpaMetadata.Controls.Add(metadataFilter.TargetTextBox)
 
-                                AddHandler qn2.TargetTextBox.TextChanged, AddressOf qn2.RemoveInvalidCharacters
+                                AddHandler metadataFilter.TargetTextBox.TextChanged, AddressOf metadataFilter.RemoveInvalidCharacters
 
 
                                 y = y + 20

@@ -265,17 +265,17 @@ Partial Public Class Form1
             '2024-03-08 changed to int32.tryparse not ToInt32 (Error when not a number is entered)
             If txbFolderCounterDigits.Text = String_empty Then
                 'Do nothing
-            ElseIf Int32.TryParse(txbFolderCounterDigits.Text.ToString, folderCounterDigits) = False Then
+            ElseIf Int32.TryParse(txbFolderCounterDigits.Text, folderCounterDigits) = False Then
                 folderCounterDigits = 1
             End If
             If txbMainCounterDigits.Text = String_empty Then
                 'Do nothing
-            ElseIf Int32.TryParse(txbMainCounterDigits.Text.ToString, mainCounterDigits) = False Then
+            ElseIf Int32.TryParse(txbMainCounterDigits.Text, mainCounterDigits) = False Then
                 mainCounterDigits = 1
             End If
             If txbTotalpageCounterDigits.Text = String_empty Then
                 'Do nothing
-            ElseIf Int32.TryParse(txbTotalpageCounterDigits.Text.ToString, totalpageCounterDigits) = False Then
+            ElseIf Int32.TryParse(txbTotalpageCounterDigits.Text, totalpageCounterDigits) = False Then
                 totalpageCounterDigits = 1
             End If
 

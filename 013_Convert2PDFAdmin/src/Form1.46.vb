@@ -145,9 +145,7 @@ Partial Public Class Form1
             Dim bytesToEncode As Byte() = System.Text.Encoding.UTF8.GetBytes(input)
 
             ' Base64-Konvertierung
-            Dim base64String As String = Convert.ToBase64String(bytesToEncode)
-
-            Return base64String
+            Return Convert.ToBase64String(bytesToEncode)
 
         Catch ex As Exception
             ' Fehlerbehandlung
@@ -162,9 +160,7 @@ Partial Public Class Form1
             Dim bytesToDecode As Byte() = Convert.FromBase64String(base64)
 
             ' Konvertiere das Byte-Array in einen UTF8-Klartext-String
-            Dim plainText As String = System.Text.Encoding.UTF8.GetString(bytesToDecode)
-
-            Return plainText
+            Return System.Text.Encoding.UTF8.GetString(bytesToDecode)
 
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -77,7 +77,7 @@ Partial Public Class Form1
 
 
     End Function
-    Private Function CallChatGptApi(engine As String, input As String, emperature As Single, apiKey As String, inputfilename As String, prompt As String, inputText As String, studentid As Integer) As Object
+    Private Function CallChatGptApi(engine As String, input As String, temperature As Single, apiKey As String, inputfilename As String, prompt As String, inputText As String, pageCount As Integer) As Object
 
         Using client As New HttpClient
             Dim apiBaseUrl As String = ""
@@ -120,7 +120,7 @@ Partial Public Class Form1
                 json = JsonConvert.SerializeObject(New ChatRequest(Of String, Object(), Integer)(engine, New Object() {New ChatEntry(Of String, Object())(EmbeddedTextLoader.DecodeText("", 63180), New Object() {New NameValue(Of String, String)(EmbeddedTextLoader.DecodeText("", 60090), EmbeddedTextLoader.DecodeText("", 60273))}), New ChatEntry(Of String, Object())(EmbeddedTextLoader.DecodeText("", 61605), New Object() {New NameValue(Of String, String)(EmbeddedTextLoader.DecodeText("", 60090), input)})}, 20000))
 
             Else
-                json = JsonConvert.SerializeObject(New ChatTemperatureRequest(Of String, Object(), Single)(engine, New Object() {New ChatEntry(Of String, String)(EmbeddedTextLoader.DecodeText("", 61605), input)}, emperature))
+                json = JsonConvert.SerializeObject(New ChatTemperatureRequest(Of String, Object(), Single)(engine, New Object() {New ChatEntry(Of String, String)(EmbeddedTextLoader.DecodeText("", 61605), input)}, temperature))
 
             End If
             Dim content As New StringContent(json, System.Text.Encoding.UTF8, EmbeddedTextLoader.DecodeText("", 59516))
@@ -179,11 +179,11 @@ Partial Public Class Form1
                 Dim GPTKostenGesamt = pelvozo.KI.GetKiPreis(engine, promt_tokens, completion_tokens)
 
                 ' kosten Loggen 
-                _ipaApi.AddChatGptCOSTLog(inputfilename, engine, promt_tokens, completion_tokens, total_tokens, GPTKostenGesamt, pelvozo.KI.faktor, studentid)
+                _ipaApi.AddChatGptCOSTLog(inputfilename, engine, promt_tokens, completion_tokens, total_tokens, GPTKostenGesamt, pelvozo.KI.faktor, pageCount)
 
 
                 ' log in ipa.chatgptLog eintragen Filename input output tokens
-                _ipaApi.AddChatGptLog(inputfilename & EmbeddedTextLoader.DecodeText("", 57640) & engine & EmbeddedTextLoader.DecodeText("", 61321), promt_tokens, completion_tokens, total_tokens, prompt.Length, inputText.Length, studentid)
+                _ipaApi.AddChatGptLog(inputfilename & EmbeddedTextLoader.DecodeText("", 57640) & engine & EmbeddedTextLoader.DecodeText("", 61321), promt_tokens, completion_tokens, total_tokens, prompt.Length, inputText.Length, pageCount)
 
                 If String.IsNullOrWhiteSpace(generated_text) Then
 

@@ -80,38 +80,38 @@ Partial Public Class Form1
             cnf.CircleFromBottomMM = txbIdentstempelDistnaceBottom.Text
             cnf.CircleRadius = txbIdentstempelRadius.Text
             cnf.BC1 = chbBC1.Checked
-            cnf.BC1typ = ddlBC1Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC1typ = ddlBC1Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC1filter = txbBC1Value.Text
             cnf.BC1Hold = chbBC1Hold.Checked
             cnf.BC2 = chbBC2.Checked
-            cnf.BC2typ = ddlBC2Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC2typ = ddlBC2Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC2filter = txbBC2Value.Text
             cnf.BC2Hold = chbBC2Hold.Checked
             cnf.BC3 = chbBC3.Checked
-            cnf.BC3typ = ddlBC3Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC3typ = ddlBC3Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC3filter = txbBC3Value.Text
             cnf.BC3Hold = chbBC3Hold.Checked
             cnf.BC4 = chbBC4.Checked
-            cnf.BC4typ = ddlBC4Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC4typ = ddlBC4Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC4filter = txbBC4Value.Text
             cnf.BC4Hold = chbBC4Hold.Checked
             cnf.BC5 = chbBC5.Checked
-            cnf.BC5typ = ddlBC5Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC5typ = ddlBC5Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC5filter = txbBC5Value.Text
             cnf.BC5Hold = chbBC5Hold.Checked
 
             cnf.BC6 = chbBC6.Checked
-            cnf.BC6typ = ddlBC6Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC6typ = ddlBC6Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC6filter = txbBC6Value.Text
             cnf.BC6Hold = chbBC6Hold.Checked
             cnf.BC7 = chbBC7.Checked
-            cnf.BC7typ = ddlBC7Typ.Text.ToString.Replace("-Text", "").Replace("(Volltext)", "")
+            cnf.BC7typ = ddlBC7Typ.Text.Replace("-Text", "").Replace("(Volltext)", "")
             cnf.BC7filter = txbBC7Value.Text
             cnf.BC7Hold = chbBC7Hold.Checked
             cnf.BCOrdering = chbBCOrdering.Checked
             cnf.BarcodeSplitting = chbBarcodeSplit.Checked
             cnf.BarcodeValue = txbBarcodeSplitValue.Text
-            cnf.BarcodetypForSplitting = ddlBarcodetypTrennen.Text.ToString.Replace("-Text", "")
+            cnf.BarcodetypForSplitting = ddlBarcodetypTrennen.Text.Replace("-Text", "")
             cnf.DeleteBarcodePage = chbDeleteBarcodepage.Checked
             cnf.BarcodereadSensitivity = ddlBarcodereadSensitivity.Text
             cnf.OverwriteExisting = rdbFileExistOverwrite.Checked
@@ -512,11 +512,11 @@ Partial Public Class Form1
 
 
             Dim tagString As String = ""
-            Dim DARookfracture As String = ""
+            Dim constructorTags As String = ""
             If Not IsNothing(cnf.DATags) AndAlso cnf.DATags.Contains("DAConstrutor") Then
-                Dim matchcc2 As Match = Regex.Match(cnf.DATags, "DAConstrutor")
-                If matchcc2.Success Then
-                    DARookfracture = cnf.DATags.Substring(matchcc2.Index)
+                Dim constructorMatch As Match = Regex.Match(cnf.DATags, "DAConstrutor")
+                If constructorMatch.Success Then
+                    constructorTags = cnf.DATags.Substring(constructorMatch.Index)
                 End If
             End If
 
@@ -606,8 +606,8 @@ Partial Public Class Form1
                 If doDaMetadata = True Then
                     cnf.DATags = tagString
                 Else
-                    If Not String.IsNullOrEmpty(DARookfracture) Then
-                        tagString = tagString & DARookfracture
+                    If Not String.IsNullOrEmpty(constructorTags) Then
+                        tagString = tagString & constructorTags
                         cnf.DATags = tagString
                     End If
                 End If
@@ -834,19 +834,19 @@ Partial Public Class Form1
 
 
             'DataExchanger in DB schreiben
-            Dim DEXT As String = ""
+            Dim dataExchangerText As String = ""
             For Each slot As ListViewItem In lstDataExchanger.Items
                 For I As Integer = 0 To slot.SubItems.Count - 1
                     If I < slot.SubItems.Count - 1 Then
-                        DEXT = DEXT + slot.SubItems(I).Text.Replace("<Verkettung>", "<CHF>").Replace("<Verschlüsselung>", "<CHM>").Replace("<Base64Umwandlung>", "<CHD>").Replace("<Ersetzung>", "<CHC>").Replace("!ENDEb!", "~n~").Replace("!ENDEt!", "~t~") + "!ENDEb!"
+                        dataExchangerText = dataExchangerText + slot.SubItems(I).Text.Replace("<Verkettung>", "<CHF>").Replace("<Verschlüsselung>", "<CHM>").Replace("<Base64Umwandlung>", "<CHD>").Replace("<Ersetzung>", "<CHC>").Replace("!ENDEb!", "~n~").Replace("!ENDEt!", "~t~") + "!ENDEb!"
                     Else
-                        DEXT = DEXT + slot.SubItems(I).Text.Replace("<Verkettung>", "<CHF>").Replace("<Verschlüsselung>", "<CHM>").Replace("<Base64Umwandlung>", "<CHD>").Replace("<Ersetzung>", "<CHC>").Replace("!ENDEb!", "~n~").Replace("!ENDEt!", "~t~") + ";"
+                        dataExchangerText = dataExchangerText + slot.SubItems(I).Text.Replace("<Verkettung>", "<CHF>").Replace("<Verschlüsselung>", "<CHM>").Replace("<Base64Umwandlung>", "<CHD>").Replace("<Ersetzung>", "<CHC>").Replace("!ENDEb!", "~n~").Replace("!ENDEt!", "~t~") + ";"
                     End If
 
 
                 Next
             Next
-            cnf.DataExchanger = DEXT
+            cnf.DataExchanger = dataExchangerText
 
             'neue C2Pdf_Config_Alt schreiben (ohne Ziele)
 

@@ -17,9 +17,9 @@ Partial Public Class Form1
     Private Async Sub GetO365OAuthToken()
 
         Try
-            Dim cnttr As String = txbGetEmailsInProcessO365OAuthClientId.Text
+            Dim clientId As String = txbGetEmailsInProcessO365OAuthClientId.Text
             Dim id As Integer = selectedConfiguration.ID
-            Dim res = Await pelvozo.OAuth.Office365.Connect(cnttr, appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs")
+            Dim res = Await pelvozo.OAuth.Office365.Connect(clientId, appPath & "\Office365AuthCodeToken" & CStr(id) & ".dbs")
 
             If Not IsNothing(res) Then
                 If Not String.IsNullOrEmpty(res.AccessToken.ToString()) Then

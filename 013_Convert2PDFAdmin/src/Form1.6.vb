@@ -934,8 +934,8 @@ Partial Public Class Form1
                 c.ZUGFeRD_Profil = "Extended"
             End If
 
-            Dim united() As String = c.toccoURL.Split("|")
-            If String.IsNullOrEmpty(united(0)) Then
+            Dim toccoUrlParts() As String = c.toccoURL.Split("|")
+            If String.IsNullOrEmpty(toccoUrlParts(0)) Then
                 chbToccoStoreInTocco.Checked = False
                 txbToccoUrl.Text = ""
                 txbToccoUser.Text = ""
@@ -944,9 +944,9 @@ Partial Public Class Form1
                 txbToccoInfoMail.Text = ""
                 txbToccoResourcePk.Text = ""
             Else
-                chbToccoStoreInTocco.Checked = Convert.ToBoolean(united(0))
-                If united.Count > 1 Then
-                    txbToccoUrl.Text = united(1)
+                chbToccoStoreInTocco.Checked = Convert.ToBoolean(toccoUrlParts(0))
+                If toccoUrlParts.Count > 1 Then
+                    txbToccoUrl.Text = toccoUrlParts(1)
                     txbToccoUser.Text = c.toccoUser
                     txbToccoApiKey.Text = c.toccoAPIKey
                     txbToccoXBusinessHeader.Text = c.toccoXBusinessHeader
@@ -956,8 +956,8 @@ Partial Public Class Form1
 
             End If
 
-            Dim vituts() As String = c.vitecUrl.Split("|")
-            If String.IsNullOrEmpty(vituts(0)) Then
+            Dim vitecUrlParts() As String = c.vitecUrl.Split("|")
+            If String.IsNullOrEmpty(vitecUrlParts(0)) Then
                 chbVitecStoreInVitec.Checked = False
                 txbVitecUrl.Text = ""
                 txbVitecUser.Text = ""
@@ -965,9 +965,9 @@ Partial Public Class Form1
                 chbVitecAdvertise.Checked = False
                 txbVitecInfoMail.Text = ""
             Else
-                chbVitecStoreInVitec.Checked = Convert.ToBoolean(vituts(0))
-                If vituts.Count > 1 Then
-                    txbVitecUrl.Text = vituts(1)
+                chbVitecStoreInVitec.Checked = Convert.ToBoolean(vitecUrlParts(0))
+                If vitecUrlParts.Count > 1 Then
+                    txbVitecUrl.Text = vitecUrlParts(1)
                     txbVitecUser.Text = c.vitecUser
                     txbVitecPass.Text = c.vitecPassword
                     chbVitecAdvertise.Checked = c.vitecAdvertise
@@ -1237,22 +1237,22 @@ Partial Public Class Form1
             DataGridView1.Rows.Clear()
             If c.tm <> "" Then
                 If c.tm.Contains(Chr(92) & "r") AndAlso Not c.tm.Contains(Chr(92) & "n") Then
-                    Dim tmaeTemp() As String = c.tm.Replace(Chr(92) & "r", vbCrLf).Split(Environment.NewLine)
+                    Dim tmLines() As String = c.tm.Replace(Chr(92) & "r", vbCrLf).Split(Environment.NewLine)
 
-                    For x = 0 To tmaeTemp.Count - 1
-                        If tmaeTemp(x) <> Chr(92) & "r" Then
-                            Dim values = tmaeTemp(x).Split(Chr(9))
+                    For x = 0 To tmLines.Count - 1
+                        If tmLines(x) <> Chr(92) & "r" Then
+                            Dim values = tmLines(x).Split(Chr(9))
 
                             DataGridView1.Rows.Add(values)
                         End If
 
                     Next
                 Else
-                    Dim tmaeTemp() As String = c.tm.Split(Environment.NewLine)
+                    Dim tmLines() As String = c.tm.Split(Environment.NewLine)
 
-                    For x = 0 To tmaeTemp.Count - 1
-                        If tmaeTemp(x) <> Chr(92) & "r" Then
-                            Dim values = tmaeTemp(x).Split(Chr(9))
+                    For x = 0 To tmLines.Count - 1
+                        If tmLines(x) <> Chr(92) & "r" Then
+                            Dim values = tmLines(x).Split(Chr(9))
 
                             DataGridView1.Rows.Add(values)
                         End If

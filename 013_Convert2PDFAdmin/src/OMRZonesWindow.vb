@@ -485,7 +485,7 @@ Public Class OMRZonesWindow
 
     Private Sub btnDeleteZone_Click(sender As Object, e As EventArgs) Handles btnDeleteZone.Click
         Try
-            Dim ZoneName As String = lstZones.SelectedItems(0).SubItems(1).Text.ToString
+            Dim ZoneName As String = lstZones.SelectedItems(0).SubItems(1).Text
             Viewer.RemoveRegionByName(ZoneName)
             lstZones.SelectedItems(0).Remove()
             btnDeleteZone.Enabled = False
@@ -638,7 +638,7 @@ Public Class OMRZonesWindow
                 For Each Zone As Object In lstZones.Items
                     Dim obj As New Dictionary(Of String, String)
                     For i As Integer = 0 To 7
-                        Dim ColName As String = lstZones.Columns(i).Text.ToString
+                        Dim ColName As String = lstZones.Columns(i).Text
                         Dim ColValue As String = Zone.SubItems(i).Text.ToString
                         obj.Add(ColName, ColValue)
                     Next

@@ -76,7 +76,7 @@ Public Class PanelPlus_Regex_Test
 
             Dim strFromFile As [String] = ""
             Dim filereader As StreamReader = New StreamReader(ImportfileName)
-            Dim ExpFehClass = 1
+            Dim matchNumber = 1
 
             Do While filereader.Peek <> -1
                 strFromFile = filereader.ReadLine()
@@ -88,98 +88,98 @@ Public Class PanelPlus_Regex_Test
                 If match.Success Then
                     Dim mRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(SearchRegEx, RegexOptions.IgnoreCase)
                     Dim matchResult = mRegex.Match(strFromFile)
-                    If ExpFehClass = 1 Then
+                    If matchNumber = 1 Then
                         _Meta1 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 2 Then
+                    If matchNumber = 2 Then
                         _Meta2 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 3 Then
+                    If matchNumber = 3 Then
                         _Meta3 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 4 Then
+                    If matchNumber = 4 Then
                         _Meta4 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 5 Then
+                    If matchNumber = 5 Then
                         _Meta5 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 6 Then
+                    If matchNumber = 6 Then
                         _Meta6 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 7 Then
+                    If matchNumber = 7 Then
                         _Meta7 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 8 Then
+                    If matchNumber = 8 Then
                         _Meta8 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 9 Then
+                    If matchNumber = 9 Then
                         _Meta9 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 10 Then
+                    If matchNumber = 10 Then
                         _Meta10 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 11 Then
+                    If matchNumber = 11 Then
                         _Meta11 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 12 Then
+                    If matchNumber = 12 Then
                         _Meta12 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 13 Then
+                    If matchNumber = 13 Then
                         _Meta13 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 14 Then
+                    If matchNumber = 14 Then
                         _Meta14 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
-                    If ExpFehClass = 15 Then
+                    If matchNumber = 15 Then
                         _Meta15 = (matchResult.Groups(1).Value + matchResult.Groups(2).Value + matchResult.Groups(3).Value +
                         matchResult.Groups(4).Value + matchResult.Groups(5).Value + matchResult.Groups(6).Value + matchResult.Groups(7).Value +
                         matchResult.Groups(8).Value + matchResult.Groups(9).Value + matchResult.Groups(10).Value + matchResult.Groups(11).Value +
                         matchResult.Groups(12).Value + matchResult.Groups(13).Value + matchResult.Groups(14).Value + matchResult.Groups(15).Value)
                     End If
 
-                    ExpFehClass = ExpFehClass + 1
+                    matchNumber = matchNumber + 1
                 End If
             Loop
 

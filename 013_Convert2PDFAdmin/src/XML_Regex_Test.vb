@@ -384,9 +384,9 @@ Public Class XML_Regex_Test
         Me.Close()
     End Sub
 
-    Private Function getEncodeFromXML(p0 As String) As String
+    Private Function getEncodeFromXML(xmlPath As String) As String
         Try
-            Dim reader As New XmlTextReader(p0)
+            Dim reader As New XmlTextReader(xmlPath)
             reader.XmlResolver = Nothing
             reader.Read()
             If reader.NodeType = XmlNodeType.XmlDeclaration Then

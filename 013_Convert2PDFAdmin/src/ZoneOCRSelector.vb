@@ -278,12 +278,12 @@ Public Class ZoneOCRSelector
                 GdViewer1.GetRectCoordinatesOnDocumentInches(_left, _top, _width, _height)
                 If chbIsBlank.Checked = False Then
                     If System.IO.Path.GetExtension(MyFile) = ".pdf" Then
-                        Dim _temp_result = OCR_functions.OCR_Zone_PicturePDF(MyFile, System.Windows.Forms.Application.StartupPath & "\temp", OCRZoneLanguage, "Zone", txbCharWhitelist.Text.ToString, ActualPage, 200, _left, _top, _width, _height, "")
+                        Dim _temp_result = OCR_functions.OCR_Zone_PicturePDF(MyFile, System.Windows.Forms.Application.StartupPath & "\temp", OCRZoneLanguage, "Zone", txbCharWhitelist.Text, ActualPage, 200, _left, _top, _width, _height, "")
                         If _temp_result.Success = False And _temp_result.Finished = False Then
                             result = _temp_result.Result
                         End If
                     ElseIf System.IO.Path.GetExtension(MyFile) = ".tif" Or System.IO.Path.GetExtension(MyFile) = ".tiff" Then
-                        Dim _temp_result = OCR_functions.OCR_Zone_Tif(MyFile, System.Windows.Forms.Application.StartupPath & "\temp", OCRZoneLanguage, "Zone", txbCharWhitelist.Text.ToString, ActualPage, _left, _top, _width, _height, "")
+                        Dim _temp_result = OCR_functions.OCR_Zone_Tif(MyFile, System.Windows.Forms.Application.StartupPath & "\temp", OCRZoneLanguage, "Zone", txbCharWhitelist.Text, ActualPage, _left, _top, _width, _height, "")
                         If _temp_result.Success = False And _temp_result.Finished = False Then
                             result = _temp_result.Result
                         End If
@@ -326,7 +326,7 @@ Public Class ZoneOCRSelector
                     result = here.Result
                 End If
             ElseIf System.IO.Path.GetExtension(MyFile) = ".tif" Or System.IO.Path.GetExtension(MyFile) = ".tiff" Then
-                Dim here = OCR_functions.OCR_Zone_Tif(MyFile, System.Windows.Forms.Application.StartupPath & "\temp", OCRZoneLanguage, "Zone", txbCharWhitelist.Text.ToString, ActualPage, "")
+                Dim here = OCR_functions.OCR_Zone_Tif(MyFile, System.Windows.Forms.Application.StartupPath & "\temp", OCRZoneLanguage, "Zone", txbCharWhitelist.Text, ActualPage, "")
                 If here.Success = False And here.Finished = False Then
                     result = here.Result
                 End If

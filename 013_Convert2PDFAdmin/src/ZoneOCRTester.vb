@@ -108,7 +108,7 @@ Public Class ZoneOCRTester
             End If
             GdViewer1.Focus()
             GdViewer1.ZoomMode = GdPicture14.ViewerZoomMode.ZoomModeFitToViewer
-            ZoneOCRTesterCORRECTIONS(dpi, ActualPage, True)
+            DrawOcrZones(dpi, ActualPage, True)
 
 
         Catch ex As Exception
@@ -151,7 +151,7 @@ Public Class ZoneOCRTester
             GdViewer1.DisplayNextPage()
             ActualPage = GdViewer1.CurrentPage
             lblPageNumber.Text = ActualPage
-            ZoneOCRTesterCORRECTIONS(dpi, ActualPage, False)
+            DrawOcrZones(dpi, ActualPage, False)
         Catch ex As Exception
 
         End Try
@@ -162,13 +162,13 @@ Public Class ZoneOCRTester
             GdViewer1.DisplayPreviousPage()
             ActualPage = GdViewer1.CurrentPage
             lblPageNumber.Text = ActualPage
-            ZoneOCRTesterCORRECTIONS(dpi, ActualPage, False)
+            DrawOcrZones(dpi, ActualPage, False)
         Catch ex As Exception
 
         End Try
     End Sub
 
-    Private Sub ZoneOCRTesterCORRECTIONS(Resolution As Single, page As Integer, CorrectCoordinates As Boolean)
+    Private Sub DrawOcrZones(Resolution As Single, page As Integer, CorrectCoordinates As Boolean)
         'https://www.vbforums.com/showthread.php?671486-GdViewer-Ocr-how-to-output-the-text-after-adding-zone-with-in-the-view
 
         ' ************************************************************************************************************ 1 ******************************************************
