@@ -106,11 +106,11 @@ Public Class Service1
 
         If IsNothing(username) = False AndAlso IsNothing(password) = False Then
 
-            Dim usernameverschlüsselt As String = StringVerschlusseln.StringEntschluesseln(username, StringDecoder.DecodeText("", 59661))
-            Dim passwordverschlüsselt As String = StringVerschlusseln.StringEntschluesseln(password, StringDecoder.DecodeText("", 59644))
+            Dim decryptedUsername As String = StringVerschlusseln.StringEntschluesseln(username, StringDecoder.DecodeText("", 59661))
+            Dim decryptedPassword As String = StringVerschlusseln.StringEntschluesseln(password, StringDecoder.DecodeText("", 59644))
 
-            username = usernameverschlüsselt
-            password = passwordverschlüsselt
+            username = decryptedUsername
+            password = decryptedPassword
         Else
             Logger.Debug(StringDecoder.DecodeText("", 58598))
 
