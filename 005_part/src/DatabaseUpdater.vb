@@ -51,11 +51,11 @@ Partial Module DatabaseUpdater
                 End If
             Next
         End If
-        Dim strLang = ReadInstalledVersion()
-        WriteLog(ResourceStringLoader.DecodeString("", 59575), ResourceStringLoader.DecodeString("", 62474) & strLang & ResourceStringLoader.DecodeString("", 58132))
+        Dim installedVersion = ReadInstalledVersion()
+        WriteLog(ResourceStringLoader.DecodeString("", 59575), ResourceStringLoader.DecodeString("", 62474) & installedVersion & ResourceStringLoader.DecodeString("", 58132))
         If exResult <> LogMode.SkipAll Then
 
-            Select Case strLang.ToLower
+            Select Case installedVersion.ToLower
                 Case ResourceStringLoader.DecodeString("", 57800)
                     WriteLog(ResourceStringLoader.DecodeString("", 57974), ResourceStringLoader.DecodeString("", 57694))
                     exResult = LogMode.SkipConvert
@@ -92,7 +92,7 @@ Partial Module DatabaseUpdater
             End Select
 
         End If
-        If strLang = ResourceStringLoader.DecodeString("", 57800) Then
+        If installedVersion = ResourceStringLoader.DecodeString("", 57800) Then
             exResult = LogMode.SkipConvert
         End If
 
