@@ -9,7 +9,7 @@ Imports Microsoft.Win32
 
 Public Class MainWindow
 
-  Dim roomCounter As Integer = 0
+  Dim cloudServerId As Integer = 0
 
   Private IPAAPI As New ipa_api.sellenex.ipadbconnect.IPA_API
   Private isauth As Boolean = False
@@ -33,7 +33,7 @@ Public Class MainWindow
   Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
     txbIP.Text = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "server", "127.0.0.1")
     txbPort.Text = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "port", "4064940")
-    roomCounter = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "CloudRoomPerCall", 0)
+    cloudServerId = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\ipa_registry", "CloudRoomPerCall", 0)
   End Sub
 
   Private Sub btnSetDbPath_Click(sender As Object, e As RoutedEventArgs) Handles btnSetDbPath.Click
@@ -43,10 +43,10 @@ Public Class MainWindow
         Exit Sub
       End If
 
-      If roomCounter = 0 Then 'Local Mode
+      If cloudServerId = 0 Then 'Local Mode
         Dim xdbset = IPAAPI.SetLocalDB(txbIP.Text, CInt(txbPort.Text), True)
       Else 'Cloud Mode
-        Dim xdbset = IPAAPI.SetCloudDB(roomCounter)
+        Dim xdbset = IPAAPI.SetCloudDB(cloudServerId)
       End If
 
       isauth = IPAAPI.Authenticate(txbUsername.Text, txbPassword.Password)
@@ -125,15 +125,15 @@ Public Class MainWindow
 
       ' Pfad zum Dokument | Bezeichnung Raum | Id des Raumes | Bez. Dokumententyp | Id des Dokumententyps | Bez. Box | Id der Box
 
-      For Each boxObj As String In lstReadyFiles.Items
+      For Each readyEntry As String In lstReadyFiles.Items
 
         Dim _pathToRead = ""
         Dim _idroom = -1
         Dim _iddoctype = -1
         Dim _idbox = -1
 
-        boxObj.Replace("⏩", "|")
-        Dim tparts() = boxObj.Split("|")
+        readyEntry.Replace("⏩", "|")
+        Dim tparts() = readyEntry.Split("|")
 
         While True
           _pathToRead = tparts(0)
