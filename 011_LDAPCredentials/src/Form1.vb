@@ -66,7 +66,7 @@ Public Class Form1
         Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
     End Function
 
-    Private Sub ComboBox1_SelectedIndexChanged(o As Object, e As EventArgs) Handles EnvironmentSelector.SelectedIndexChanged
+    Private Sub EnvironmentSelector_SelectedIndexChanged(o As Object, e As EventArgs) Handles EnvironmentSelector.SelectedIndexChanged
         Try
             Select Case EnvironmentSelector.SelectedItem
                 Case StringResolver.LookupString(21170)
