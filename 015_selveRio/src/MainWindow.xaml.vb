@@ -195,7 +195,7 @@ Class MainWindow
 
     Private Sub bg_doWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs)
 
-        Dim pgb As Integer = 0
+        Dim importedCount As Integer = 0
         Try
 
             For Each doc In lstElneLinFiles
@@ -219,14 +219,14 @@ Class MainWindow
                 If resp.success Then
                     api.AddReportForDocID(resp.ResultMessage, 102, False, "")
                     My.Computer.FileSystem.WriteAllText("importreport.txt", Now & vbTab & Path.GetDirectoryName(doc.pointer) & vbTab & Path.GetFileName(doc.pointer) & vbCrLf, True)
-                    pgb += 1
-                    bg.ReportProgress(pgb)
+                    importedCount += 1
+                    bg.ReportProgress(importedCount)
                 End If
             Next
         Catch ex As Exception
         End Try
 
-        e.Result = pgb
+        e.Result = importedCount
 
 
     End Sub
