@@ -26,7 +26,7 @@ Public Class SaveForm
     ''' <summary>
     ''' Ribbon that receives the entered credentials after a successful login in lgn_btn_Click.
     ''' </summary>
-    Private grbn As Ribbon1
+    Private ribbon As Ribbon1
 
 
     'Dialog initialisieren
@@ -37,7 +37,7 @@ Public Class SaveForm
         'Benutzerstatus setzen
         isLoggedIn = loggedIn
 
-        grbn = rbn
+        ribbon = rbn
 
 
         'Wenn angemeldet
@@ -303,12 +303,12 @@ Public Class SaveForm
     ''' </summary>
     Private Sub SendFileToDocstore(Path As String, BoxID As Integer, RoomID As Integer, DoctypeID As Integer)
 
-        Dim gcs As ipa_api.sellenex.ipadbconnect.objects.GlobalAccountSettings = ipa.GetGlobalAccountSettings().ResultObjectList.Item(0)
+        Dim accountSettings As ipa_api.sellenex.ipadbconnect.objects.GlobalAccountSettings = ipa.GetGlobalAccountSettings().ResultObjectList.Item(0)
 
         Dim writeSuccess As OperationalResult(Of String)
 
-        If gcs.DocStoreInDB Then
-            writeSuccess = ipa.AddFileToCloudDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "", gcs.StoreFilesEncrypted, 4000000, "")
+        If accountSettings.DocStoreInDB Then
+            writeSuccess = ipa.AddFileToCloudDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "", accountSettings.StoreFilesEncrypted, 4000000, "")
         Else
             writeSuccess = ipa.AddFileToDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "")
         End If
@@ -379,6 +379,6 @@ Public Class SaveForm
         DoctypeCBX.Enabled = True
         RaumCBX.Enabled = True
         ' Hands the entered credentials to the ribbon.
-        grbn.SetLogin(user_txbx.Text, passwd_txbx.Text)
+        ribbon.SetLogin(user_txbx.Text, passwd_txbx.Text)
     End Sub
 End Class
