@@ -63,26 +63,26 @@ Public Class Seperator
                 Return
             End If
 
-            Dim fontSimple As String = gdPicturePDF.AddStandardFont(PdfStandardFont.PdfStandardFontHelveticaBold)
-            Dim fontBold As String = gdPicturePDF.AddStandardFont(PdfStandardFont.PdfStandardFontHelveticaItalic)
+            Dim boldFont As String = gdPicturePDF.AddStandardFont(PdfStandardFont.PdfStandardFontHelveticaBold)
+            Dim italicFont As String = gdPicturePDF.AddStandardFont(PdfStandardFont.PdfStandardFontHelveticaItalic)
 
             gdPicturePDF.SetLineColor(Color.Gray)
             gdPicturePDF.SetLineWidth(2)
             gdPicturePDF.DrawRoundedRectangle(10, 5, 190, 20, 3, False, True)
             gdPicturePDF.SetTextSize(30)
-            gdPicturePDF.DrawTextBox(fontBold, 10, 5, 200, 25, TextAlignment.TextAlignmentCenter, TextAlignment.TextAlignmentCenter, "Seperator")
+            gdPicturePDF.DrawTextBox(italicFont, 10, 5, 200, 25, TextAlignment.TextAlignmentCenter, TextAlignment.TextAlignmentCenter, "Seperator")
 
             gdPicturePDF.SetLineColor(Color.Black)
             gdPicturePDF.SetLineWidth(0.1)
             gdPicturePDF.SetTextSize(10)
-            gdPicturePDF.DrawText(fontSimple, 10, 40, "Username")
-            gdPicturePDF.DrawText(fontSimple, 10, 50, "Machinename")
+            gdPicturePDF.DrawText(boldFont, 10, 40, "Username")
+            gdPicturePDF.DrawText(boldFont, 10, 50, "Machinename")
 
 
             gdPicturePDF.DrawRectangle(5, 30, 200, 40, False, True)
 
-            gdPicturePDF.DrawText(fontSimple, 35, 40, ContentBox.Text)
-            gdPicturePDF.DrawText(fontSimple, 35, 50, SecondContentBox.Text)
+            gdPicturePDF.DrawText(boldFont, 35, 40, ContentBox.Text)
+            gdPicturePDF.DrawText(boldFont, 35, 50, SecondContentBox.Text)
 
 
             Select Case BarcodeTypeBox.SelectedItem
