@@ -14,7 +14,7 @@ Public Class MainWindow
     Private _ipa As IpaDbService
     Private WithEvents bgwIpaDocs As New System.ComponentModel.BackgroundWorker
     Dim DeleteFileList As List(Of String) = New List(Of String)
-    Dim bI As SfBusyIndicator = New SfBusyIndicator
+    Dim busyIndicator As SfBusyIndicator = New SfBusyIndicator
 
 
 #Region "MainWindow"
@@ -60,10 +60,10 @@ Public Class MainWindow
                 txbDocOriginalNameIL.Visibility = Visibility.Visible
 
 
-                bI.Header = GlobalValues.LoadData
-                bI.AnimationType = AnimationTypes.Zoom
+                busyIndicator.Header = GlobalValues.LoadData
+                busyIndicator.AnimationType = AnimationTypes.Zoom
                 gridBusyIndicator.Children.Clear()
-                gridBusyIndicator.Children.Add(bI)
+                gridBusyIndicator.Children.Add(busyIndicator)
                 gridBusyIndicator.Visibility = Visibility.Visible
 
                 If Not bgwIpaDocs.IsBusy Then
