@@ -22,7 +22,7 @@ Public Class SaveForm
     ''' </summary>
     Private ipa As ipa_api.sellenex.ipadbconnect.IPA_API
     Private isLoggedIn As Boolean = False
-    Private grbn As Ribbon1
+    Private ribbon As Ribbon1
     ''' <summary>
     ''' Called by the ribbon before the form is shown. It hands over the API session and any stored
     ''' credentials. When loggedIn is True, the login controls are locked and the save controls are
@@ -31,7 +31,7 @@ Public Class SaveForm
     Sub SetIPA(lIPA As ipa_api.sellenex.ipadbconnect.IPA_API, loggedIn As Boolean, username As String, password As String, rbn As Ribbon1)
         ipa = lIPA
         isLoggedIn = loggedIn
-        grbn = rbn
+        ribbon = rbn
         If loggedIn Then
             user_txbx.Text = username
             passwd_txbx.Text = password
@@ -234,16 +234,16 @@ Public Class SaveForm
     Private Sub SendFileToDocstore(Path As String, BoxID As Integer, RoomID As Integer, DoctypeID As Integer)
 
         ' Only the first entry of the account settings decides which upload method is used.
-        Dim GAS As GlobalAccountSettings = ipa.GetGlobalAccountSettings.ResultObjectList.Item(0)
+        Dim accountSettings As GlobalAccountSettings = ipa.GetGlobalAccountSettings.ResultObjectList.Item(0)
 
-        Dim opr As OperationalResult(Of String)
-        If GAS.DocStoreInDB Then
-            opr = ipa.AddFileToCloudDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "", GAS.StoreFilesEncrypted, 4000000, "")
+        Dim uploadResult As OperationalResult(Of String)
+        If accountSettings.DocStoreInDB Then
+            uploadResult = ipa.AddFileToCloudDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "", accountSettings.StoreFilesEncrypted, 4000000, "")
         Else
-            opr = ipa.AddFileToDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "")
+            uploadResult = ipa.AddFileToDocStore(Path, BoxID, RoomID, DoctypeID, 1000000, "", "")
         End If
 
-        If Not opr.Success Then
+        If Not uploadResult.Success Then
             MessageBox.Show("Fehler beim Speichern in der IPA-Suite.", "IPA-ExcelAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
             ThisAddIn.Log("Fehler beim Schreiben in die Datenbank", True)
             ' On failure the temp file stays on disk and no case file link is attempted.
@@ -254,7 +254,7 @@ Public Class SaveForm
 
         If AkteCBX.SelectedIndex <> 0 Then
             ' ResultMessage of the upload serves as the new document's ID for the link.
-            Dim AkteSaveOpr As OperationalResult(Of String) = ipa.AddDocToAkte(Convert.ToInt32(AkteCBX.SelectedItem.Split(" : ")(0)), opr.ResultMessage)
+            Dim AkteSaveOpr As OperationalResult(Of String) = ipa.AddDocToAkte(Convert.ToInt32(AkteCBX.SelectedItem.Split(" : ")(0)), uploadResult.ResultMessage)
 
             If Not AkteSaveOpr.Success Then
                 ' Element 1 is the name part, so "7 : Vertrag" gives "Vertrag".
@@ -269,7 +269,7 @@ Public Class SaveForm
 
         ' Logs only the last path segment, so "...\Temp\Budget.xlsx.pdf" is logged as
         ' "Budget.xlsx.pdf".
-        ThisAddIn.Log("Mappe '" & Path.Split("\")(Path.Split("\").Length - 1) & "' wurde erfolgreich mit der ID '" & opr.ResultMessage & "' der Datenbank hinzugefügt.", False)
+        ThisAddIn.Log("Mappe '" & Path.Split("\")(Path.Split("\").Length - 1) & "' wurde erfolgreich mit der ID '" & uploadResult.ResultMessage & "' der Datenbank hinzugefügt.", False)
         MessageBox.Show("Die Mappe wurde erfolgreich gespeichert und abgelegt.", "IPA-ExcelAddIn", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
@@ -312,7 +312,7 @@ Public Class SaveForm
 
             ' Hands the credentials to the ribbon, so later dialogs can be opened already logged
             ' in through SetIPA.
-            grbn.SetLogin(user_txbx.Text, passwd_txbx.Text)
+            ribbon.SetLogin(user_txbx.Text, passwd_txbx.Text)
         End If
 
     End Sub
