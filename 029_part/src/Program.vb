@@ -131,7 +131,7 @@ Module Program
 
         Dim llSb As StringBuilder = New StringBuilder
 
-        Dim llColl As ConsoleKeyInfo
+        Dim keyInfo As ConsoleKeyInfo
 
         Console.Write("bytesString")
 
@@ -140,16 +140,16 @@ Done:   While (Not Console.KeyAvailable)
             GoTo Done
         End While
 
-        llColl = Console.ReadKey(True)
+        keyInfo = Console.ReadKey(True)
 
         ' Handle each key input (only allowing printable characters):
-        If llColl.Key = ConsoleKey.Enter Then
+        If keyInfo.Key = ConsoleKey.Enter Then
 
             Console.WriteLine()
 
         Else
 
-            If llColl.Key = ConsoleKey.Backspace Then
+            If keyInfo.Key = ConsoleKey.Backspace Then
                 If llSb.Length > 0 Then
                     llSb.Length -= 1
                     Console.Write("bytesString")
@@ -158,8 +158,8 @@ Done:   While (Not Console.KeyAvailable)
 
             Else
 
-                If Asc(llColl.KeyChar) >= 32 AndAlso Asc(llColl.KeyChar) <= 126 Then
-                    llSb.Append(llColl.KeyChar)
+                If Asc(keyInfo.KeyChar) >= 32 AndAlso Asc(keyInfo.KeyChar) <= 126 Then
+                    llSb.Append(keyInfo.KeyChar)
                     Console.Write(mask)
                 End If
 
