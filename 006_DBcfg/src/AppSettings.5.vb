@@ -111,9 +111,9 @@ Partial Module AppSettings
                 _emptyTextA = Connection.GetAllFields(StringDecryptor.DecryptString("..\K.(Ť&", 63152))(0)
 
             Catch ex As Exception
-                If _enableFlagFive Then
+                If _logErrors Then
                     Try
-                        File.AppendAllText(_tailText, StringDecryptor.DecryptString("..\O7òöR v6~¶v6ö<ë¶Ö&\½b!.6cW¡6kv6ÒámRÂîc¶V¡ÒáCR", 61877) & ex.Message & Chr(13) & Chr(10))
+                        File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("..\O7òöR v6~¶v6ö<ë¶Ö&\½b!.6cW¡6kv6ÒámRÂîc¶V¡ÒáCR", 61877) & ex.Message & Chr(13) & Chr(10))
                     Catch ex2 As Exception
 
                     End Try
@@ -154,12 +154,12 @@ Partial Module AppSettings
                 End If
 
 
-                Dim dizizin As String = backupFolder & StringDecryptor.DecryptString("’Ì©Šž", 63392) & _emptyTextA & StringDecryptor.DecryptString("…¤ÁœÂ", 58121)
-                File.Create(dizizin).Dispose()
-                Dim FilefindCL As String = String.Format(StringDecryptor.DecryptString("!ìîÿ FC", 60799), FilePathfindVersion, PortNumber, dizizin)
+                Dim backupFilePath As String = backupFolder & StringDecryptor.DecryptString("’Ì©Šž", 63392) & _emptyTextA & StringDecryptor.DecryptString("…¤ÁœÂ", 58121)
+                File.Create(backupFilePath).Dispose()
+                Dim backupArguments As String = String.Format(StringDecryptor.DecryptString("!ìîÿ FC", 60799), FilePathfindVersion, PortNumber, backupFilePath)
                 Dim mssqlbackupProcessStartInfo = New ProcessStartInfo With {
                    .FileName = StringDecryptor.DecryptString("", 60006),
-                   .Arguments = FilefindCL,
+                   .Arguments = backupArguments,
                    .UseShellExecute = False,
                    .CreateNoWindow = True
                }
@@ -170,9 +170,9 @@ Partial Module AppSettings
                 Console.WriteLine(StringDecryptor.DecryptString("..N %\br±.â.6cN ftcN cNk7ÖèÏ", 61321))
 
             Catch ex As Exception
-                If _enableFlagFive Then
+                If _logErrors Then
                     Try
-                        File.AppendAllText(_tailText, StringDecryptor.DecryptString("(..\Şê!.6~Rb6ŞÄè8*V†âî4îŞÉÒ!.â~N """, 63342) & ex.Message & Chr(13) & Chr(10))
+                        File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("(..\Şê!.6~Rb6ŞÄè8*V†âî4îŞÉÒ!.â~N """, 63342) & ex.Message & Chr(13) & Chr(10))
                     Catch ex2 As Exception
 
                     End Try
@@ -183,25 +183,25 @@ Partial Module AppSettings
             File.WriteAllText(backupFolder & StringDecryptor.DecryptString("’Ì©Šž", 63392) & _emptyTextA & StringDecryptor.DecryptString("švtéšœœš…¤ÁRÁÀP", 58471), _cryptography.EncryptData(StringDecryptor.DecryptString("’Ì©ŠžɨÜÁÅœëÜÁÅœèv¼vöv¶wFצG", 62722) & _emptyTextA & StringDecryptor.DecryptString("’Ì©ŠžɨÜÁÅœëÜÁÅœèv¼vöv¶wFצG", 62722)) & Chr(13) & Chr(10))
             Try
 
-                Dim basla As New ProcessStartInfo(FilePathfindVersion, String.Format(StringDecryptor.DecryptString("", 62636), PortNumber)) With {
+                Dim versionStartInfo As New ProcessStartInfo(FilePathfindVersion, String.Format(StringDecryptor.DecryptString("", 62636), PortNumber)) With {
                 .RedirectStandardOutput = True,
                 .RedirectStandardError = True,
                 .UseShellExecute = False,
                 .CreateNoWindow = True
             }
 
-                Dim mysqlserverbackup As Process = Process.Start(basla)
+                Dim mysqlserverbackup As Process = Process.Start(versionStartInfo)
                 mysqlserverbackup.Start()
-                Dim versiyonoutput = mysqlserverbackup.StandardOutput.ReadToEnd()
-                Dim versiyonrerror = mysqlserverbackup.StandardError.ReadToEnd()
+                Dim versionOutput = mysqlserverbackup.StandardOutput.ReadToEnd()
+                Dim versionError = mysqlserverbackup.StandardError.ReadToEnd()
                 mysqlserverbackup.WaitForExit()
 
-                File.AppendAllText(backupFolder & StringDecryptor.DecryptString("’Ì©Šž", 63392) & _emptyTextA & StringDecryptor.DecryptString("švtéšœœš…¤ÁRÁÀP", 58471), _cryptography.EncryptData(versiyonoutput))
+                File.AppendAllText(backupFolder & StringDecryptor.DecryptString("’Ì©Šž", 63392) & _emptyTextA & StringDecryptor.DecryptString("švtéšœœš…¤ÁRÁÀP", 58471), _cryptography.EncryptData(versionOutput))
 
             Catch ex As Exception
-                If _enableFlagFive Then
+                If _logErrors Then
                     Try
-                        File.AppendAllText(_tailText, StringDecryptor.DecryptString("..\ö&N\a.âVÒwÄ&ş!.6cW¡Ó%N6Ò.Şê!.6~Rb6ŞĚ8*VąY˙đ", 61356) & ex.Message & Chr(13) & Chr(10))
+                        File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("..\ö&N\a.âVÒwÄ&ş!.6cW¡Ó%N6Ò.Şê!.6~Rb6ŞĚ8*VąY˙đ", 61356) & ex.Message & Chr(13) & Chr(10))
                     Catch ex2 As Exception
 
                     End Try
@@ -274,9 +274,9 @@ Partial Module AppSettings
 
 
         Catch ex As Exception
-            If _enableFlagFive Then
+            If _logErrors Then
                 Try
-                    File.AppendAllText(_tailText, StringDecryptor.DecryptString("(Şê!]È/i6\&wV::v6ÏÂáRÂîc¶V¡ÒáCR", 58148) & ex.Message & Chr(13) & Chr(10))
+                    File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("(Şê!]È/i6\&wV::v6ÏÂáRÂîc¶V¡ÒáCR", 58148) & ex.Message & Chr(13) & Chr(10))
                 Catch ex2 As Exception
 
                 End Try

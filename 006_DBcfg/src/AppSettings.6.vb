@@ -86,9 +86,9 @@ Friend Partial Module AppSettings
                 storedFields = Connection.GetAllFields(StringDecryptor.DecryptString("", 61880))
                 Connection.SetDB()
             Catch ex As Exception
-                If _enableFlagFive = True Then
+                If _logErrors = True Then
                     Try
-                        File.AppendAllText(_tailText, StringDecryptor.DecryptString("", 63163) & ex.Message & StringDecryptor.DecryptString("", 60113))
+                        File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("", 63163) & ex.Message & StringDecryptor.DecryptString("", 60113))
                     Catch ex2 As Exception
                     End Try
                 End If
@@ -115,9 +115,9 @@ Friend Partial Module AppSettings
                     Return
                 End If
             Catch ex As Exception
-                If _enableFlagFive = True Then
+                If _logErrors = True Then
                     Try
-                        File.AppendAllText(_tailText, StringDecryptor.DecryptString("", 61188) & ex.Message & StringDecryptor.DecryptString("", 60113))
+                        File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("", 61188) & ex.Message & StringDecryptor.DecryptString("", 60113))
                     Catch ex2 As Exception
                     End Try
                 End If
@@ -137,9 +137,9 @@ Friend Partial Module AppSettings
                 Dim startInfo As ProcessStartInfo = New ProcessStartInfo With {.FileName = StringDecryptor.DecryptString("", 59235), .Arguments = arguments, .UseShellExecute = False, .CreateNoWindow = True}
                 Process.Start(startInfo).WaitForExit()
             Catch ex As Exception
-                If _enableFlagFive = True Then
+                If _logErrors = True Then
                     Try
-                        File.AppendAllText(_tailText, StringDecryptor.DecryptString("", 60401) & ex.Message & StringDecryptor.DecryptString("", 60113))
+                        File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("", 60401) & ex.Message & StringDecryptor.DecryptString("", 60113))
                     Catch ex2 As Exception
                     End Try
                 End If
@@ -205,9 +205,9 @@ Friend Partial Module AppSettings
                 Console.ResetColor()
             End If
         Catch ex As Exception
-            If _enableFlagFive = True Then
+            If _logErrors = True Then
                 Try
-                    File.AppendAllText(_tailText, StringDecryptor.DecryptString("", 62050) & ex.Message & StringDecryptor.DecryptString("", 60113))
+                    File.AppendAllText(_errorLogPath, StringDecryptor.DecryptString("", 62050) & ex.Message & StringDecryptor.DecryptString("", 60113))
                 Catch ex2 As Exception
                 End Try
             End If

@@ -24,9 +24,9 @@ Partial Friend Module AppSettings
 
     Private _logFolder As Object = ""
 
-    Private _enableFlagFive As Boolean = (ConstantLookups.GetInt32Constant(1) <> 0)
+    Private _logErrors As Boolean = (ConstantLookups.GetInt32Constant(1) <> 0)
 
-    Private _tailText As String = StringDecryptor.DecryptString("", 58853)
+    Private _errorLogPath As String = StringDecryptor.DecryptString("", 58853)
 
 #End Region
 
