@@ -79,10 +79,10 @@ Public Class AzureOpenAiDocumentService
 
             Try
 
-                Dim bobj As JObject = JObject.Parse(log)
-                bobj.Remove("output")
+                Dim logObject As JObject = JObject.Parse(log)
+                logObject.Remove("output")
 
-                log = bobj.ToString()
+                log = logObject.ToString()
 
             Catch
 

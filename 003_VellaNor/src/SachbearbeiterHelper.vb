@@ -32,9 +32,9 @@ Public NotInheritable Class SachbearbeiterHelper
                 If aktuelleSektion = String.Empty Then Continue For
 
                 If s.StartsWith("kuerzel=", StringComparison.OrdinalIgnoreCase) Then
-                    Dim kam As String = s.Substring("kuerzel=".Length).Trim()
+                    Dim kuerzel As String = s.Substring("kuerzel=".Length).Trim()
 
-                    If String.Equals(kam, sachbearbeiterKuerzel.Trim(), StringComparison.OrdinalIgnoreCase) Then
+                    If String.Equals(kuerzel, sachbearbeiterKuerzel.Trim(), StringComparison.OrdinalIgnoreCase) Then
                         ' Treffer: Aktuelle Sektion ist die Postfachnummer
                         Return aktuelleSektion
                     End If

@@ -7,9 +7,9 @@ Public Class SerializedDocumentBuilder
     Private ReadOnly _documentType As String
 
     Public Sub New(efachOrdner As String)
-        Dim cozoKonfigurationsService As New ProzessordnerKonfigurationService(GlobalSettings.ProzessordnerKonfigurationFile)
+        Dim konfigurationsService As New ProzessordnerKonfigurationService(GlobalSettings.ProzessordnerKonfigurationFile)
 
-        _documentType = cozoKonfigurationsService.GetTyp(efachOrdner)
+        _documentType = konfigurationsService.GetTyp(efachOrdner)
         WorkingLogger.LogDebug("SerializedDocumentBuilder: E-Fach-Ordner '" & efachOrdner & "' -> Dokumenttyp '" & _documentType & "'.")
         _templateProvider = New SerializedDocumentTemplateProvider(efachOrdner, _documentType)
     End Sub

@@ -238,8 +238,8 @@ Public Class TempDokumentProcessor
             For Each tempHauptdateiPfad As String In Directory.GetFiles(tempUnterordnerPfad, "*", SearchOption.TopDirectoryOnly)
                 Try
                     If Not Me.IstGueltigeKandidatenTempHauptdateiPfad_Mail(tempHauptdateiPfad, tempUnterordnerName, tempUnterordnerPfad) Then Continue For
-                    Dim errungenschaft As DocumentEntry = Me.ErzeugeTempDokumentInfo_Mail(tempUnterordnerName, tempUnterordnerPfad, tempHauptdateiPfad)
-                    temptreffer.Add(errungenschaft)
+                    Dim treffer As DocumentEntry = Me.ErzeugeTempDokumentInfo_Mail(tempUnterordnerName, tempUnterordnerPfad, tempHauptdateiPfad)
+                    temptreffer.Add(treffer)
 
                 Catch ex As Exception
                     'nicht relevant - entspricht erst später dem Filter
