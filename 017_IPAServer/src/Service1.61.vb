@@ -11,19 +11,19 @@ Partial Public Class Service1
         Dim oPDF As New GdPicture14.GdPicturePDF
         Dim generatedFiles As New List(Of String)()
         Try
-            ' CHANGES #5: Ensure output directory exists
+            ' Ensure output directory exists
             If Not outputFolder.EndsWith("\") Then outputFolder &= "\"
             If Not Directory.Exists(outputFolder) Then Directory.CreateDirectory(outputFolder)
-            ' CHANGES #2: Rename output files based on extracted filename
+            ' Rename output files based on extracted filename
             ' We already have the theFilename parameter
-            ' CHANGES #4: Do not set private tags when saving the PDFs
+            ' Do not set private tags when saving the PDFs
             Dim st As GdPicture14.GdPictureStatus
             If objPdf.LoadFromFile(pdfPath, False) <> GdPicture14.GdPictureStatus.OK Then
                 st = objPdf.GetStat()
                 Logging("Fehler beim Laden der PDF: " & st.ToString, CLASS_NAME, Reflection.MethodBase.GetCurrentMethod().Name)
                 Exit Sub
             End If
-            ' CHANGES #1: Clean AI response and prepare XML
+            ' Clean AI response and prepare XML
             Dim doc As New XmlDocument()
             Dim cleanXml As String
             Try
@@ -33,7 +33,7 @@ Partial Public Class Service1
                 Logging("XML konnte nicht geladen werden: " & ex.Message, CLASS_NAME, Reflection.MethodBase.GetCurrentMethod().Name)
                 Exit Sub
             End Try
-            ' CHANGES #3 & #10: Get segments by start_page/end_page and validate them
+            ' Get segments by start_page/end_page and validate them
             Dim segments As List(Of PageRange) = BuildPageRanges(
                 doc,
                 pageCount,
@@ -43,7 +43,7 @@ Partial Public Class Service1
                 Logging("No valid segments found", CLASS_NAME, Reflection.MethodBase.GetCurrentMethod().Name)
                 Exit Sub
             End If
-            ' CHANGES #1: Normalize AI-provided <file_name> values to lowercase.
+            ' Normalize AI-provided <file_name> values to lowercase.
             NormalizeAttributeCase(doc)
             ' Create separate PDF files for each segment from the corrected doc
             Dim fileCounter As Integer = 1
@@ -125,7 +125,7 @@ Partial Public Class Service1
         End Try
     End Sub
 
-    ' CHANGES #10: Extract text from XML node with multiple fallback strategies
+    ' Extract text from XML node with multiple fallback strategies
     Private Function ReadFirstValue(node As XmlNode, ParamArray possibleAttributeNames() As String) As String
         ' Try attribute values first
         For Each attrName In possibleAttributeNames
@@ -144,7 +144,7 @@ Partial Public Class Service1
         Return Nothing
     End Function
 
-    ' CHANGES #10: Validate segments for consistency and completeness
+    ' Validate segments for consistency and completeness
     Private Function BuildPageRanges(
     doc As XmlDocument,
     totalPages As Integer,
@@ -260,7 +260,7 @@ Partial Public Class Service1
         Return validSegments
     End Function
 
-    ' CHANGES #1: Lowercase all file_name attributes in the XML
+    ' Lowercase all file_name attributes in the XML
     Private Sub NormalizeAttributeCase(doc As XmlDocument)
 
         Dim root = doc.DocumentElement
