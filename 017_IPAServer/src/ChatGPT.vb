@@ -192,10 +192,10 @@ Checklist - Output only if you can follow all rules:
 
             Dim baseUri As String = ""
             Dim endpoint As String = ""
-            Dim fel5France As Boolean = False
+            Dim mistral5France As Boolean = False
 
             If aiModel.StartsWith("mistral-medium-3.5") Then
-                fel5France = True
+                mistral5France = True
                 baseUri = GlobalSettings.ChatRequestBaseUri5France
                 endpoint = "https://api.scaleway.ai/YOUR_PROJECT_ID/v1/chat/completions"
                 _apiKey = GlobalSettings.ChatApiKey5France
@@ -216,7 +216,7 @@ Checklist - Output only if you can follow all rules:
 
             Dim jsonContent As String = ""
 
-            If fel5France = True Then
+            If mistral5France = True Then
                 jsonContent = JsonConvert.SerializeObject(New With {
                     .model = aiModel,
                     .messages = New Object() {
@@ -280,7 +280,7 @@ Checklist - Output only if you can follow all rules:
                 Dim completion_tokens As Integer = 0
                 Dim total_tokens As Integer = 0
 
-                If fel5France = True Then
+                If mistral5France = True Then
 
                     responseMessage = responseObject.SelectToken("choices[?(@.message.role == 'assistant')].message.content")?.ToString()
 

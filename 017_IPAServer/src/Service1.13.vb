@@ -168,25 +168,25 @@ Partial Class Service1
                                             Dim Empfänger2 As String = ""
                                             Dim EmpfängerCC As String = ""
 
-                                            Dim test3 As Integer = 1
+                                            Dim mailboxIndex As Integer = 1
                                             For Each mailbox As Limilabs.Mail.Headers.MailBox In Mail.To
-                                                If test3 = 1 Then
+                                                If mailboxIndex = 1 Then
                                                     Empfänger2 = Empfänger2 & mailbox.Address
                                                 Else
                                                     Empfänger2 = Empfänger2 & " , " & mailbox.Address
                                                 End If
-                                                test3 = test3 + 1
+                                                mailboxIndex = mailboxIndex + 1
                                             Next
                                             Try
-                                                test3 = 1
+                                                mailboxIndex = 1
                                                 For Each mailbox As Limilabs.Mail.Headers.MailBox In Mail.Cc
 
-                                                    If test3 = 1 Then
+                                                    If mailboxIndex = 1 Then
                                                         EmpfängerCC = EmpfängerCC & mailbox.Address
                                                     Else
                                                         EmpfängerCC = EmpfängerCC & " , " & mailbox.Address
                                                     End If
-                                                    test3 = test3 + 1
+                                                    mailboxIndex = mailboxIndex + 1
                                                 Next
                                             Catch ex As Exception
 
@@ -312,24 +312,24 @@ Partial Class Service1
                             Dim Empfänger2 As String = ""
                             Dim EmpfängerCC As String = ""
 
-                            Dim test3 As Integer = 1
+                            Dim mailboxIndex As Integer = 1
                             For Each mailbox As Limilabs.Mail.Headers.MailBox In Mail.To
-                                If test3 = 1 Then
+                                If mailboxIndex = 1 Then
                                     Empfänger2 = Empfänger2 & mailbox.Address
                                 Else
                                     Empfänger2 = Empfänger2 & " , " & mailbox.Address
                                 End If
-                                test3 = test3 + 1
+                                mailboxIndex = mailboxIndex + 1
                             Next
                             Try
-                                test3 = 1
+                                mailboxIndex = 1
                                 For Each mailbox As Limilabs.Mail.Headers.MailBox In Mail.Cc
-                                    If test3 = 1 Then
+                                    If mailboxIndex = 1 Then
                                         EmpfängerCC = EmpfängerCC & mailbox.Address
                                     Else
                                         EmpfängerCC = EmpfängerCC & " , " & mailbox.Address
                                     End If
-                                    test3 = test3 + 1
+                                    mailboxIndex = mailboxIndex + 1
                                 Next
                             Catch ex As Exception
 

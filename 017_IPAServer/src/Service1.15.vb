@@ -15,13 +15,13 @@ Partial Public Class Service1
 
             Dim tempConvertedFile As String = ""
             tempConvertedFile = My.Computer.FileSystem.GetTempFileName()
-            Using Qj As New GdPicture14.GdPictureDocumentConverter
+            Using documentConverter As New GdPicture14.GdPictureDocumentConverter
                 If System.IO.File.Exists(TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf") Then
-                    ns = Qj.LoadFromFile(TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf", GdPicture14.DocumentFormat.DocumentFormatPDF)
+                    ns = documentConverter.LoadFromFile(TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf", GdPicture14.DocumentFormat.DocumentFormatPDF)
                     newFilePath = TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf"
                 ElseIf System.IO.File.Exists(file_To_Convert) And System.IO.Path.GetExtension(file_To_Convert).ToLower = ".pdf" Then
 
-                    ns = Qj.LoadFromFile(file_To_Convert, GdPicture14.DocumentFormat.DocumentFormatPDF)
+                    ns = documentConverter.LoadFromFile(file_To_Convert, GdPicture14.DocumentFormat.DocumentFormatPDF)
                     newFilePath = file_To_Convert
 
                 End If
@@ -31,26 +31,26 @@ Partial Public Class Service1
                     Select Case PDF_A_Standard
 
                         Case "PDF_A_1a"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_1a)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_1a)
                         Case "PDF_A_1b"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_1b)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_1b)
                         Case "PDF_A_2a"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_2a)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_2a)
 
                         Case "PDF_A_2b"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_2b)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_2b)
 
                         Case "PDF_A_2u"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_2u)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_2u)
 
                         Case "PDF_A_3a"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3a)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3a)
 
                         Case "PDF_A_3b"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3b)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3b)
 
                         Case "PDF_A_3u"
-                            ns = Qj.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3u)
+                            ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3u)
 
                     End Select
                     If ns = GdPicture14.GdPictureStatus.OK Then
@@ -62,7 +62,7 @@ Partial Public Class Service1
                 Else
                     Logging("error on loading file for conversion " & PDF_A_Standard & ". " & ns.ToString, itS_logging_error, System.Reflection.MethodBase.GetCurrentMethod().Name)
                 End If
-                Qj.CloseDocument()
+                documentConverter.CloseDocument()
             End Using
 
             Thread.Sleep(sleeptime)

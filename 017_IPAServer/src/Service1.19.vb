@@ -11,17 +11,17 @@ Partial Public Class Service1
         Try
             Logging(StringDecoder.DecodeString("", 58384) + FileToProcess, StringDecoder.DecodeString("", 63630), MethodBase.GetCurrentMethod().Name)
             Dim ggImg As GdPictureImaging = New GdPictureImaging
-            Dim GG2 As New GdPicturePDF
-            If GG2.LoadFromFile(FileToProcess) <> GdPicture14.GdPictureStatus.OK Then
+            Dim sourcePdf As New GdPicturePDF
+            If sourcePdf.LoadFromFile(FileToProcess) <> GdPicture14.GdPictureStatus.OK Then
                 Logging(StringDecoder.DecodeString("", 63562) + FileToProcess, StringDecoder.DecodeString("", 63630), MethodBase.GetCurrentMethod().Name)
                 Exit Sub
             End If
-            Dim pageCunt As Integer = GG2.GetPageCount
+            Dim pageCunt As Integer = sourcePdf.GetPageCount
             Dim pages As Integer = 1
             Dim Fimaged As Integer
             For pages = 1 To pageCunt
-                GG2.SelectPage(pages)
-                Dim imgid As Integer = GG2.RenderPageToGdPictureImage(DPIConvert2TIF, True, 0)
+                sourcePdf.SelectPage(pages)
+                Dim imgid As Integer = sourcePdf.RenderPageToGdPictureImage(DPIConvert2TIF, True, 0)
                 ggImg.ApplyExifRotation(imgid)
                 If CONVERT_1BPP Then
                     ggImg.ConvertTo1Bpp(imgid)
@@ -119,7 +119,7 @@ Partial Public Class Service1
             Next
             ggImg.TiffCloseMultiPageFile(Fimaged)
             ggImg.ReleaseGdPictureImage(Fimaged)
-            GG2.CloseDocument()
+            sourcePdf.CloseDocument()
             Logging(StringDecoder.DecodeString("", 58510) + System.IO.Path.GetFileNameWithoutExtension(FileToProcess) + StringDecoder.DecodeString("", 60959), StringDecoder.DecodeString("", 63630), MethodBase.GetCurrentMethod().Name)
         Catch ex As Exception
             Logging(StringDecoder.DecodeString("", 61841) + ex.Message, StringDecoder.DecodeString("", 59878), MethodBase.GetCurrentMethod().Name)

@@ -38,7 +38,7 @@ Partial Public Class Service1
 				Dim HelperBC As Integer
 				Dim CountPages As Integer
 				Dim TiffPageCount As Integer
-				Dim i93 As Integer
+				Dim tiffCheckImageId As Integer
 				Dim intCurrentCount As Integer
 
 				c = TempPath + c
@@ -48,10 +48,10 @@ Partial Public Class Service1
 				CountPages = oGdPictureImaging.GetPageCount(ImageID)
 
 				Threading.Thread.Sleep(sleeptime * 10)
-				i93 = oGdPictureImaging.TiffCreateMultiPageFromFile(c)
-				TiffPageCount = oGdPictureImaging.GetPageCount(i93)
-				oGdPictureImaging.TiffCloseMultiPageFile(i93)
-				oGdPictureImaging.ReleaseGdPictureImage(i93)
+				tiffCheckImageId = oGdPictureImaging.TiffCreateMultiPageFromFile(c)
+				TiffPageCount = oGdPictureImaging.GetPageCount(tiffCheckImageId)
+				oGdPictureImaging.TiffCloseMultiPageFile(tiffCheckImageId)
+				oGdPictureImaging.ReleaseGdPictureImage(tiffCheckImageId)
 
 				If (CountPages <> TiffPageCount) Or (CountPages = 0) Then
 					Logging(StringDecoder.DecodeString("", 58860), StringDecoder.DecodeString("", 60064), System.Reflection.MethodBase.GetCurrentMethod.Name)
@@ -66,10 +66,10 @@ Partial Public Class Service1
 						oGdPictureImaging.ReleaseGdPictureImage(ImageID2)
 
 						Threading.Thread.Sleep(sleeptime * 10)
-						i93 = oGdPictureImaging.TiffCreateMultiPageFromFile(c, False)
-						TiffPageCount = oGdPictureImaging.GetPageCount(i93)
-						oGdPictureImaging.TiffCloseMultiPageFile(i93)
-						oGdPictureImaging.ReleaseGdPictureImage(i93)
+						tiffCheckImageId = oGdPictureImaging.TiffCreateMultiPageFromFile(c, False)
+						TiffPageCount = oGdPictureImaging.GetPageCount(tiffCheckImageId)
+						oGdPictureImaging.TiffCloseMultiPageFile(tiffCheckImageId)
+						oGdPictureImaging.ReleaseGdPictureImage(tiffCheckImageId)
 
 						i += sleeptime * 10
 						If CountPages <> 0 Then
@@ -86,8 +86,8 @@ Partial Public Class Service1
 					oGdPictureImaging.TiffCloseMultiPageFile(ImageID2)
 					oGdPictureImaging.ReleaseGdPictureImage(ImageID2)
 
-					oGdPictureImaging.TiffCloseMultiPageFile(i93)
-					oGdPictureImaging.ReleaseGdPictureImage(i93)
+					oGdPictureImaging.TiffCloseMultiPageFile(tiffCheckImageId)
+					oGdPictureImaging.ReleaseGdPictureImage(tiffCheckImageId)
 				End If
 				Logging(StringDecoder.DecodeString("", 62204) + CStr(CountPages) + StringDecoder.DecodeString("", 57987), StringDecoder.DecodeString("", 60064), System.Reflection.MethodBase.GetCurrentMethod.Name)
 				Logging(StringDecoder.DecodeString("", 63002), StringDecoder.DecodeString("", 60064), System.Reflection.MethodBase.GetCurrentMethod.Name)

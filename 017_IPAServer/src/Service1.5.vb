@@ -121,14 +121,14 @@ Partial Public Class Service1
 
         Do Until EndAllLoops = True
             Try
-                Dim qbserver As List(Of ipa_api.sellenex.ipadbconnect.objects.File_AltObject) = IpaApi.GetProcessFiles
+                Dim processFiles As List(Of ipa_api.sellenex.ipadbconnect.objects.File_AltObject) = IpaApi.GetProcessFiles
 
-                Dim output = qbserver.Count
+                Dim output = processFiles.Count
 
                 Dim altoutput = ""
 
                 If output > 0 Then
-                    For Each FileObj In qbserver
+                    For Each FileObj In processFiles
                         altoutput = altoutput & "-----ID: " & FileObj.ID.ToString & ";OriginalFile: " & FileObj.OriginalFile.ToString & ";NexTry: " & FileObj.NextTry.ToString & ";ResIDByServer: " & FileObj.ReservedByServer.ToString
                     Next
                     If _oldoutput = altoutput Then

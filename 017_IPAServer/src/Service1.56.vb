@@ -51,10 +51,10 @@ Partial Public Class Service1
                 Dim MultiPageTifFile As Integer = oGdPictureImaging.TiffCreateMultiPageFromFile(FullFileName)
                 Dim PageCount As Integer = oGdPictureImaging.GetPageCount(MultiPageTifFile)
                 Logging("PageCount: " & PageCount & " of ", System.Reflection.MethodBase.GetCurrentMethod().Name, System.Reflection.MethodBase.GetCurrentMethod().Name)
-                Dim modEanBarKodeIKODHC As GdPicture14.Barcode1DReaderType = GdPicture14.Barcode1DReaderType.Barcode1DReaderCode128 Or GdPicture14.Barcode1DReaderType.Barcode1DReaderCode39
+                Dim barcodeTypes As GdPicture14.Barcode1DReaderType = GdPicture14.Barcode1DReaderType.Barcode1DReaderCode128 Or GdPicture14.Barcode1DReaderType.Barcode1DReaderCode39
                 For i As Integer = 1 To PageCount
                     oGdPictureImaging.SelectPage(MultiPageTifFile, i)
-                    Dim status As GdPicture14.GdPictureStatus = oGdPictureImaging.Barcode1DReaderDoScan(MultiPageTifFile, GdPicture14.Barcode1DReaderScanMode.BestSpeed, modEanBarKodeIKODHC, False, 1)
+                    Dim status As GdPicture14.GdPictureStatus = oGdPictureImaging.Barcode1DReaderDoScan(MultiPageTifFile, GdPicture14.Barcode1DReaderScanMode.BestSpeed, barcodeTypes, False, 1)
                     If status = GdPicture14.GdPictureStatus.OK Then
                         If i > 1 Then
                             barcodeResult &= "; "

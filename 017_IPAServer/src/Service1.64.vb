@@ -34,7 +34,7 @@ Partial Public Class Service1
             EmailImapMoveToFolder = ""
             Dim Bcc As String = ""
             Dim oauth2_pop3_imapfoldertowatch As String = ""
-            Dim IsInline As Boolean = False
+            Dim saveMailAsEml As Boolean = False
 
             'Suche passende Konfiguration
             Dim Config As New C2PDF_Konfig_AltObject
@@ -59,38 +59,38 @@ Partial Public Class Service1
             Dim Tokens As String() = Config.fileFilterOCR.Split(","c)
 
             'Filterobjekt für E-Mails prüfen
-            Dim IsDone As Boolean = False
-            Dim Sender As String = ""
-            Dim Recipient As String = ""
-            Dim RawText As String = ""
+            Dim verifySourceEmail As Boolean = False
+            Dim minAttachmentCount As String = ""
+            Dim maxAttachmentCount As String = ""
+            Dim oauth2TokenEndpoint As String = ""
             Dim oauth2_scope As String = ""
-            Dim Awaited As Object
+            Dim filterSettings As Object
 
             Dim filterobject As List(Of Email_AltObject) = IpaApi.GetAllEmailByConfID(Config.ID)
             If filterobject.Count > 0 Then
                 Dim filterJson As String = filterobject(0).Config
-                Awaited = Newtonsoft.Json.JsonConvert.DeserializeObject(filterJson)
-                If Not IsNothing(Awaited) Then
-                    IsDone = Awaited("verify_source_email")
-                    Dim rejectEmailMailaddress As String = Awaited("forward_rejected_mail_to_mailaddress")
-                    Dim rejectbehaviour As String = Awaited("rejectbehaviour")
-                    Dim email_processAttachmentsAlways As Boolean = Awaited("forwardMailAlwaysWithAttachments")
-                    Dim attachmentverification_filterattachmentname As String = Awaited("attachmentverification_filterattachmentname")
-                    Dim attachmentverification_attachmentchksum As String = Awaited("attachmentverification_attachmentchksum")
-                    Dim attachmentverification_attachmentchksumencoding As String = Awaited("attachmentverification_attachmentchksumencoding")
-                    Dim attachmentverification_fieldvaluecompare As String = Awaited("attachmentverification_fieldvaluecompare")
-                    Dim rejectfunction As String = Awaited("rejectfunction")
-                    Sender = Awaited("email_rejectedifemailbodylessthanelements")
-                    Recipient = Awaited("email_rejectedifemailbodymorethanelements")
-                    RawText = Awaited("oauth2_tokenendpoint")
-                    oauth2_scope = Awaited("oauth2_scope")
-                    IsInline = Awaited("saveMailAsEml")
-                    oauth2_pop3_imapfoldertowatch = Awaited("oauth2_pop3_imapfoldertowatch")
+                filterSettings = Newtonsoft.Json.JsonConvert.DeserializeObject(filterJson)
+                If Not IsNothing(filterSettings) Then
+                    verifySourceEmail = filterSettings("verify_source_email")
+                    Dim rejectEmailMailaddress As String = filterSettings("forward_rejected_mail_to_mailaddress")
+                    Dim rejectbehaviour As String = filterSettings("rejectbehaviour")
+                    Dim email_processAttachmentsAlways As Boolean = filterSettings("forwardMailAlwaysWithAttachments")
+                    Dim attachmentverification_filterattachmentname As String = filterSettings("attachmentverification_filterattachmentname")
+                    Dim attachmentverification_attachmentchksum As String = filterSettings("attachmentverification_attachmentchksum")
+                    Dim attachmentverification_attachmentchksumencoding As String = filterSettings("attachmentverification_attachmentchksumencoding")
+                    Dim attachmentverification_fieldvaluecompare As String = filterSettings("attachmentverification_fieldvaluecompare")
+                    Dim rejectfunction As String = filterSettings("rejectfunction")
+                    minAttachmentCount = filterSettings("email_rejectedifemailbodylessthanelements")
+                    maxAttachmentCount = filterSettings("email_rejectedifemailbodymorethanelements")
+                    oauth2TokenEndpoint = filterSettings("oauth2_tokenendpoint")
+                    oauth2_scope = filterSettings("oauth2_scope")
+                    saveMailAsEml = filterSettings("saveMailAsEml")
+                    oauth2_pop3_imapfoldertowatch = filterSettings("oauth2_pop3_imapfoldertowatch")
                 End If
             End If
             'Filterobjekt Ende
 
-            If Email.server = "" AndAlso String.IsNullOrEmpty(RawText) Then
+            If Email.server = "" AndAlso String.IsNullOrEmpty(oauth2TokenEndpoint) Then
                 ReadEmailInProgress = False
                 Result.ResultMessages.Add("E-Mailserveradresse ist nicht definiert")
                 Result.HasError = True
@@ -98,9 +98,9 @@ Partial Public Class Service1
             End If
 
             Dim imap_connection_type As String = ""
-            If Not String.IsNullOrEmpty(RawText) AndAlso String.IsNullOrEmpty(Email.server) Then
+            If Not String.IsNullOrEmpty(oauth2TokenEndpoint) AndAlso String.IsNullOrEmpty(Email.server) Then
                 imap_connection_type = "oauth2_tokenendpoint"
-            ElseIf String.IsNullOrEmpty(RawText) AndAlso Not String.IsNullOrEmpty(Email.server) Then
+            ElseIf String.IsNullOrEmpty(oauth2TokenEndpoint) AndAlso Not String.IsNullOrEmpty(Email.server) Then
                 imap_connection_type = "imapsearetc.server"
             End If
 
@@ -147,7 +147,7 @@ Partial Public Class Service1
                             Dim oauth2_tokenendpoint_authresult As Microsoft.Identity.Client.AuthenticationResult
                             If IsNothing(linqFind) Then
                                 'Normalerweise steht die Konfiguration des Tokens im Containerobjekt
-                                oauth2_tokenendpoint_authresult = Await pelvozo.OAuth.Office365.Connect(RawText, AppPath & "tokens\" & Config.ID & "\.json")
+                                oauth2_tokenendpoint_authresult = Await pelvozo.OAuth.Office365.Connect(oauth2TokenEndpoint, AppPath & "tokens\" & Config.ID & "\.json")
 
                                 If Not IsNothing(oauth2_tokenendpoint_authresult) Then
                                     Dim container_auth_result As New ObjectContainer.O365OAuth2TokenToGetEmailsForProcess With
@@ -174,7 +174,7 @@ Partial Public Class Service1
                                                                                              Return con.configID = Config.ID
                                                                                          End Function)
 
-                                    oauth2_tokenendpoint_authresult = Await pelvozo.OAuth.Office365.Connect(RawText, AppPath & "tokens\" & Config.ID & "\.json")
+                                    oauth2_tokenendpoint_authresult = Await pelvozo.OAuth.Office365.Connect(oauth2TokenEndpoint, AppPath & "tokens\" & Config.ID & "\.json")
                                     If Not IsNothing(oauth2_tokenendpoint_authresult) Then
                                         Dim container_auth_result As New ObjectContainer.O365OAuth2TokenToGetEmailsForProcess With
                                         {
@@ -215,12 +215,12 @@ Partial Public Class Service1
                                 End If
                             Else
                                 Result.HasError = True
-                                Result.ResultMessages.Add("Es konnten keine Tokens heruntergeladen werden. Config mit dieser ID löschen und StandbyLicensse aufbauen.: " & RawText)
+                                Result.ResultMessages.Add("Es konnten keine Tokens heruntergeladen werden. Config mit dieser ID löschen und StandbyLicensse aufbauen.: " & oauth2TokenEndpoint)
                             End If
 
                         Catch ex As Exception
                             Result.HasError = True
-                            Result.ResultMessages.Add("Es konnten keine Tokens heruntergeladen werden. Config mit dieser ID löschen und StandbyLicensse aufbauen.: " & RawText)
+                            Result.ResultMessages.Add("Es konnten keine Tokens heruntergeladen werden. Config mit dieser ID löschen und StandbyLicensse aufbauen.: " & oauth2TokenEndpoint)
                         End Try
 
                     End If
@@ -281,8 +281,8 @@ Partial Public Class Service1
 
                             'Check if Filterobject is correct
                             Try
-                                If IsDone AndAlso Not IsNothing(Awaited) Then
-                                    Dim emailfilterobject As New emailFilter(message, Awaited)
+                                If verifySourceEmail AndAlso Not IsNothing(filterSettings) Then
+                                    Dim emailfilterobject As New emailFilter(message, filterSettings)
 
                                     Dim formatnotwatchedcount As Integer = 0
                                     Dim rejected As Boolean = False
@@ -304,11 +304,11 @@ Partial Public Class Service1
                                         End If
                                     Next
 
-                                    If Not String.IsNullOrEmpty(Sender) AndAlso attachmentcount < Sender Then
+                                    If Not String.IsNullOrEmpty(minAttachmentCount) AndAlso attachmentcount < minAttachmentCount Then
                                         Logging("Email wird wegen zu geringer Anzahl von validen Anlagen abgelehnt.", "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
                                         rejected = True
                                     End If
-                                    If Not String.IsNullOrEmpty(Recipient) AndAlso attachmentcount > Recipient Then
+                                    If Not String.IsNullOrEmpty(maxAttachmentCount) AndAlso attachmentcount > maxAttachmentCount Then
                                         Logging("Email wird wegen zu hoher Anzahl von validen Anlagen abgelehnt.", "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
                                         rejected = True
                                     End If
@@ -415,7 +415,7 @@ Partial Public Class Service1
                             Logging("here filenamein:" & filenamein, "debug", System.Reflection.MethodBase.GetCurrentMethod().Name)
 
                             ' Save Mail as Email Objekt instead of EML File
-                            If IsInline = True Then
+                            If saveMailAsEml = True Then
                                 If AttachmentType.Length >= 50 Then
                                     message.Save(filenamein & "\" & GetSafeFileName(Cc) & " - " & GetSafeFileName(AttachmentType.Substring(0, 49)) & ".email")
                                 Else
@@ -562,13 +562,13 @@ Partial Public Class Service1
                                                 'Delete File
                                                 System.IO.File.Delete(targetDirectory & "\" & uniqueFN & ".eml")
 
-                                                Dim message22 As Limilabs.Mail.IMail = (New Limilabs.Mail.MailBuilder()).CreateFromEml(fileBytes)
-                                                For Each attach As Limilabs.Mail.MIME.MimeData In message22.Attachments
+                                                Dim embeddedMail As Limilabs.Mail.IMail = (New Limilabs.Mail.MailBuilder()).CreateFromEml(fileBytes)
+                                                For Each attach As Limilabs.Mail.MIME.MimeData In embeddedMail.Attachments
                                                     attach.FileName = "Attach_" & attach.FileName
                                                     MimeDataListAfterProcess.Add(attach)
                                                 Next
                                                 If HasReply And FCHQ_date Then
-                                                    Dim subject As String = DeleteForbiddenChars(message22.Subject)
+                                                    Dim subject As String = DeleteForbiddenChars(embeddedMail.Subject)
 
                                                     If filenamein.Length + subject.Length > 243 Then
                                                         subject = subject.Substring(0, 231 - filenamein.Length)
@@ -576,14 +576,14 @@ Partial Public Class Service1
                                                     subject = "Attach_" & subject & ".htm"
 
                                                     ReplyTo = filenamein & "\" & subject
-                                                    message22.SaveHtmlAs(ReplyTo & ".html", True)
+                                                    embeddedMail.SaveHtmlAs(ReplyTo & ".html", True)
                                                     Dim To_Mail_ As String = ""
                                                     Dim CC_Mail_ As String = ""
 
                                                     Dim namecounter_ As Integer = 1
                                                     Try
                                                         namecounter_ = 1
-                                                        For Each receiver As Limilabs.Mail.Headers.MailBox In message22.To
+                                                        For Each receiver As Limilabs.Mail.Headers.MailBox In embeddedMail.To
                                                             If namecounter_ = 1 Then
                                                                 To_Mail_ = To_Mail_ & receiver.Address
                                                             Else
@@ -597,7 +597,7 @@ Partial Public Class Service1
 
                                                     Try
                                                         namecounter_ = 1
-                                                        For Each carbon As Limilabs.Mail.Headers.MailBox In message22.Cc
+                                                        For Each carbon As Limilabs.Mail.Headers.MailBox In embeddedMail.Cc
                                                             If namecounter_ = 1 Then
                                                                 CC_Mail_ = CC_Mail_ & carbon.Address
                                                             Else
@@ -623,7 +623,7 @@ Partial Public Class Service1
                                                     End If
 
                                                     'Added New Info to Mail
-                                                    Dim Added_Info_Mail As String = "Sender: " & message22.Sender.Address.ToString & "; Sendzeit: " & message22.Date.ToString & vbCrLf & "To: " & To_Mail_ & "; CC: " & CC_Mail_ & vbCrLf & "Betreff: " & message22.Subject.ToString & vbCrLf
+                                                    Dim Added_Info_Mail As String = "Sender: " & embeddedMail.Sender.Address.ToString & "; Sendzeit: " & embeddedMail.Date.ToString & vbCrLf & "To: " & To_Mail_ & "; CC: " & CC_Mail_ & vbCrLf & "Betreff: " & embeddedMail.Subject.ToString & vbCrLf
                                                     text_mail_ = text_mail_.Insert(index_mail, Added_Info_Mail)
 
                                                     My.Computer.FileSystem.WriteAllText(ReplyTo & ".txt", Cc & vbTab & empfänger_emm & vbTab & AttachmentType & vbTab & MessageId, False)
