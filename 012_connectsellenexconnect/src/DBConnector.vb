@@ -32,12 +32,12 @@ Public Class DBConnector
 
         End Try
 
-        Dim apath As String = ""
+        Dim userId As String = ""
         Dim pass As String = ""
         Dim dbname As String = ""
         Try
             Dim allresults = Split(mcryptoconnecttoken.DecryptDataConnectToken(connecttoken), "_")
-            apath = allresults(0).ToString
+            userId = allresults(0).ToString
             pass = allresults(1).ToString
             dbname = allresults(2).ToString
         Catch ex As Exception
@@ -49,10 +49,10 @@ Public Class DBConnector
 
         If loggin Then
             Try
-                If apath = "" Then
+                If userId = "" Then
                     File.AppendAllText(_logpath, "path empty" & vbNewLine)
                 Else
-                    File.AppendAllText(_logpath, "path pass:" & apath & vbNewLine)
+                    File.AppendAllText(_logpath, "path pass:" & userId & vbNewLine)
                 End If
             Catch ex As Exception
 
@@ -84,7 +84,7 @@ Public Class DBConnector
 
         _mb.Port = port
         _mb.Host = servername
-        _mb.UserId = apath
+        _mb.UserId = userId
         _mb.Password = pass
         _mb.Direct = True
         _mb.Compress = True
