@@ -35,7 +35,7 @@ Partial Public Class IPA_API
 
             Dim resulttest As OperationalResult(Of String)
 
-            resulttest = ExecuteQuery("update dataset set name = '" & HTMLify(Name) & "', roomID = '" & RoomID & "', viewObjectID = " & viewobjectIDstring & ", primaryDatasetID = " & primarydatasetIDstring & ", lastchangeaccountID = " & AccountID & " where id = " & DatasetID & " and accountID = " & AccountID & " and status = 0", 2)
+            resulttest = ExecuteQuery("update dataset set name = '" & Replace_Escapespace(Name) & "', roomID = '" & RoomID & "', viewObjectID = " & viewobjectIDstring & ", primaryDatasetID = " & primarydatasetIDstring & ", lastchangeaccountID = " & AccountID & " where id = " & DatasetID & " and accountID = " & AccountID & " and status = 0", 2)
             If Not resulttest.Success Then
                 result = resulttest
                 Return result

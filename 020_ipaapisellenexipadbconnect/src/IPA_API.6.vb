@@ -304,7 +304,7 @@ Partial Public Class IPA_API
     ''' <param name="BoxID">ID of the box.</param>
     ''' <param name="Boxname">Name of the box.</param>
     Public Function EditBox(BoxID As Integer, Boxname As String, inputpath As String, Outputpath As String, view As Boolean, changeMeta As Boolean, editDoc As Boolean, sendDoc As Boolean, changeDoctype As Boolean, createWF As Boolean)
-        Return Me.z("UPDATE [boxes] set [boxname] = '" & Replace(Boxname, "'", "''") & "', inputpath = '" & Replace(inputpath, "'", "''") & "', outputpath = '" & Replace(Outputpath, "'", "''") & "',[view] = " & ax(view) & ",[changeMeta] = " & ax(changeMeta) & ", [editDoc] = " & ax(editDoc) & ", [sendDoc] = " & ax(sendDoc) & ", [changeDoctype] = " & ax(changeDoctype) & ", [createWF] = " & ax(createWF) & " where [accountsID] = " & AccountID & " and [ID] = " & BoxID & "", 2)
+        Return Me.z("UPDATE [boxes] set [boxname] = '" & Replace(Boxname, "'", "''") & "', inputpath = '" & Replace(inputpath, "'", "''") & "', outputpath = '" & Replace(Outputpath, "'", "''") & "',[view] = " & BoolToSql(view) & ",[changeMeta] = " & BoolToSql(changeMeta) & ", [editDoc] = " & BoolToSql(editDoc) & ", [sendDoc] = " & BoolToSql(sendDoc) & ", [changeDoctype] = " & BoolToSql(changeDoctype) & ", [createWF] = " & BoolToSql(createWF) & " where [accountsID] = " & AccountID & " and [ID] = " & BoxID & "", 2)
     End Function
 
     ''' <summary>

@@ -186,9 +186,6 @@ Partial Public Class IPA_API
     Private Function EscapeSqlString(ByVal value As Object) As String
         Return Replace_Escapespace(CStr(value))
     End Function
-    Private Function HTMLify(ByVal value As Object) As String
-        Return Replace_Escapespace(CStr(value))
-    End Function
     Private Function anf(ByVal value As Object) As String
         Return Replace_Escapespace(CStr(value))
     End Function
@@ -238,9 +235,6 @@ Partial Public Class IPA_API
         Return BooleanToint(CBool(value))
     End Function
     Private Function sqlboolean(ByVal value As Object) As Integer
-        Return BoolToSql(value)
-    End Function
-    Private Function ax(ByVal value As Object) As Integer
         Return BoolToSql(value)
     End Function
     Private Function _boolToSql(ByVal value As Object) As Integer
