@@ -66,7 +66,7 @@ Module Program
             Exit Sub
         End If
 
-        accountSettings = CType(CType(dbApi.GetGlobalAccountSettings.ResultObjectList, List(Of Object)).Item(0), GlobalAccountSettings)
+        accountSettings = CType(dbApi.GetGlobalAccountSettings.ResultObjectList.Item(0), GlobalAccountSettings)
 
         Dim lIntDocNo = dbApi.GetAllDocsOfAccount.ResultList.Count
 
