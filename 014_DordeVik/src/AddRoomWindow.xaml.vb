@@ -74,14 +74,14 @@ Class AddRoomWindow
         Try
             Dim lines() As String = txbCreateMultipleBoxes.Text.Split({ChrW(10)})
             For i As Integer = 0 To lines.Length - 1
-                Dim mystring As String = lines(i)
-                mystring = mystring.Replace("""", "").Replace(ChrW(10), "").Replace(vbCrLf, "")
+                Dim roomName As String = lines(i)
+                roomName = roomName.Replace("""", "").Replace(ChrW(10), "").Replace(vbCrLf, "")
 
-                If mystring = "" Then
+                If roomName = "" Then
                     Continue For
                 End If
 
-                createRoom(mystring)
+                createRoom(roomName)
             Next
             Close()
         Catch ex As Exception

@@ -27,19 +27,19 @@ Partial Public Class MainWindow
         Dim Result As String = ""
 
         Try
-            Dim TripleDESKey(31) As Byte
+            Dim RijndaelKey(31) As Byte
             Dim Hash As Byte() = PassPhraseMD5.ComputeHash(ASCIIEncoding.ASCII.GetBytes(Pass))
 
-            Array.Copy(Hash, 0, TripleDESKey, 0, 16)
-            Array.Copy(Hash, 0, TripleDESKey, 15, 16)
-            RijndaelCipher.Key = TripleDESKey
+            Array.Copy(Hash, 0, RijndaelKey, 0, 16)
+            Array.Copy(Hash, 0, RijndaelKey, 15, 16)
+            RijndaelCipher.Key = RijndaelKey
             RijndaelCipher.Mode = CipherMode.ECB
 
             Dim Decryptor As ICryptoTransform = RijndaelCipher.CreateDecryptor()
-            Dim PlainText As [Byte]() = Convert.FromBase64String(CipherText)
+            Dim CipherBytes As [Byte]() = Convert.FromBase64String(CipherText)
 
 
-            Result = ASCIIEncoding.ASCII.GetString(Decryptor.TransformFinalBlock(PlainText, 0, PlainText.Length))
+            Result = ASCIIEncoding.ASCII.GetString(Decryptor.TransformFinalBlock(CipherBytes, 0, CipherBytes.Length))
 
         Catch ex As Exception
 

@@ -113,7 +113,7 @@ Partial Public Class CreateNewUser
         End Try
     End Sub
 
-    Private Sub calcel(sender As Object, e As RoutedEventArgs) Handles cancel_btn.Click
+    Private Sub cancel_btn_Click(sender As Object, e As RoutedEventArgs) Handles cancel_btn.Click
         Me.Close()
     End Sub
 
@@ -242,11 +242,11 @@ Partial Public Class CreateNewUser
         Dim hashProvider As New MD5CryptoServiceProvider
         Dim decrypted As String = ""
         Try
-            Dim hash(31) As Byte
-            Dim temp As Byte() = hashProvider.ComputeHash(System.Text.Encoding.ASCII.GetBytes(pass))
-            Array.Copy(temp, 0, hash, 0, 16)
-            Array.Copy(temp, 0, hash, 15, 16)
-            rijndael.Key = hash
+            Dim rijndaelKey(31) As Byte
+            Dim passHash As Byte() = hashProvider.ComputeHash(System.Text.Encoding.ASCII.GetBytes(pass))
+            Array.Copy(passHash, 0, rijndaelKey, 0, 16)
+            Array.Copy(passHash, 0, rijndaelKey, 15, 16)
+            rijndael.Key = rijndaelKey
             rijndael.Mode = CipherMode.ECB
             Dim decryptor As ICryptoTransform = rijndael.CreateDecryptor
             Dim buffer As Byte() = Convert.FromBase64String(input)

@@ -31,18 +31,18 @@ Class DBSettingsChanger
         Return status
     End Function
     Private Shared ReadOnly _regex As Regex = New Regex("[^0-9.]+")
-    Private Shared Function IsNotValidNum(ByVal input As String) As Boolean
+    Private Shared Function IsValidNumber(ByVal input As String) As Boolean
         Return Not _regex.IsMatch(input)
     End Function
 
     Private Sub NumberValidationTextBox(ByVal sender As Object, ByVal e As TextCompositionEventArgs) Handles port_txbx.PreviewTextInput
-        e.Handled = Not IsNotValidNum(e.Text)
+        e.Handled = Not IsValidNumber(e.Text)
     End Sub
 
     Private Sub pasteHandle(ByVal sender As Object, ByVal e As DataObjectPastingEventArgs)
         Dim _regex As Regex = New Regex("[^0-9.]+")
         If e.DataObject.GetDataPresent(GetType(String)) Then
-            If Not IsNotValidNum(CStr(e.DataObject.GetData(GetType(String)))) Then
+            If Not IsValidNumber(CStr(e.DataObject.GetData(GetType(String)))) Then
                 e.CancelCommand()
             End If
         Else

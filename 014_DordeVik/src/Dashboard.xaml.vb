@@ -328,8 +328,8 @@ Public Class Dashboard
                 Dim countSuccesful As Boolean = True
                 Dim errorMessage As String = ""
                 For Each docid As String In list.ResultList
-                    Dim lr = ipa.SetDocStatusByDocId(docid, "8")
-                    If Not lr.Success Then
+                    Dim statusResult = ipa.SetDocStatusByDocId(docid, "8")
+                    If Not statusResult.Success Then
                         countSuccesful = False
                         errorMessage = errorMessage + docid + ", "
                     End If

@@ -52,10 +52,10 @@ Partial Public Class ObjekteDoctypes
             AllDoctypes.Clear()
             For Each Dt In DoctypesList
 
-                Dim dtx = New _doctype
-                dtx.DocTypeId = Dt.ID
-                dtx.dt_name = Dt.Name
-                AllDoctypes.Add(dtx)
+                Dim docType = New _doctype
+                docType.DocTypeId = Dt.ID
+                docType.dt_name = Dt.Name
+                AllDoctypes.Add(docType)
 
             Next
             datagridAllDoctypes.ItemsSource = AllDoctypes
@@ -63,13 +63,13 @@ Partial Public Class ObjekteDoctypes
             Dim selectedDT = ipa.GetFilteredDoctypesOfViewObjectID(lblObjektId.Content)
             ZugeordneteDoctypes.Clear()
 
-            For Each rxx As Integer In selectedDT.ResultList
+            For Each assignedId As Integer In selectedDT.ResultList
 
-                Dim gfx = AllDoctypes.Where(Function(x) x.DocTypeId = rxx)
-                If gfx.Count > 0 Then
+                Dim matches = AllDoctypes.Where(Function(x) x.DocTypeId = assignedId)
+                If matches.Count > 0 Then
                     Dim dts As New _doctype()
-                    dts.DocTypeId = gfx(0).DocTypeId
-                    dts.dt_name = gfx(0).dt_name
+                    dts.DocTypeId = matches(0).DocTypeId
+                    dts.dt_name = matches(0).dt_name
                     ZugeordneteDoctypes.Add(dts)
                 End If
 
@@ -87,8 +87,8 @@ Partial Public Class ObjekteDoctypes
     Private Sub btnAdd_Click(sender As Object, e As RoutedEventArgs) Handles btnAdd.Click
         Try
             If Not IsNothing(datagridAllDoctypes.SelectedItem) Then
-                Dim dta = ipa.AddFilterDocTypeIDToViewObjectID(datagridAllDoctypes.SelectedItem.DocTypeId, Convert.ToInt32(lblObjektId.Content))
-                If dta.Success Then
+                Dim result = ipa.AddFilterDocTypeIDToViewObjectID(datagridAllDoctypes.SelectedItem.DocTypeId, Convert.ToInt32(lblObjektId.Content))
+                If result.Success Then
                     LoadDoctypes()
                 End If
             End If
@@ -101,8 +101,8 @@ Partial Public Class ObjekteDoctypes
     Private Sub btnRemove_Click(sender As Object, e As RoutedEventArgs) Handles btnRemove.Click
         Try
             If Not IsNothing(datagridZugeordneteDoctypes.SelectedItem) Then
-                Dim dta = ipa.RemoveFIlterDocTypeIDFromViewObjectID(datagridZugeordneteDoctypes.SelectedItem.DocTypeId, Convert.ToInt32(lblObjektId.Content))
-                If dta.Success Then
+                Dim result = ipa.RemoveFIlterDocTypeIDFromViewObjectID(datagridZugeordneteDoctypes.SelectedItem.DocTypeId, Convert.ToInt32(lblObjektId.Content))
+                If result.Success Then
 
                     LoadDoctypes()
                 End If

@@ -53,10 +53,10 @@ Partial Public Class DocTypesWindow
 
     Private Sub generateDoctypesMeta()
         Try
-            Dim ld As Integer
-            ld = dbc.readField("SELECT documenttypeID FROM documenttypes WHERE documenttypes.dta = '" & SqlText(doctyp_cbbx.SelectedValue) & "' AND documenttypes.accountID = '" & accountID & "' AND documenttypes.active = '1'")
+            Dim docTypeId As Integer
+            docTypeId = dbc.readField("SELECT documenttypeID FROM documenttypes WHERE documenttypes.dta = '" & SqlText(doctyp_cbbx.SelectedValue) & "' AND documenttypes.accountID = '" & accountID & "' AND documenttypes.active = '1'")
             Dim res As List(Of String)
-            res = dbc.getAllFields("SELECT metadatatypeID, label FROM metadatatypes WHERE documenttypeID = '" & Convert.ToString(ld) & "' AND metadatatypes.active = '1'")
+            res = dbc.getAllFields("SELECT metadatatypeID, label FROM metadatatypes WHERE documenttypeID = '" & Convert.ToString(docTypeId) & "' AND metadatatypes.active = '1'")
             doctypesmeta = New ObservableCollection(Of DTMInformation)
             For i = 0 To res.Count - 1 Step 2
                 doctypesmeta.Add(New DTMInformation() With {.ID = (res(i).ToString), .Name = dbc.getNormalCharacter(res(i + 1).ToString)})
@@ -74,8 +74,8 @@ Partial Public Class DocTypesWindow
     Private Sub refreshDoctypes()
         Try
             doctyp_cbbx.Items.Clear()
-            Dim L1 As List(Of String) = dbc.getAllFields("SELECT dta FROM documenttypes WHERE documenttypes.accountID = " & accountID & " AND documenttypes.active = '1'")
-            For Each c In L1
+            Dim docTypeNames As List(Of String) = dbc.getAllFields("SELECT dta FROM documenttypes WHERE documenttypes.accountID = " & accountID & " AND documenttypes.active = '1'")
+            For Each c In docTypeNames
                 doctyp_cbbx.Items.Add(c)
             Next
         Catch ex As Exception

@@ -40,10 +40,10 @@ Partial Public Class MainWindow
         Dim loadedOfflineUsersResult = IpaApi.GetOfflineUsers()
 
         For i = 0 To globalUserList.Count - 1
-            Dim uud As String = ""
+            Dim dockStateName As String = ""
             Dim userView As Object = IpaApi.GetUserView(globalUserList(i + 3))
             If Not String.IsNullOrEmpty(userView.Me_data(0)) Then
-                uud = Newtonsoft.Json.JsonConvert.DeserializeObject(userView.Me_data(0))("ipa.UserDockStateName")
+                dockStateName = Newtonsoft.Json.JsonConvert.DeserializeObject(userView.Me_data(0))("ipa.UserDockStateName")
             End If
 
             If loadedOnlineUsersResult.ResultList.Contains(globalUserList(i + 3)) Then
@@ -51,7 +51,7 @@ Partial Public Class MainWindow
                                                     .isEnabled = globalUserList(i + 2), .userID = globalUserList(i + 3), .DeleteDoc = globalUserList(i + 4),
                                                     .RemoveDocFromBox = globalUserList(i + 5), .MoveDocToIPAServer = globalUserList(i + 6),
                                                     .ExportDoc = globalUserList(i + 7), .ChangeMetadata = globalUserList(i + 8), .isOnline = True,
-                                                    .UserDockStateName = uud})
+                                                    .UserDockStateName = dockStateName})
             Else
                 Dim offlineUser As OfflineUser_Object = loadedOfflineUsersResult.ResultObjectList.Find(Function(item) item.ID.ToString.Equals(globalUserList(i + 3)))
                 Dim lastUserSeen As String
@@ -63,7 +63,7 @@ Partial Public Class MainWindow
                 users.Add(New UserInformation With {.Username = globalUserList(i).ToString, .Email = DatabaseConnection.getNormalCharacter(globalUserList(i + 1).ToString),
                                                     .isEnabled = globalUserList(i + 2), .userID = globalUserList(i + 3), .DeleteDoc = globalUserList(i + 4),
                                                     .RemoveDocFromBox = globalUserList(i + 5), .MoveDocToIPAServer = globalUserList(i + 6),
-                                                    .ExportDoc = globalUserList(i + 7), .ChangeMetadata = globalUserList(i + 8), .isOnline = False, .lastSeen = lastUserSeen.ToString(), .UserDockStateName = uud})
+                                                    .ExportDoc = globalUserList(i + 7), .ChangeMetadata = globalUserList(i + 8), .isOnline = False, .lastSeen = lastUserSeen.ToString(), .UserDockStateName = dockStateName})
             End If
             i = i + 8
         Next

@@ -13,7 +13,7 @@ Partial Public Class MainWindow
     Inherits System.Windows.Window
 
 
-    Private Sub InitializeSession(ByVal c As Object, ByVal d As RoutedEventArgs)
+    Private Sub InitializeSession(ByVal sender As Object, ByVal e As RoutedEventArgs)
         Try
             LoadLanguageResources()
 
@@ -71,16 +71,16 @@ Partial Public Class MainWindow
 
             '------------------------------------Login------------------------------------------------------
 
-            Dim man As New AccountLogin(DatabaseConnection)
-            man.ShowDialog()
+            Dim loginDialog As New AccountLogin(DatabaseConnection)
+            loginDialog.ShowDialog()
 
-            If Not man.getLoginState() Then
+            If Not loginDialog.getLoginState() Then
                 Me.Close()
                 Return
             End If
-            globalAccountID = man.getAccountID()
-            AdminUsername = man.getAdminUsername()
-            adminPass = man.getAdminPass()
+            globalAccountID = loginDialog.getAccountID()
+            AdminUsername = loginDialog.getAdminUsername()
+            adminPass = loginDialog.getAdminPass()
 
             Me.angemeldetAs.Content = CStr(dict(StringDecryptor.Decrypt("locAngemeldetAls", 57404))) & StringDecryptor.Decrypt(": ", 62290) & DatabaseConnection.readField(StringDecryptor.Decrypt("EoywqyCmC/3rNn1RrY0G4w1Q0ckUq6ULtuOeaMS8jlErB2GnKuiYYdNy9bVFF+6nVsL1l7srO2sbvWZex2TjiTRtS/nLqCPxW6Ch9rm0AuXdiTK1fnKtyRj82xRXPbK6w2UTc+dy9ULt8nwL7DctL61EJaWiLwP7c0SOkqFgfQImHyxL", 62873) & globalAccountID & StringDecryptor.Decrypt("fHLHChilfBsdw1GHY+cpRzkPCgqhBFCWHV5bHWqvrWk=", 60719))
 
@@ -210,7 +210,7 @@ Partial Public Class MainWindow
         End Try
     End Sub
 
-    Private Sub ApplyPendingSmtpConfig(ByVal c As Object, ByVal d As DoWorkEventArgs)
+    Private Sub ApplyPendingSmtpConfig(ByVal sender As Object, ByVal e As DoWorkEventArgs)
         Try
             If File.Exists(appPath & StringDecryptor.Decrypt("smtpnew.txt", 59235)) Then
                 Dim path = appPath & StringDecryptor.Decrypt("smtpnew.txt", 59235)
@@ -257,7 +257,7 @@ Partial Public Class MainWindow
         End Try
     End Sub
 
-    Private Sub LoadSmtpSettings(ByVal c As Object, ByVal d As RunWorkerCompletedEventArgs)
+    Private Sub LoadSmtpSettings(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
         Try
             Try
                 smtpConfig = IpaApi.GetSMTP()

@@ -12,7 +12,7 @@ Partial Public Class MainWindow
         Return Replace(Replace(value, "\", "\\"), "'", "''")
     End Function
 
-    Private Sub DeleteSelected(c As Object, d As RoutedEventArgs) Handles btnRightRemove.Click
+    Private Sub DeleteSelected(sender As Object, e As RoutedEventArgs) Handles btnRightRemove.Click
         'Delete Elements in listviews
         If boxmode = True Then
             Dim ent As BoxInformation = boxListview.SelectedItem
@@ -55,12 +55,12 @@ Partial Public Class MainWindow
         usersInBoxListview.Visibility = Visibility.Collapsed
         usersInRoomListview.Visibility = Visibility.Collapsed
     End Sub
-    Private Sub RoomListview_MouseUp(c As Object, d As MouseButtonEventArgs) Handles RoomListview.MouseUp
+    Private Sub RoomListview_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles RoomListview.MouseUp
         'Showing Users in Goup RightPanel after Mouse Button is clicked (Like Click LMB)
         Try
             usersInBoxListview.Visibility = Visibility.Collapsed
 
-            Dim str As String = c.SelectedItem.Roomname.ToString()
+            Dim str As String = sender.SelectedItem.Roomname.ToString()
             rooms_cbx.Text = str
             HeaderRaum.Header = CStr(dict("grptitle_room_header")) & ": " & str
             usersInRoomListview.Visibility = Visibility.Visible
@@ -71,7 +71,7 @@ Partial Public Class MainWindow
 
         End Try
     End Sub
-    Private Sub AddNew(c As Object, d As RoutedEventArgs) Handles btnRightAdd.Click
+    Private Sub AddNew(sender As Object, e As RoutedEventArgs) Handles btnRightAdd.Click
         'Add Element in lisview room or box
         If boxmode = True Then
             Dim addb As New AddBoxWindow(DatabaseConnection, globalAccountID)
@@ -83,7 +83,7 @@ Partial Public Class MainWindow
             LoadRooms()
         End If
     End Sub
-    Private Sub EditSelected(c As Object, d As RoutedEventArgs) Handles btnEditSettings.Click
+    Private Sub EditSelected(sender As Object, e As RoutedEventArgs) Handles btnEditSettings.Click
         'Edit Element in listview and its AddWindow
         If boxmode = True Then
             Dim ent As BoxInformation = boxListview.SelectedItem
@@ -107,7 +107,7 @@ Partial Public Class MainWindow
             End If
         End If
     End Sub
-    Private Sub OpenDocTypes(c As Object, d As RoutedEventArgs) Handles btnDocTypes.Click
+    Private Sub OpenDocTypes(sender As Object, e As RoutedEventArgs) Handles btnDocTypes.Click
         'Open Documenttypes Window
         Try
             Dim dtpw As New DocTypesWindow65(DatabaseConnection, globalAccountID)
@@ -118,10 +118,10 @@ Partial Public Class MainWindow
 
         End Try
     End Sub
-    Private Sub boxListview_MouseUp(c As Object, d As MouseButtonEventArgs) Handles boxListview.MouseUp
+    Private Sub boxListview_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles boxListview.MouseUp
         'Showing Users in Goup RightPanel after Mouse Button is clicked (Like Click LMB)
         Try
-            Dim selected As String = c.SelectedItem.Boxname.ToString()
+            Dim selected As String = sender.SelectedItem.Boxname.ToString()
             'Get selected string and set it to one in cbx
             boxes_cbx.Text = selected
             HeaderBox.Header = CStr(dict("grptitle_box_header")) & ": " & selected
@@ -133,7 +133,7 @@ Partial Public Class MainWindow
         End Try
 
     End Sub
-    Private Sub AssignUsers(c As Object, d As RoutedEventArgs) Handles btnBoxAdd.Click
+    Private Sub AssignUsers(sender As Object, e As RoutedEventArgs) Handles btnBoxAdd.Click
         'Add User Into Box
         If boxmode = True Then
             If userListview.SelectedItem Is Nothing Or boxListview.SelectedItem Is Nothing Then
@@ -172,7 +172,7 @@ Partial Public Class MainWindow
             End If
         End If
     End Sub
-    Private Sub RemoveUsers(c As Object, d As RoutedEventArgs) Handles btnBoxRemove.Click
+    Private Sub RemoveUsers(sender As Object, e As RoutedEventArgs) Handles btnBoxRemove.Click
         'Remove User From Box
         If boxmode = True Then
             If usersInBoxListview.SelectedItem Is Nothing Or boxListview.SelectedItem Is Nothing Then
@@ -201,14 +201,14 @@ Partial Public Class MainWindow
             End If
         End If
     End Sub
-    Private Sub OnUserSelectionChanged2(c As Object, d As SelectionChangedEventArgs) Handles rooms_cbx.SelectionChanged
+    Private Sub OnUserSelectionChanged2(sender As Object, e As SelectionChangedEventArgs) Handles rooms_cbx.SelectionChanged
         'ComboBox choice Select
         LoadRoomUsers()
     End Sub
-    Private Sub ReloadUsers(c As Object, d As RoutedEventArgs) Handles btnUserRefresh.Click
+    Private Sub ReloadUsers(sender As Object, e As RoutedEventArgs) Handles btnUserRefresh.Click
         LoadUsers()
     End Sub
-    Private Sub RefreshLists(c As Object, d As RoutedEventArgs) Handles btnRightPanelRefresh.Click
+    Private Sub RefreshLists(sender As Object, e As RoutedEventArgs) Handles btnRightPanelRefresh.Click
         If boxmode = True Then
             LoadBoxes()
             FillBoxComboBox()

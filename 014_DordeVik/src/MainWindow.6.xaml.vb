@@ -32,7 +32,7 @@ Partial Public Class MainWindow
             Next
 
             ' delete template
-            Select Case CInt(IsCloud)
+            Select Case IsCloud
                 Case 0
                     IpaApi.SetLocalDB(DB_IP, DB_Port, True)
                 Case 1
@@ -70,7 +70,7 @@ Partial Public Class MainWindow
             If stpConfirmDeleteAllTemplates.Visibility = Visibility.Visible Then
                 If txbConfirmDeleteAllTemplates.Text = StringDecryptor.Decrypt("", 60311) Then
 
-                    Select Case CInt(IsCloud)
+                    Select Case IsCloud
                         Case 0
                             IpaApi.SetLocalDB(DB_IP, DB_Port, True)
                         Case 1
@@ -116,7 +116,7 @@ Partial Public Class MainWindow
     End Sub
     Private Sub ConfirmDeleteDocsBefore()
         Try
-            Select Case CInt(IsCloud)
+            Select Case IsCloud
                 Case 0
                     IpaApi.SetLocalDB(DB_IP, DB_Port, True)
                 Case 1
@@ -190,7 +190,7 @@ Partial Public Class MainWindow
     Private Sub diaHostGlobaleEinstellungen_DialogClosing(sender As Object, e As DialogClosingEventArgs) Handles diaHostGlobaleEinstellungen.DialogClosing
         Try
             If e.Parameter = StringDecryptor.Decrypt("", 61157) Then
-                Select Case CInt(IsCloud)
+                Select Case IsCloud
                     Case 0
                         IpaApi.SetLocalDB(DB_IP, DB_Port, True)
                     Case 1
@@ -281,7 +281,7 @@ Partial Public Class MainWindow
 
     Private Sub DeleteDocID()
         Try
-            Select Case CInt(IsCloud)
+            Select Case IsCloud
                 Case 0
                     IpaApi.SetLocalDB(DB_IP, DB_Port, True)
                 Case 1

@@ -211,8 +211,8 @@ Partial Public Class MainWindow
 
     Private Sub btnShowDbLog_Click(sender As Object, e As RoutedEventArgs) Handles btnShowDbLog.Click
         Try
-            Dim userRightWindow As New VersionLogWindow
-            userRightWindow.ShowDialog()
+            Dim logWindow As New VersionLogWindow
+            logWindow.ShowDialog()
 
         Catch ex As Exception
 
@@ -268,8 +268,8 @@ Partial Public Class MainWindow
 
     Private Sub btnShowDebitorlist_Click(sender As Object, e As RoutedEventArgs) Handles btnShowDebitorlist.Click
         Try
-            Dim debitorenfenter As New DebitorenWindow
-            debitorenfenter.Show()
+            Dim debitorenFenster As New DebitorenWindow
+            debitorenFenster.Show()
         Catch ex As Exception
 
         End Try

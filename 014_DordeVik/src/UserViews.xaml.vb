@@ -21,10 +21,10 @@ Public Class UserViews
 
     Public Sub New()
         InitializeComponent()
-        bd()
+        LoadUsers()
     End Sub
 
-    Private Sub bd()
+    Private Sub LoadUsers()
 
         globalUserList = MainWindow.DatabaseConnection.getAllFields(StringDecryptor.Decrypt("", 60706) & MainWindow.globalAccountID & StringDecryptor.Decrypt("", 60680))
         users = New ObservableCollection(Of UserInformation)
@@ -65,7 +65,7 @@ Public Class UserViews
 
     End Sub
 
-    Private Sub btnAddDockState_Click(b As Object, c As RoutedEventArgs) Handles btnAddDockState.Click
+    Private Sub btnAddDockState_Click(sender As Object, e As RoutedEventArgs) Handles btnAddDockState.Click
         Try
             Dim x As New OpenFileDialog()
 
@@ -88,7 +88,7 @@ Public Class UserViews
 
                     Dim test = MainWindow.IpaApi.AddUserView(user.userID, Jsonstr)
                 Next
-                bd()
+                LoadUsers()
             Else
                 Exit Sub
             End If
@@ -99,7 +99,7 @@ Public Class UserViews
     End Sub
 
 
-    Private Sub btnDeleteDockState_Click(b As Object, c As RoutedEventArgs) Handles btnDeleteDockState.Click
+    Private Sub btnDeleteDockState_Click(sender As Object, e As RoutedEventArgs) Handles btnDeleteDockState.Click
         Try
 
             Dim newResult = MessageBox.Show(StringDecryptor.Decrypt("", 60167) & CStr(userListview.SelectedItems.Count) & StringDecryptor.Decrypt("", 58650), "", MessageBoxButton.YesNo, MessageBoxImage.Question)
@@ -107,7 +107,7 @@ Public Class UserViews
                 For Each user In userListview.SelectedItems
                     MainWindow.IpaApi.DeleteUserView(user.userID)
                 Next
-                bd()
+                LoadUsers()
             End If
         Catch ex As Exception
 

@@ -58,7 +58,7 @@ Public Class pw_changer
 
     End Sub
 
-    Private Sub Window_Loaded(ByVal b As Object, ByVal c As RoutedEventArgs) Handles Me.Loaded
+    Private Sub Window_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.Loaded
         Resources.MergedDictionaries.Add(MainWindow.dict)
     End Sub
 End Class
