@@ -104,10 +104,7 @@ Public Class SaveForm
 
     Private Sub PdfSaveBtn_Click(sender As Object, e As EventArgs) Handles PdfSaveBtn.Click
 
-        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
-            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-PowerPointAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return
-        End If
+        If Not ListsChosen() Then Return
 
         ' Reads the IDs before the export runs, while the combo box selections are still in place.
         Dim guiProperties = GetGUIProperties()
@@ -123,10 +120,7 @@ Public Class SaveForm
 
     Private Sub DOCXSaveBtn_Click(sender As Object, e As EventArgs) Handles DOCXSaveBtn.Click
 
-        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
-            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-PowerPointAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Return
-        End If
+        If Not ListsChosen() Then Return
 
         ' The PPTX branch saves the open presentation to the temp folder and then closes it in
         ' PowerPoint, so the user must confirm first. Answering No leaves everything unchanged.
@@ -238,6 +232,18 @@ Public Class SaveForm
 
         Return True
 
+    End Function
+
+    ''' <summary>
+    ''' True where the box, room and doctype lists each have an entry chosen. An empty list (its
+    ''' lookup failed in PrepareGUI) is reported to the user and gives False.
+    ''' </summary>
+    Private Function ListsChosen() As Boolean
+        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
+            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-PowerPointAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End If
+        Return True
     End Function
 
     ''' <summary>

@@ -80,20 +80,14 @@ Public Class SaveForm
     ''' SendFileToDocstore reports success or failure in its own message boxes.
     ''' </summary>
     Private Sub PdfSaveBtn_Click(sender As Object, e As EventArgs) Handles PdfSaveBtn.Click
-        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
-            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-ExcelAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Exit Sub
-        End If
+        If Not ListsChosen() Then Exit Sub
         Dim properties As Dictionary(Of String, String) = GetGUIProperties()
         SendFileToDocstore(GenerateXLSXorPDFFile(FileExtension.PDF), properties.Item("BoxID"), properties.Item("RoomID"), properties.Item("DoctypeID"))
         Me.Close()
     End Sub
 
     Private Sub DOCXSaveBtn_Click(sender As Object, e As EventArgs) Handles DOCXSaveBtn.Click
-        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
-            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-ExcelAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Exit Sub
-        End If
+        If Not ListsChosen() Then Exit Sub
         ' The XLSX branch of GenerateXLSXorPDFFile closes the active workbook, so the user must
         ' confirm first. Answering No leaves everything untouched.
         If MessageBox.Show("Wenn Sie die Mappe im .XLSX-Format speichern, muss die Datei in Excel von uns geschlossen werden!" & vbNewLine & vbNewLine & "Sind Sie damit einverstanden, die Mappe in Excel zu schließen?", "IPA-ExcelAddin", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then Exit Sub
@@ -178,6 +172,18 @@ Public Class SaveForm
         End Try
 
 
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' True where the box, room and doctype lists each have an entry chosen. An empty list (its
+    ''' lookup failed in PrepareGUI) is reported to the user and gives False.
+    ''' </summary>
+    Private Function ListsChosen() As Boolean
+        If BoxCBX.SelectedItem Is Nothing OrElse RaumCBX.SelectedItem Is Nothing OrElse DoctypeCBX.SelectedItem Is Nothing Then
+            MessageBox.Show("Es konnten nicht alle Auswahllisten gefüllt werden.", "IPA-ExcelAddIn", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End If
         Return True
     End Function
 
