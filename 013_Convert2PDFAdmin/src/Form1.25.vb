@@ -130,16 +130,11 @@ Partial Public Class Form1
                         Dim email = builder.Create()
 
                         Using smtp = New Limilabs.Client.SMTP.Smtp()
-                            If ssl = "SSL" Then
+                            If ssl = "True" Then
                                 ' 1. connect over SSL
                                 Logging("SSL: " + ssl, EmbeddedTextLoader.DecodeText("", 62128), System.Reflection.MethodBase.GetCurrentMethod().Name)
                                 smtp.Connect(mailserver, port)
-
-                                Dim extensions As IList(Of Limilabs.Client.SMTP.SmtpExtension) = smtp.SupportedExtensions
-
-                                If extensions.Contains(Limilabs.Client.SMTP.SmtpExtension.StartTLS) Then
-                                    smtp.StartTLS()
-                                End If
+                                smtp.StartTLS()
                             Else
                                 Logging("SSL: " + ssl, EmbeddedTextLoader.DecodeText("", 62128), System.Reflection.MethodBase.GetCurrentMethod().Name)
                                 '1. connect normal

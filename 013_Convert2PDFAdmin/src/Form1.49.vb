@@ -73,9 +73,7 @@ Partial Public Class Form1
                                 Logging(EmbeddedTextLoader.DecodeText("", 57714) & ssl, EmbeddedTextLoader.DecodeText("", 59983), System.Reflection.MethodBase.GetCurrentMethod().Name)
                                 client.Connect(host, CInt(port))
 
-                                If client.SupportedExtensions().Contains(Limilabs.Client.SMTP.SmtpExtension.StartTLS) Then
-                                    client.StartTLS()
-                                End If
+                                client.StartTLS()
 
                             Else
                                 Logging(EmbeddedTextLoader.DecodeText("", 57714) & ssl, EmbeddedTextLoader.DecodeText("", 59983), System.Reflection.MethodBase.GetCurrentMethod().Name)

@@ -58,6 +58,17 @@ Public Class MailTests
             Dim transcript = session.Result
             Assert.Contains("RCPT TO:<admin@example.test>", transcript)
             Assert.Contains("scan of invoice.pdf failed", transcript)
+
+            ' with SSL set, a server that offers no STARTTLS gets no mail in plain text
+            session = SmtpSink(listener)
+            Using f As New Form1()
+                f.loglevel = "Error"
+                f.smtpConfig = Settings("127.0.0.1", CType(listener.LocalEndpoint, IPEndPoint).Port)
+                f.smtpConfig.SSL = True
+                f.Logging("scan of invoice.pdf failed", "Error", "Test")
+            End Using
+            Assert.True(session.Wait(30000))
+            Assert.DoesNotContain("scan of invoice.pdf failed", session.Result)
         Finally
             listener.Stop()
         End Try
