@@ -141,13 +141,11 @@ Partial Public Class Service1
                     Dim status As ISendMessageResult
 
                     If smtpConfig.AuthType = "0" Then
-                        If SMTP_SSL = "null" Then
+                        If SMTP_SSL = "True" Then
                             Logging(MY_LeftText & "SendEmail_old : connect with SSL " & SMTP_SSL, "DEBUG-Output", MethodInfo.GetCurrentMethod.Name)
                             tmpExecutionResult.ResultMessages.Add(MY_LeftText & "SendEmail_old : connect with SSL " & SMTP_SSL)
                             smtp.Connect(SMTP_Host, SMTP_Port)
-                            If smtp.SupportedExtensions.Contains(SmtpExtension.StartTLS) Then
-                                smtp.StartTLS()
-                            End If
+                            smtp.StartTLS()
                         Else
                             Logging(MY_LeftText & "SendEmail_old : connect with SSL " & SMTP_SSL, "DEBUG-Output", MethodInfo.GetCurrentMethod.Name)
                             tmpExecutionResult.ResultMessages.Add(MY_LeftText & "SendEmail_old : connect with SSL " & SMTP_SSL)

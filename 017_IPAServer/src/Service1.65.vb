@@ -65,12 +65,10 @@ Partial Public Class Service1
 
                         If smtpConfig.AuthType = "LOGIN" Then
 
-                            If ssl = "Yes" Then
+                            If ssl = "True" Then
                                 Logging("connection via " & ssl, ProtokollLevel.info, System.Reflection.MethodBase.GetCurrentMethod().Name)
                                 smtp.Connect(host, CInt(port))
-                                If smtp.SupportedExtensions().Contains(Limilabs.Client.SMTP.SmtpExtension.StartTLS) Then
-                                    smtp.StartTLS()
-                                End If
+                                smtp.StartTLS()
                             Else
                                 Logging("connection via " & ssl, ProtokollLevel.info, System.Reflection.MethodBase.GetCurrentMethod().Name)
                                 smtp.Connect(host, CInt(port))

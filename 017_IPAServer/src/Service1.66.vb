@@ -118,6 +118,7 @@ Partial Public Class Service1
                                 Logging("Basic" & SslSMTP, 60165, MethodBase.GetCurrentMethod().Name)
 
                                 smtp.Connect(HostSMTP, PortSMTP)
+                                smtp.StartTLS()
 
                             End If
 

@@ -159,9 +159,7 @@ Public Class emailFilter
                     If ssl = StringDecoder.DecodeString("", 60188) Then
                         smtp.Connect(host, CInt(port))
 
-                        If smtp.SupportedExtensions.Contains(SmtpExtension.StartTLS) Then
-                            smtp.StartTLS()
-                        End If
+                        smtp.StartTLS()
                     Else
                         smtp.Connect(host, CInt(port))
                     End If

@@ -61,11 +61,11 @@ Public Class MailOutTests
         End Sub
     End Class
 
-    <Fact>
-    Public Sub An_error_in_the_log_is_mailed_to_the_administrator()
+    ' Logs one error with the service's SMTP account pointed at a new receiver; returns the receiver.
+    Private Shared Function LogAnError(ssl As Boolean, ByRef svc As Service1) As SmtpReceiver
         Dim receiver As New SmtpReceiver()
         receiver.Start()
-        Dim svc As New Service1()
+        svc = New Service1()
         svc.loglevel = "info"
         Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(folder, "logs"))
@@ -73,7 +73,7 @@ Public Class MailOutTests
         svc.Logfile = Path.Combine(folder, "IPA-Server.log")
         svc.smtpConfig.Host = "127.0.0.1"
         svc.smtpConfig.Port = receiver.Port.ToString()
-        svc.smtpConfig.SSL = False
+        svc.smtpConfig.SSL = ssl
         svc.smtpConfig.AuthType = "LOGIN"
         svc.smtpConfig.User = "ipa-server@example.org"
         svc.smtpConfig.Password = pelvozo.encryption.StringVerschlusseln.StringVerschluesseln("secret", "ENCRYPTION_KEY_PLACEHOLDER")
@@ -83,6 +83,13 @@ Public Class MailOutTests
         GetType(Service1).GetField("lastmsg", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(svc, Now.AddMinutes(-1))
 
         svc.Logging("Conversion of scan.pdf failed", "error", "Test")
+        Return receiver
+    End Function
+
+    <Fact>
+    Public Sub An_error_in_the_log_is_mailed_to_the_administrator()
+        Dim svc As Service1 = Nothing
+        Dim receiver = LogAnError(False, svc)
 
         Dim arrived = receiver.Done.Wait(15000)
         Assert.True(arrived, "no mail arrived: " & File.ReadAllText(svc.Logfile))
@@ -90,5 +97,10 @@ Public Class MailOutTests
         Assert.Contains("RCPT TO:<admin@example.org>", all)
         Assert.Contains("Conversion of scan.pdf failed", all)
         Assert.Contains("Conversion of scan.pdf failed", File.ReadAllText(svc.Logfile))
+
+        ' with SSL set, a server that offers no STARTTLS gets no mail in plain text
+        receiver = LogAnError(True, svc)
+        Assert.True(receiver.Done.Wait(15000), "the connection was not closed")
+        Assert.DoesNotContain("Conversion of scan.pdf failed", String.Join(vbLf, receiver.Received))
     End Sub
 End Class
