@@ -124,7 +124,7 @@ Partial Public Class IPA_API
 
     Public Function AuthAsUser(ByVal username As String, ByVal password As String) As Boolean
         Dim authresult
-        If localdb = True Then
+        If localdb = True AndAlso String.IsNullOrEmpty(password) = False Then
             If String.IsNullOrEmpty(password) = False Then
                 authresult = db("Select UserCode,ifnull(Status,0) From USERS where username = '" & nonstr(username) & "' AND Password = '" & pwstr(password) & "' AND Users.Branch = '" & AccountID & "'", 1)
             Else

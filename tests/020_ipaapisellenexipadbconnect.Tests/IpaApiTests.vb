@@ -124,6 +124,17 @@ Public Class IpaApiTests
     End Sub
 
     <Fact>
+    Public Sub AuthAsUser_NeedsTheUsersPassword()
+        Dim accountID As Integer
+        Dim api = LoggedIn(accountID)
+        db.Run("INSERT INTO USERS (Username, Branch, Password, Status) VALUES ('carl', @p0, 'carl-pw', 1)", accountID)
+
+        Assert.True(api.AuthAsUser("carl", "carl-pw"))
+        Assert.False(api.AuthAsUser("carl", "wrong"))
+        Assert.False(api.AuthAsUser("carl", ""))
+    End Sub
+
+    <Fact>
     Public Sub CreateUser_AddsUsersUpToTheLicensedClientCount()
         Dim accountID As Integer
         Dim api = LoggedIn(accountID, maxClients:=1)
