@@ -44,7 +44,7 @@ Partial Public Class IPA_API
             Dim exists As List(Of String) = db("SELECT ID FROM template WHERE ID = " & TemplateID & " AND account_id = " & AccountID & "", 1)
             If exists.Count > 0 Then
                 If CDbl(exists(0)) = TemplateID Then
-                    db("INSERT INTO templatemetadata (template_id, name, wert, typ) VALUES ('" & templatemetadata.TemplateID & "', '" & ar(templatemetadata.Name) & "', '" & ar(templatemetadata.Wert) & "', '" & ar(templatemetadata.Typ) & "')", 2)
+                    db("INSERT INTO templatemetadata (template_id, name, wert, typ) VALUES ('" & TemplateID & "', '" & ar(templatemetadata.Name) & "', '" & ar(templatemetadata.Wert) & "', '" & ar(templatemetadata.Typ) & "')", 2)
                 End If
             End If
         End If
@@ -55,7 +55,7 @@ Partial Public Class IPA_API
             Dim exists As List(Of String) = db("SELECT ID FROM template WHERE ID = " & templatemetadata.TemplateID & " AND account_id = " & AccountID & "", 1)
             If exists.Count > 0 Then
                 If CDbl(exists(0)) = templatemetadata.TemplateID Then
-                    db("UPDATE templatemetadata SET template_id = '" & templatemetadata.TemplateID & "', name = '" & ar(templatemetadata.Name) & "', wert = '" & ar(templatemetadata.Wert) & "', typ = '" & ar(templatemetadata.Typ) & "' WHERE ID ='" & templatemetadata.ID & "'", 2)
+                    db("UPDATE templatemetadata SET template_id = '" & templatemetadata.TemplateID & "', name = '" & ar(templatemetadata.Name) & "', wert = '" & ar(templatemetadata.Wert) & "', typ = '" & ar(templatemetadata.Typ) & "' WHERE ID ='" & templatemetadata.ID & "' AND template_id IN (SELECT ID FROM template WHERE account_id = " & AccountID & ")", 2)
                 End If
             End If
         End If
@@ -114,7 +114,7 @@ Partial Public Class IPA_API
             If exists.Count > 0 Then
                 If CDbl(exists(0)) = metadataID Then
                     Dim cultureInfo = Globalization.CultureInfo.CreateSpecificCulture("en-US")
-                    db("INSERT INTO templatemetadatainfo (templatemetadata_id, x_zone, y_zone, w_zone, h_zone, pattern_regex, group_regex, before, after, seite, RemoveCrLf, RemoveBlanks, OCRLanguage, WhitelistCharacters, OCRContext) VALUES ('" & templatemetadatainfo.TemplateMetadataID & "', '" & templatemetadatainfo.X_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.Y_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.W_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.H_zone.ToString(cultureInfo) & "', '" & ar(templatemetadatainfo.pattern_regex) & "', '" & ar(templatemetadatainfo.group_regex) & "', '" & ar(templatemetadatainfo.before) & "', '" & ar(templatemetadatainfo.after) & "', '" & templatemetadatainfo.seite & "', '" & BoolToSql(templatemetadatainfo.RemoveCrLf) & "', '" & BoolToSql(templatemetadatainfo.RemoveBlanks) & "', '" & ar(templatemetadatainfo.OCRLanguage) & "', '" & ar(templatemetadatainfo.WhitelistCharacters) & "', '" & ar(templatemetadatainfo.OCRContext) & "')", 2)
+                    db("INSERT INTO templatemetadatainfo (templatemetadata_id, x_zone, y_zone, w_zone, h_zone, pattern_regex, group_regex, before, after, seite, RemoveCrLf, RemoveBlanks, OCRLanguage, WhitelistCharacters, OCRContext) VALUES ('" & metadataID & "', '" & templatemetadatainfo.X_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.Y_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.W_zone.ToString(cultureInfo) & "', '" & templatemetadatainfo.H_zone.ToString(cultureInfo) & "', '" & ar(templatemetadatainfo.pattern_regex) & "', '" & ar(templatemetadatainfo.group_regex) & "', '" & ar(templatemetadatainfo.before) & "', '" & ar(templatemetadatainfo.after) & "', '" & templatemetadatainfo.seite & "', '" & BoolToSql(templatemetadatainfo.RemoveCrLf) & "', '" & BoolToSql(templatemetadatainfo.RemoveBlanks) & "', '" & ar(templatemetadatainfo.OCRLanguage) & "', '" & ar(templatemetadatainfo.WhitelistCharacters) & "', '" & ar(templatemetadatainfo.OCRContext) & "')", 2)
                 End If
             End If
         End If

@@ -326,4 +326,25 @@ Public Class IpaApiTests
         Dim otherSettings = Assert.IsType(Of GlobalAccountSettings)(Assert.Single(other.GetGlobalAccountSettings().ResultObjectList))
         Assert.False(otherSettings.DocStoreInDB)
     End Sub
+
+    <Fact>
+    Public Sub TemplateMetadata_AddAndSetOnlyInTheAccountsTemplates()
+        Dim accountID As Integer
+        Dim api = LoggedIn(accountID)
+        db.Run("INSERT INTO template (account_id) VALUES (@p0)", accountID)
+        Dim ownTemplate = CInt(db.Scalar("SELECT ID FROM template WHERE account_id = @p0", accountID))
+        db.Run("INSERT INTO template (account_id) VALUES (@p0)", accountID + 100000)
+        Dim foreignTemplate = CInt(db.Scalar("SELECT ID FROM template WHERE account_id = @p0", accountID + 100000))
+        db.Run("INSERT INTO templatemetadata (template_id, name, wert, typ) VALUES (@p0, 'Kunde', 'fremd', 'Text')", foreignTemplate)
+        Dim foreignRow = CInt(db.Scalar("SELECT ID FROM templatemetadata WHERE template_id = @p0", foreignTemplate))
+
+        api.AddMetadataForTemplateID(ownTemplate, New TemplateMetadata_Object With {.TemplateID = foreignTemplate, .Name = "Kunde", .Wert = "eigen", .Typ = "Text"})
+        Dim ownRow = CInt(db.Scalar("SELECT ID FROM templatemetadata WHERE template_id = @p0", ownTemplate))
+        Assert.Equal(1L, CLng(db.Scalar("SELECT COUNT(*) FROM templatemetadata WHERE template_id = @p0", foreignTemplate)))
+
+        api.SetMetadataForTemplate(New TemplateMetadata_Object With {.ID = ownRow, .TemplateID = ownTemplate, .Name = "Kunde", .Wert = "neu", .Typ = "Text"})
+        Assert.Equal("neu", CStr(db.Scalar("SELECT wert FROM templatemetadata WHERE ID = @p0", ownRow)))
+        api.SetMetadataForTemplate(New TemplateMetadata_Object With {.ID = foreignRow, .TemplateID = ownTemplate, .Name = "Kunde", .Wert = "neu", .Typ = "Text"})
+        Assert.Equal("fremd", CStr(db.Scalar("SELECT wert FROM templatemetadata WHERE ID = @p0", foreignRow)))
+    End Sub
 End Class
