@@ -86,7 +86,7 @@ Public Class WebdavFileHandler
                 Dim nsManager As New Xml.XmlNamespaceManager(xmlDoc.NameTable)
                 nsManager.AddNamespace("d", "DAV:")
 
-                Dim responses As Xml.XmlNodeList = xmlDoc.GetElementsByTagName("d:href", "DAV:")
+                Dim responses As Xml.XmlNodeList = xmlDoc.GetElementsByTagName("href", "DAV:")
 
                 For Each r As Xml.XmlNode In responses
                     Dim itemPath As String = r.InnerText

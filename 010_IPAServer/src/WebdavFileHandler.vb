@@ -109,7 +109,7 @@ Public Class WebdavFileHandler
 
                     xn.AddNamespace("D", "DAV:")
 
-                    Dim nl As XmlNodeList = xd.GetElementsByTagName("D:href", "DAV:")
+                    Dim nl As XmlNodeList = xd.GetElementsByTagName("href", "DAV:")
 
 
                     For Each n As XmlNode In nl
