@@ -93,7 +93,7 @@ Partial Public Class Service1
                                         Next
                                         If reminder = True Then
                                             _ipaApi.SetBoxForDocumentDoc(Termin.docID, Termin.Grund)
-                                            _ipaApi.AddReportForDocID(Termin.docID, 315, False, "Termin - " & boxname & " - schon erledigt.")
+                                            _ipaApi.AddReportForDocID(Termin.docID, 315, False, "Termin - " & boxname & " (Wiederkehr: " & Termin.Wiederkehr & " - schon erledigt.)")
                                             Logger.Trace("checkBoxesOfAppointmentWithReminder - Doc " & Termin.docID & " - Doc Box " & Termin.Grund)
 
                                         End If
@@ -121,7 +121,7 @@ Partial Public Class Service1
                                             Next
                                             If reminder = True Then
                                                 _ipaApi.SetBoxForDocumentDoc(Termin.docID, Termin.Grund)
-                                                _ipaApi.AddReportForDocID(Termin.docID, 315, False, "Termin - " & boxname & " - in 1 Woche.")
+                                                _ipaApi.AddReportForDocID(Termin.docID, 315, False, "Termin - " & boxname & " (Wiederkehr: " & Termin.Wiederkehr & " - in 1 Woche.)")
                                                 Logger.Trace("checkBoxesOfAppointmentWithReminder - Doc " & Termin.docID & " - Doc Box " & Termin.Grund)
 
                                             End If

@@ -45,9 +45,9 @@ Partial Public Class Service1
     Private Sub RunDocDeletionLoop()
         Dim lWaitTime As Integer = 60000 'wait 1 minute
         Dim opres As pelvozo.logging.OperationalResult(Of String)
-        Try
-            Logger.Debug("DeleteDocsAfterDoctypeDate() ACTIVATED")
-            While (True)
+        Logger.Debug("DeleteDocsAfterDoctypeDate() ACTIVATED")
+        While (True)
+            Try
                 Thread.Sleep(lWaitTime)
                 If (DateTime.Now.Hour = 0 And DateTime.Now.Minute = 1) Then
                     Logger.Trace("DeleteDocsAfterDoctypeDate() PASSED HOUR TEST")
@@ -62,11 +62,11 @@ Partial Public Class Service1
                     Next
                     Logger.Trace(opres.ResultMessage + " RETURNED")
                 End If
-            End While
-        Catch ex As Exception
-            Logger.Error(ex, "Error: ExecuteDeleteAfterDoctypeDate()")
-            Logger.Trace(ex, "Exception: " + ex.Message)
-        End Try
+            Catch ex As Exception
+                Logger.Error(ex, "Error: ExecuteDeleteAfterDoctypeDate()")
+                Logger.Trace(ex, "Exception: " + ex.Message)
+            End Try
+        End While
     End Sub
 
     Private Sub ProcessPendingDocuments()
@@ -82,7 +82,7 @@ Partial Public Class Service1
                     Logger.Debug("START Execute GenerateExternalFoldersViaServiceBus(), running for ID: " & lDoc)
                     Try
                         Dim lEtRes = _ipaApi.GetProcessDetailsForDocWithIpaServerProcessByDocID(lDoc)
-                        If Not lEtRes.Success AndAlso lEtRes.ResultList.Count <> 1 Then
+                        If Not lEtRes.Success OrElse lEtRes.ResultList.Count <> 1 Then
                             Logger.Trace("GenerateExternalFoldersViaServiceBus() ERROR retrieving Process Details for DocID with Message: " & lEtRes.ExceptionMessage)
                             Continue For
                         End If

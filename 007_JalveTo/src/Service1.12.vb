@@ -14,9 +14,9 @@ Partial Public Class Service1
 
     Private Sub SyncDocTypeRunCodes()
         Dim SleepTimespan = 60000
-        Try
-            Logger.Debug("")
-            While (True)
+        Logger.Debug("")
+        While (True)
+            Try
 
                 Thread.Sleep(SleepTimespan)
                 Dim Doctypes = _ipaApi.GetDocTypes()
@@ -60,12 +60,12 @@ Partial Public Class Service1
 
                 Next
                 Logger.Trace("DoctypeMetadataActivie - Cyclical end")
-            End While
 
-        Catch ex As Exception
-            Logger.Error(ex, "")
-            Logger.Trace(ex, "DoctypeMetadataActivie - Cyclical Exception: " & ex.Message)
-        End Try
+            Catch ex As Exception
+                Logger.Error(ex, "")
+                Logger.Trace(ex, "DoctypeMetadataActivie - Cyclical Exception: " & ex.Message)
+            End Try
+        End While
     End Sub
 
     Private Sub ProcessBoxFiles()

@@ -111,7 +111,7 @@ Partial Public Class Service1
             If Not IsNothing(SmtpAuthResult) AndAlso SmtpAuthResult.ExpiresOn > LastEpiresOn Then
 
             Else
-                If Not String.IsNullOrEmpty(SmtpO365OAuth2Object.token) Then
+                If Not String.IsNullOrEmpty(SmtpO365OAuth2Object.clientID) Then
                     SmtpAuthResult = Await Office365.Connect(SmtpO365OAuth2Object.clientID, "O365_CONNECT_PARAMETER")
                 End If
             End If

@@ -170,7 +170,7 @@ Partial Public Class Service1
                                 For Each t In headerTemplates.ResultObjectList
                                     If t.doctypesid = doku.doctypesID Then
                                         Dim resu = pelvozo.MachineLearning.DokumentenAehnlichkeitBerechnen.GetSimilarity(t.anchor, doktext.headertext)
-                                        lr.Add(Math.Round(resu, 10) & "|" & t.anchor & "|" & t.id)
+                                        lr.Add(Math.Round(resu, 10).ToString("F10") & "|" & t.anchor & "|" & t.id)
                                         Logger.Trace(t.id & " hs " & dtf.docObject.ID)
                                     End If
                                 Next

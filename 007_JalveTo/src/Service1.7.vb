@@ -135,7 +135,7 @@ Partial Public Class Service1
                                     End If
                                 Else
                                     'Template exists, mod docstatus only
-                                    templatematchtoadd.ID = CType(templateMatchExistsList.ResultObjectList, Generic.List(Of Object))(0).templateID
+                                    templatematchtoadd.ID = CType(templateMatchExistsList.ResultObjectList, Generic.List(Of Object))(0).ID
                                     Dim template_match = _ipaApi.EditTemplateMatch(templatematchtoadd)
 
                                     Logger.Trace(StringDecoder.Decrypt("", 60861) & template_match.Success)

@@ -286,7 +286,7 @@ Partial Public Class Service1
                                                                                     Case DocTypeMetadataObject.Datentyp.Zahlenwert
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, FormatNumber(foundkvp.value))
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Zeichenkette
+                                                                                    Case DocTypeMetadataObject.Datentyp.Waehrung
 
                                                                                         Dim foundAmount As String = Regex.Replace(foundkvp.value, "[^\d.,]", "")
                                                                                         foundAmount = FormatNumber(foundAmount, 2, TriState.True, TriState.UseDefault, TriState.True)
@@ -294,7 +294,7 @@ Partial Public Class Service1
 
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, foundAmount)
 
-                                                                                    Case DocTypeMetadataObject.Datentyp.Liste
+                                                                                    Case DocTypeMetadataObject.Datentyp.Liste, DocTypeMetadataObject.Datentyp.Zeichenkette
                                                                                         _ipaApi.EditWertForMetadataAndDoc(regexToCheck.MetadataID, doc, foundkvp.value)
 
                                                                                     Case DocTypeMetadataObject.Datentyp.Datum

@@ -356,11 +356,11 @@ Partial Public Class Service1
                                                             Case DocTypeMetadataObject.Datentyp.Zahlenwert
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, FormatNumber(metaListInfo.value))
-                                                            Case DocTypeMetadataObject.Datentyp.Zeichenkette
+                                                            Case DocTypeMetadataObject.Datentyp.Waehrung
                                                                 Dim sinCovResult As String = Regex.Replace(metaListInfo.value, "[^0-9,.]", "")
                                                                 sinCovResult = FormatNumber(sinCovResult, 2, TriState.True, TriState.UseDefault, TriState.True)
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, sinCovResult)
-                                                            Case DocTypeMetadataObject.Datentyp.Waehrung
+                                                            Case DocTypeMetadataObject.Datentyp.Zeichenkette
 
                                                                 edit_result = _ipaApi.EditWertForMetadataAndDoc(dttask.MetadataID, doc, metaListInfo.value)
 

@@ -136,6 +136,27 @@ Public Class DocStoreServiceTests
         Assert.True(changed)
         Assert.Equal(1222200, CInt(db.Scalar("SELECT status FROM doc WHERE ID = @p0", blank)))
     End Sub
+
+    <Fact>
+    Public Sub RunCodeSync_GoesOnAfterACycleThatThrows()
+        Dim accountID As Integer
+        Dim api = db.LoggedIn(accountID)
+        ' a field of the doctype without Digits: reading the doctype's fields throws (CInt of an empty value) in every cycle
+        db.Run("INSERT INTO doctypes (name, accountsID) VALUES ('Rechnung', @p0)", accountID)
+        Dim doctypeID = CInt(db.Scalar("SELECT ID FROM doctypes WHERE accountsID = @p0", accountID))
+        db.Run("INSERT INTO dbdoctypes_metadata (AccountID, Name, Datentyp) VALUES (@p0, 'Betrag', 1)", accountID)
+        db.Run("INSERT INTO dbdoctypes_deflink (DoctypeID, MetadataID) SELECT @p0, ID FROM dbdoctypes_metadata WHERE AccountID = @p1", doctypeID, accountID)
+        Dim m = GetType(JalveTo.Service1).GetMethod("SyncDocTypeRunCodes", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim svc = Service(api)
+        Dim t As New Thread(Sub() m.Invoke(svc, Nothing)) With {.IsBackground = True}
+        t.Start()
+
+        Thread.Sleep(66000) ' one cycle of 60 s
+        Dim running = t.IsAlive
+        t.Abort()
+
+        Assert.True(running)
+    End Sub
 End Class
 
 ''' <summary>The service from its start: OnStart reads the database address from Mono's registry, logs in through 020's
