@@ -50,7 +50,7 @@ Partial Public Class Form1
                     pnlConfiguations.Visible = False
                 Case NativeSDK.Utils.LanguagePack.GetTextFromLanguage("ExportTemplate", "Deutsch"), NativeSDK.Utils.LanguagePack.GetTextFromLanguage("ExportTemplate", "Englisch")
                     Dim save As New FolderBrowserDialog
-                    save.ShowDialog()
+                    If save.ShowDialog() <> DialogResult.OK Then Exit Sub
                     Dim configurationname = Path.GetFileNameWithoutExtension(tvwFolder.SelectedNode.FullPath.ToString)
 
 
@@ -82,7 +82,7 @@ Partial Public Class Form1
                     import.Filter = "ARL (*.arl)|*.arl"
                     import.Multiselect = False
 
-                    import.ShowDialog()
+                    If import.ShowDialog() <> DialogResult.OK Then Exit Sub
 
 
                     If Directory.Exists(Path.GetTempPath & "\ipaTempExport") Then
@@ -111,7 +111,7 @@ Partial Public Class Form1
 
                     Dim success As Boolean = True
                     Dim folder As New FolderBrowserDialog
-                    folder.ShowDialog()
+                    If folder.ShowDialog() <> DialogResult.OK Then Exit Sub
                     For Each konf As C2PDF_Konfig_AltObject In _ipaApi.GetAllConfigs_alt
                         If konf.FolderToWatch.Contains(NativeSDK.Utils.LanguagePack.GetTextFromLanguage("nicht_zugeordnet", Anzeigesprache)) = False Then
                             Dim configurationname = Path.GetFileNameWithoutExtension(konf.FolderToWatch)

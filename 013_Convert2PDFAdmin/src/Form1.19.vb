@@ -55,7 +55,7 @@ Partial Public Class Form1
                 End Select
             End If
         Catch ex As Exception
-            Logging("Logging_1: " & ex.Message, "Error", System.Reflection.MethodBase.GetCurrentMethod().Name)
+            Console.WriteLine("Logging_1: " & ex.Message)
         End Try
     End Sub
 #End Region

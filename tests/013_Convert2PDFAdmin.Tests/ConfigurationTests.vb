@@ -1,6 +1,7 @@
 ' A watched folder's processing configuration in the IPA database (konfig_alt) is read through IPA_API
 ' and filled into the main window (Form1.LoadConfigToForm), as a click on the folder does.
 ' Saving (ConfigWriteDB → AddConfigAlt) is T-SQL in 020 and does not run on MariaDB (README).
+' Exporting a folder's configuration (folder menu) stops when the folder choice is cancelled.
 ' Needs the MariaDB of 020's schema (database ipadb, user ipatoken) and a display (Xvfb).
 Imports System.Reflection
 Imports Convert2PDF_Admin
@@ -55,6 +56,32 @@ Public Class ConfigurationTests
         Finally
             Sql("DELETE FROM konfig_alt WHERE FolderToWatch = @p0", folder)
             Sql("DELETE FROM accounts WHERE id = @p0", account)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CancellingTheExportFolderChoiceDeletesAndWritesNothing()
+        Dim name = "c2pdf013_" & Guid.NewGuid().ToString("N")
+        Dim target = "\" & name & ".arl"    ' where the export would go with no folder chosen
+        File.WriteAllText(target, "archive013")
+        Dim shown = 0
+        Try
+            Using f As New Form1(), cancel As New Windows.Forms.Timer With {.Interval = 300}
+                AddHandler cancel.Tick, Sub()
+                                            For Each d In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(o) o.Modal AndAlso o.Visible).ToArray()
+                                                shown += 1
+                                                d.DialogResult = Windows.Forms.DialogResult.Cancel
+                                            Next
+                                        End Sub
+                cancel.Start()
+                f.tvwFolder.SelectedNode = f.tvwFolder.Nodes.Add(name)
+                Dim item As New Windows.Forms.ToolStripMenuItem(NativeSDK.Utils.LanguagePack.GetTextFromLanguage("ExportTemplate", "Deutsch"))
+                GetType(Form1).GetMethod("FolderMenuItem_Click", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {item, EventArgs.Empty})
+            End Using
+            Assert.Equal(1, shown)
+            Assert.Equal("archive013", File.ReadAllText(target))
+        Finally
+            File.Delete(target)
         End Try
     End Sub
 

@@ -1,5 +1,6 @@
 ' Error notification of the admin program: Logging at level "Error" (with the log level "Error") mails the
 ' message through the SMTP settings (smtpConfig, as GetSMTP gives them) — here to a small SMTP sink on 127.0.0.1.
+' A log file that can't be written leaves Logging without an error.
 Imports System.Net
 Imports System.Net.Sockets
 Imports Convert2PDF_Admin
@@ -88,6 +89,24 @@ Public Class MailTests
         Finally
             listener.Stop()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ALogFileThatCannotBeWrittenEndsLoggingQuietly()
+        Using f As New Form1()
+            f.loglevel = "Nothing"
+            f.Logging("scan of invoice.pdf done", "Info", "Test")
+            Dim app = GetType(Form1).Assembly.GetType("Convert2PDF_Admin.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+            Dim info = CType(app, Microsoft.VisualBasic.ApplicationServices.ApplicationBase).Info
+            Dim log = info.DirectoryPath & "\" & info.ProductName & ".log"
+            File.Delete(log)
+            Directory.CreateDirectory(log)    ' a folder in the log file's place: the log can't be written
+            Try
+                f.Logging("scan of invoice.pdf failed", "Error", "Test")
+            Finally
+                Directory.Delete(log)
+            End Try
+        End Using
     End Sub
 
 End Class
