@@ -47,7 +47,7 @@ Public Class AzureOpenAiDocumentService
                                          request.InputFileName,
                                          "unknown"))
 
-            Dim endpointUrl As String = GlobalSettings.AzureOpenAiBaseUri
+            Dim endpointUrl As String = GetEndpointUrl()
             Dim requestBodyJson As String = BuildResponsesApiRequestJson(request)
 
             Dim rawJson As String = String.Empty

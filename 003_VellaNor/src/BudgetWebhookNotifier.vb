@@ -36,7 +36,7 @@ Public Class BudgetWebhookNotifier
 
         Dim percentUsed As Decimal = (actualUsedCosts / _monthlyBudget) * 100D
         Dim state As SentThresholdState = LoadState()
-        Dim datum As String = DateTime.Now.ToString("dd.MM.yyyy")
+        Dim datum As String = DateTime.Now.ToString("MM.yyyy")
 
         ' 60 %
         Await SendAndTrackAsync(60, percentUsed, actualUsedCosts, datum, state)

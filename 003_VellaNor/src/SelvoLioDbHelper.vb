@@ -603,7 +603,7 @@ Public NotInheritable Class SelvoLioDbHelper
 
         For Each p As SqlParameter In parameters
             If p Is Nothing Then Continue For
-            cmd.Parameters.Add(p)
+            cmd.Parameters.Add(CType(CType(p, ICloneable).Clone(), SqlParameter))
         Next
     End Sub
     ''' <summary>

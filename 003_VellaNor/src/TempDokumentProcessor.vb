@@ -88,6 +88,7 @@ Public Class TempDokumentProcessor
         Dim ergebnisSerialisierungsDateipfad As String = Nothing
         Dim verarbeitungErfolgreich As Boolean = False
         Dim feedbackSerialisierungVersuchErfolgt As Boolean = False
+        Dim spaeterErneutVersuchen As Boolean = False
 
         Try
             'Test auf Lesbarkeit
@@ -98,6 +99,7 @@ Public Class TempDokumentProcessor
                     WorkingLogger.LogError("Temp-Hauptdatei ist nach Wartezeit nicht vollständig vorhanden oder lesbar (Wartezeit überschritten): " + tempDokument.TempHauptdateiPfad + ".")
                 Else
                     WorkingLogger.LogDebug("Temp-Hauptdatei ist noch nicht stabil lesbar. Verarbeitung wird später erneut versucht: " + tempDokument.TempHauptdateiPfad + ".")
+                    spaeterErneutVersuchen = True
                     Return
                 End If
                 'sonst gehts weiter
@@ -139,7 +141,9 @@ Public Class TempDokumentProcessor
             WorkingLogger.LogError("Analyse und Serialisierung fehlgeschlagen für Temp-Hauptdatei: " + tempDokument.TempHauptdateiPfad + ". In original final: " + tempDokument.OriginalHauptdateiPfad + ". Fehler: " + ex.ToString() + ".")
         Finally
             Try
-                If File.Exists(tempDokument.TempHauptdateiPfad) Then
+                If spaeterErneutVersuchen Then
+                    'bleibt im Temp-Ordner für den nächsten Durchlauf
+                ElseIf File.Exists(tempDokument.TempHauptdateiPfad) Then
                     If verarbeitungErfolgreich Then
                         If String.IsNullOrWhiteSpace(ergebnisSerialisierungsDateipfad) OrElse Not File.Exists(ergebnisSerialisierungsDateipfad) Then
                             verarbeitungErfolgreich = False

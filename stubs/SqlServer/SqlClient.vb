@@ -215,7 +215,18 @@ Namespace SqlClientStandIn
     End Class
 
     Public Class SqlParameter
+        Implements ICloneable
         Friend ReadOnly Inner As MySqlParameter
+
+        Private Sub New(innerParameter As MySqlParameter, dbType As SqlDbType)
+            Inner = innerParameter
+            SqlDbType = dbType
+        End Sub
+
+        ' a copy that a second command can hold, as SqlClient's parameters belong to one collection at a time
+        Private Function Clone() As Object Implements ICloneable.Clone
+            Return New SqlParameter(Inner.Clone(), SqlDbType)
+        End Function
 
         Public Sub New(parameterName As String, value As Object)
             Inner = New MySqlParameter(parameterName, value)

@@ -53,6 +53,11 @@ Public Class AktenErkennungTests
     End Sub
 
     <Fact>
+    Public Sub Aktennummer_mit_Bindestrich_und_zweistelligem_Jahr_wird_erkannt()
+        Assert.Equal(_basis & "/24", AktenErkennungService.FindBestAktennummer("Ihr Zeichen: " & _basis & "-24, Schreiben vom 1.2."))
+    End Sub
+
+    <Fact>
     Public Sub Mehrdeutige_oder_fehlende_Nummern_ergeben_keinen_Treffer()
         ' ABC127 is one step away from ABC120, ABC125 and ABC126
         Assert.Null(AktenErkennungService.FindBestMatch("Az. " & (_basis + 7) & "/24"))

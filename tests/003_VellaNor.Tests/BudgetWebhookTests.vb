@@ -1,6 +1,6 @@
 Imports System.Net
 
-''' <summary>Budget warnings at 60/75/90 % are posted once each (state kept in the webhooks file).</summary>
+''' <summary>Budget warnings at 60/75/90 % are posted once each per month (state kept in the webhooks file).</summary>
 Public Class BudgetWebhookTests
     Public Sub New()
         Umgebung.Init()
@@ -49,6 +49,13 @@ Public Class BudgetWebhookTests
             notifier.CheckAndSendAsync(95D).Wait()
             Assert.Equal(3, empfangen.Count)
             Assert.Contains("""Treshhold"":""90""", empfangen(2))
+
+            ' a later day of the same month: the state reads as if the warnings went out on another day
+            Dim heute As String = Date.Now.ToString("dd.MM.yyyy")
+            Dim andererTag As String = If(Date.Now.Day = 1, "02", "01") & heute.Substring(2)
+            File.WriteAllText(GlobalSettings.BudgetWebhookNotifierJson, File.ReadAllText(GlobalSettings.BudgetWebhookNotifierJson).Replace(heute, andererTag))
+            notifier.CheckAndSendAsync(95D).Wait()
+            Assert.Equal(3, empfangen.Count)
             listener.Stop()
         End Using
     End Sub

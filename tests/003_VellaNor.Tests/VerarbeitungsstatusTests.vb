@@ -30,4 +30,30 @@ Public Class VerarbeitungsstatusTests
         Assert.False(File.Exists(marker2))
         Assert.True(File.Exists(marker)) ' its target still exists
     End Sub
+
+    <Fact>
+    Public Sub Gesperrte_Temp_Datei_bleibt_fuer_den_naechsten_Durchlauf_liegen()
+        Dim tempVorher As String = GlobalSettings.TempBasisOrdner
+        Dim efachVorher As String = GlobalSettings.RA_Folder_Posteingang
+        Dim lauf As String = Path.Combine(Umgebung.Wurzel, "gesperrt_" & Guid.NewGuid().ToString("N"))
+        GlobalSettings.TempBasisOrdner = Path.Combine(lauf, "temp") & Path.DirectorySeparatorChar
+        GlobalSettings.RA_Folder_Posteingang = Path.Combine(lauf, "efach")
+        Try
+            Dim tempDatei As String = Path.Combine(lauf, "temp", "05", "brief.pdf")
+            Directory.CreateDirectory(Path.GetDirectoryName(tempDatei))
+            File.WriteAllText(tempDatei, "%PDF in Arbeit")
+            Dim verarbeiter As New TempDokumentProcessor()
+
+            ' the file is still being written: this pass leaves it where it is
+            Using schreiber As New FileStream(tempDatei, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                GetType(TempDokumentProcessor).GetMethod("VerarbeiteEinenTempOrdner_MailV2", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(verarbeiter, Nothing)
+            End Using
+
+            Assert.True(File.Exists(tempDatei))
+            Assert.False(File.Exists(Path.Combine(lauf, "efach", "05", "brief.pdf")))
+        Finally
+            GlobalSettings.TempBasisOrdner = tempVorher
+            GlobalSettings.RA_Folder_Posteingang = efachVorher
+        End Try
+    End Sub
 End Class
