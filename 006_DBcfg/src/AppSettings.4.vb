@@ -82,6 +82,7 @@ Partial Module AppSettings
         Else
             Connection = New DBConnecter(ServerName, 3306, UserId, Password)
             If Connection.testConnection() Then
+                PortNumber = 3306
                 Console.ForegroundColor = ConsoleColor.Green
                 Console.WriteLine("当前账号密码可用：root6610")
                 Console.ResetColor()

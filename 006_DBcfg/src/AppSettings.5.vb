@@ -121,7 +121,7 @@ Partial Module AppSettings
                 Console.ForegroundColor = ConsoleColor.Red
                 Console.WriteLine(StringDecryptor.DecryptString("..\üş&wö8~¶Ş6ÖÎöçW&\a-ï!.6cW¡Ò×MRÒ[cöò·FR", 59044))
 
-                Exit Sub
+                GoTo RestartServices
             End Try
 
             _logFolder = backupFolder
@@ -150,7 +150,7 @@ Partial Module AppSettings
                 Else
                     Console.ForegroundColor = ConsoleColor.Red
                     Console.WriteLine(String.Format(StringDecryptor.DecryptString("..\ÝöW&òö(&ÇbÈ4öâG.N (ÉN/q8*VİÒ!.â~N (ÉN Ó&öRe%sâ~½W!6÷âÒ!.6~N$ÇÖ%s$", 63521), serverFolder))
-                    Exit Sub
+                    GoTo RestartServices
                 End If
 
 
@@ -210,6 +210,7 @@ Partial Module AppSettings
             End Try
 
 
+            RestartServices:
             If mariaDbStopped Then
                 Try
                     MariaDBService.Start()

@@ -94,7 +94,7 @@ Friend Partial Module AppSettings
                 End If
                 Console.ForegroundColor = ConsoleColor.DarkRed
                 Console.WriteLine(StringDecryptor.DecryptString("", 61423))
-                Return
+                GoTo RestartServices
             End Try
             Dim fileHeader = ""
             Dim dataFile = dumpPath.Replace(StringDecryptor.DecryptString("", 59413), StringDecryptor.DecryptString("", 62269))
@@ -112,7 +112,7 @@ Friend Partial Module AppSettings
                 Else
                     Console.WriteLine(StringDecryptor.DecryptString("", 59224))
                     Console.WriteLine(StringDecryptor.DecryptString("", 60998) & fileHeader.Trim(ChrW(37)) & StringDecryptor.DecryptString("", 57430) & storedFields(0) & StringDecryptor.DecryptString("", 62295))
-                    Return
+                    GoTo RestartServices
                 End If
             Catch ex As Exception
                 If _logErrors = True Then
@@ -131,7 +131,7 @@ Friend Partial Module AppSettings
                 Else
                     Console.ForegroundColor = ConsoleColor.DarkRed
                     Console.WriteLine(String.Format(StringDecryptor.DecryptString("", 63508), binPath))
-                    Return
+                    GoTo RestartServices
                 End If
                 Dim arguments As String = String.Format(StringDecryptor.DecryptString("", 59905), executablePath, PortNumber, dumpPath)
                 Dim startInfo As ProcessStartInfo = New ProcessStartInfo With {.FileName = StringDecryptor.DecryptString("", 59235), .Arguments = arguments, .UseShellExecute = False, .CreateNoWindow = True}
@@ -144,6 +144,7 @@ Friend Partial Module AppSettings
                     End Try
                 End If
             End Try
+            RestartServices:
             If service1Stopped = True Then
                 Try
                     service1.Start()
