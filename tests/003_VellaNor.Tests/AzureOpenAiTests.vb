@@ -1,5 +1,3 @@
-Imports System.Net
-
 ''' <summary>The Azure OpenAI call goes to the address in the service's own settings.</summary>
 Public Class AzureOpenAiTests
     Public Sub New()
@@ -10,22 +8,7 @@ Public Class AzureOpenAiTests
     Public Sub Anfrage_geht_an_die_Adresse_der_eigenen_Einstellungen()
         Dim url As String = "http://127.0.0.1:" & New Random().Next(20000, 40000) & "/openai/responses/"
         Dim empfangen As New List(Of String)
-        Using listener As New HttpListener()
-            listener.Prefixes.Add(url)
-            listener.Start()
-            Dim empfang = Threading.Tasks.Task.Run(
-                Sub()
-                    Try
-                        Dim ctx = listener.GetContext()
-                        Using r As New StreamReader(ctx.Request.InputStream)
-                            empfangen.Add(ctx.Request.Headers("api-key") & " " & r.ReadToEnd())
-                        End Using
-                        ctx.Response.StatusCode = 500
-                        ctx.Response.Close()
-                    Catch
-                    End Try
-                End Sub)
-
+        Using listener = Umgebung.Empfaenger(url, 500, empfangen)
             Dim dienst As New AzureOpenAiDocumentService(New AzureAiDocumentSettings() With {.BaseUri = url, .ApiKey = "schluessel", .Model = "modell"})
             Dim ergebnis = dienst.AskDocument(New AzureAiDocumentRequest() With {
                 .SystemPrompt = "System", .UserPrompt = "Frage", .ExtractedText = "Text des Dokuments"})

@@ -1,5 +1,3 @@
-Imports System.Net
-
 ''' <summary>Budget warnings at 60/75/90 % are posted once each per month (state kept in the webhooks file).</summary>
 Public Class BudgetWebhookTests
     Public Sub New()
@@ -11,27 +9,7 @@ Public Class BudgetWebhookTests
         Dim port As Integer = New Random().Next(20000, 40000)
         Dim url As String = "http://127.0.0.1:" & port & "/hook/"
         Dim empfangen As New List(Of String)
-        Using listener As New HttpListener()
-            listener.Prefixes.Add(url)
-            listener.Start()
-            Dim empfang = Threading.Tasks.Task.Run(
-                Sub()
-                    While listener.IsListening
-                        Try
-                            Dim ctx = listener.GetContext()
-                            Using r As New StreamReader(ctx.Request.InputStream)
-                                SyncLock empfangen
-                                    empfangen.Add(r.ReadToEnd())
-                                End SyncLock
-                            End Using
-                            ctx.Response.StatusCode = 200
-                            ctx.Response.Close()
-                        Catch
-                            Exit While
-                        End Try
-                    End While
-                End Sub)
-
+        Using listener = Umgebung.Empfaenger(url, 200, empfangen)
             File.Delete(GlobalSettings.BudgetWebhookNotifierJson)
             Dim notifier As New BudgetWebhookNotifier(url, 100D, "kunde@example.org", "owner@example.org", "12", "Kanzlei")
 

@@ -26,4 +26,29 @@ Friend Module Umgebung
         File.WriteAllText(pfad, inhalt)
         Return pfad
     End Function
+
+    ''' <summary>A local HTTP receiver on url: each request is kept as "&lt;api-key header&gt; &lt;body&gt;" and answered with the status given.</summary>
+    Friend Function Empfaenger(url As String, status As Integer, empfangen As List(Of String)) As Net.HttpListener
+        Dim listener As New Net.HttpListener()
+        listener.Prefixes.Add(url)
+        listener.Start()
+        Threading.Tasks.Task.Run(
+            Sub()
+                While listener.IsListening
+                    Try
+                        Dim ctx = listener.GetContext()
+                        Using r As New StreamReader(ctx.Request.InputStream)
+                            SyncLock empfangen
+                                empfangen.Add(ctx.Request.Headers("api-key") & " " & r.ReadToEnd())
+                            End SyncLock
+                        End Using
+                        ctx.Response.StatusCode = status
+                        ctx.Response.Close()
+                    Catch
+                        Exit While
+                    End Try
+                End While
+            End Sub)
+        Return listener
+    End Function
 End Module
