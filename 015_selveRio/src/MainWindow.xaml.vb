@@ -181,6 +181,7 @@ Class MainWindow
 
             pgb.Maximum = res
 
+            If Not bg.IsBusy Then bg = New System.ComponentModel.BackgroundWorker
             bg.WorkerReportsProgress = True
             AddHandler bg.DoWork, AddressOf bg_doWork
             AddHandler bg.ProgressChanged, AddressOf bg_ProgressChanged
