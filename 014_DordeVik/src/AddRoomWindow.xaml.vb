@@ -75,7 +75,7 @@ Class AddRoomWindow
             Dim lines() As String = txbCreateMultipleBoxes.Text.Split({ChrW(10)})
             For i As Integer = 0 To lines.Length - 1
                 Dim roomName As String = lines(i)
-                roomName = roomName.Replace("""", "").Replace(ChrW(10), "").Replace(vbCrLf, "")
+                roomName = roomName.Replace("""", "").Replace(ChrW(10), "").Replace(vbCrLf, "").Replace(vbCr, "")
 
                 If roomName = "" Then
                     Continue For

@@ -95,6 +95,10 @@ Partial Public Class MainWindow
                         If IpaApi.SetLocalDB(DB_IP, DB_Port, True) Then
                             Exit Do
                         End If
+                        If sendLocalDatabaseEmpty Then
+                            Me.Close()
+                            Return
+                        End If
                         sendLocalDatabaseEmpty = True
                         Process.Start(New ProcessStartInfo(appPath & StringDecryptor.Decrypt("utils\updater.vbs.lnk", 57581)) With {
                                           .RedirectStandardError = True,

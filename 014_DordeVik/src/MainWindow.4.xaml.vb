@@ -40,7 +40,7 @@ Partial Public Class MainWindow
             Else
                 If MessageBox.Show(CStr(dict("Messages_setpro")) & ent.Roomname & CStr(dict("Messages_settoemp")), CStr(dict("Messages_settoempQ")), MessageBoxButton.YesNo, MessageBoxImage.Warning) = MessageBoxResult.Yes Then
                     Dim myint As Integer = RoomListview.Items.Count
-                    DatabaseConnection.execute("DELETE FROM Room_Information WHERE AccountID = " & globalAccountID & " AND Business_Unit = '" & EscapeSql(ent.Roomname) & "';")
+                    DatabaseConnection.execute("DELETE FROM Room_Information WHERE AccountID = " & globalAccountID & " AND Roomname = '" & EscapeSql(ent.Roomname) & "';")
                     LoadRooms()
                     If RoomListview.Items.Count = myint Then
                         diaHostMessageText.Text = dict("Messages_ERR")

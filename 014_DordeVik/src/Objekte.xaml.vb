@@ -147,7 +147,7 @@ Public Class Objekte
     Private Sub txbName_PreviewTextInput(sender As Object, e As TextCompositionEventArgs) Handles txbName.PreviewTextInput
 
         If txbName.Text.Trim().Length = 0 Then
-            Dim TitleregexObject As New Regex("{0,1}[^a-zA-Z0-9äöüß ]")
+            Dim TitleregexObject As New Regex("[a-zA-Z0-9äöüß ]")
             Dim TitleinputMatched As Match = TitleregexObject.Match(e.Text)
 
             If Not TitleinputMatched.Success Then
@@ -160,7 +160,7 @@ Public Class Objekte
                 btnAdd.IsEnabled = False
             End If
         Else
-            Dim regexObjectArea As New Regex("{0,1}[^a-zA-Z0-9äöüßÄÖÜ:._,;-/ ]")
+            Dim regexObjectArea As New Regex("[a-zA-Z0-9äöüßÄÖÜ:._,;\-/ ]")
             Dim inputMatchedArea As Match = regexObjectArea.Match(e.Text)
             If Not inputMatchedArea.Success Then
                 e.Handled = True
