@@ -38,10 +38,10 @@ Public Class BudgetWebhookNotifier
 
         Dim state = LoadState() 'JSON-Statusdatei laden, die bereits gesendete Meilensteine enthält, um Doppeltversand zu vermeiden
 
-        'Zeitpunkt aufzeichnen, ab wann der Budgetlimit erreicht wurde
+        'Monat aufzeichnen, in dem der Budgetlimit erreicht wurde (je Meilenstein eine Meldung pro Monat)
         Dim dateTimeBudgetReached As String
         Dim localTime As DateTime = DateTime.Now
-        dateTimeBudgetReached = localTime.ToString("MMM dd, yyyy - hh:mmtt")
+        dateTimeBudgetReached = localTime.ToString("MMM yyyy")
 
         ' Prüfen, ob der erste Meilenstein erreicht ist Meilensteine prüfen/senden
         Await CheckThresholdAsync(60, percentUsed, actualUsedCosts, dateTimeBudgetReached, state)

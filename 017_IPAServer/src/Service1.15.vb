@@ -52,6 +52,8 @@ Partial Public Class Service1
                         Case "PDF_A_3u"
                             ns = documentConverter.SaveAsPDF(tempConvertedFile, GdPicture14.PdfConformance.PDF_A_3u)
 
+                        Case Else
+                            ns = GdPicture14.GdPictureStatus.InvalidParameter
                     End Select
                     If ns = GdPicture14.GdPictureStatus.OK Then
                         Logging("converted to " & PDF_A_Standard, itS_logging_main, System.Reflection.MethodBase.GetCurrentMethod().Name)
@@ -71,11 +73,11 @@ Partial Public Class Service1
             Dim copyAttempts As Integer = 0
 copy_retry:
             Try
-                If System.IO.File.Exists(TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf") Then
+                If ns = GdPicture14.GdPictureStatus.OK AndAlso System.IO.File.Exists(TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf") Then
 
                     System.IO.File.Delete(TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf")
                     System.IO.File.Copy(tempConvertedFile, TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(file_To_Convert) & "_converted.pdf", True)
-                ElseIf System.IO.File.Exists(file_To_Convert) Then
+                ElseIf ns = GdPicture14.GdPictureStatus.OK AndAlso System.IO.File.Exists(file_To_Convert) Then
 
                     System.IO.File.Delete(System.IO.Path.GetDirectoryName(newFilePath) & "\" & System.IO.Path.GetFileNameWithoutExtension(newFilePath) & "_converted.pdf")
                     System.IO.File.Copy(tempConvertedFile, System.IO.Path.GetDirectoryName(newFilePath) & "\" & System.IO.Path.GetFileNameWithoutExtension(newFilePath) & "_converted.pdf", True)

@@ -44,7 +44,6 @@ Partial Public Class Service1
                                 multiPageTiffFilename = imageID
                                 status = GdPictureImaging1.ApplyExifRotation(multiPageTiffFilename)
                                 status = GdPictureImaging1.TiffSaveAsMultiPageFile(multiPageTiffFilename, TempPath & "\" & System.IO.Path.GetFileNameWithoutExtension(orgdocname) & ".tif", GdPicture14.TiffCompression.TiffCompressionAUTO)
-                                GdPictureImaging1.ReleaseGdPictureImage(imageID)
 
                             Else
 

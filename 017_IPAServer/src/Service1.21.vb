@@ -71,6 +71,7 @@ Partial Public Class Service1
             If File.Exists(LauncherDirectory & "\ClientDevelopment2.ini") Then
                 Logging("Launcher file path is: " & LauncherDirectory, "Info", System.Reflection.MethodBase.GetCurrentMethod().Name)
                 ConfigLoad(LauncherDirectory & "\ClientDevelopment2.ini", False)
+                r = True
                 Exit Try
             Else
                 Do Until File.Exists(LauncherDirectory & "\ClientDevelopment2.ini") Or LauncherDirectory.Length <= 3

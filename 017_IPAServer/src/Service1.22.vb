@@ -25,7 +25,7 @@ Partial Public Class Service1
 
                     Logging("pagecount: " & LastSelectedPage, , System.Reflection.MethodBase.GetCurrentMethod().Name)
                     If LastSelectedPage > 1 Then
-                        For i = 1 To LastSelectedPage
+                        For i = LastSelectedPage To 1 Step -1
                             Logging("checking page: " & i, , System.Reflection.MethodBase.GetCurrentMethod().Name)
                             imaging.SelectPage(ImportfileNameImageID, i)
                             Dim MyConfidence As Integer

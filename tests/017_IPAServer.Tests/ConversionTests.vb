@@ -1,5 +1,6 @@
 ' Conversion of office/text inputs to PDF (ConvertInputFormatSaut): a feature of the enterprise
 ' licence or the master server; the input formats come from fileFilterOCR of Config.ini.
+' Also the PDF/A copy of a queued PDF (ConvertToPdfA) and a PDF turned into a multipage TIFF.
 Public Class ConversionTests
 
     Private Shared Function NewService(folder As String, master As Boolean) As Service1
@@ -56,5 +57,45 @@ Public Class ConversionTests
 
         Assert.False(File.Exists(folder & "note.pdf"))
         Assert.True(File.Exists(folder & "note.txt"))
+    End Sub
+
+    Private Shared Sub WritePdf(file As String, pages As Integer)
+        Using doc As New PdfSharp.Pdf.PdfDocument()
+            For i = 1 To pages
+                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(doc.AddPage())
+                    g.DrawRectangle(PdfSharp.Drawing.XBrushes.Black, 100, 100 + i * 40, 300, 30)
+                End Using
+            Next
+            doc.Save(file)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub A_pdfa_standard_that_matches_no_case_keeps_the_converted_file()
+        Dim folder = NewFolder()
+        WritePdf(folder & "doc.pdf", 1)
+        WritePdf(folder & "doc_converted.pdf", 2)
+        Dim good = File.ReadAllBytes(folder & "doc_converted.pdf")
+        Dim svc As New Service1() With {.TempPath = folder, .PDF_A_Standard = "PDF_A_4"}
+
+        GetType(Service1).GetMethod("ConvertToPdfA", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(svc, {folder & "doc.pdf"})
+
+        Assert.Equal(good, File.ReadAllBytes(folder & "doc_converted.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub A_pdf_of_three_pages_becomes_a_tiff_of_three_pages()
+        Dim folder = NewFolder()
+        Directory.CreateDirectory(folder & "in")
+        Dim temp = NewFolder()
+        WritePdf(folder & "in/scan.pdf", 3)
+        Dim svc As New Service1() With {.TempPath = temp, .DPIConvert2TIF = 100}
+
+        svc.ConvertUPFRONTToTiff_v8(folder & "in/scan.pdf", "scan.pdf")
+
+        Assert.False(File.Exists(folder & "in/scan.pdf"))
+        Using tif = System.Drawing.Image.FromFile(folder & "in/scan.tif")
+            Assert.Equal(3, tif.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page))
+        End Using
     End Sub
 End Class

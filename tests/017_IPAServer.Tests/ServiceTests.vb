@@ -58,6 +58,20 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
+    Public Sub The_ini_file_beside_the_launcher_is_loaded_and_reported_as_loaded()
+        Dim temp = NewFolder() & Path.DirectorySeparatorChar
+        Dim launcher = NewFolder()
+        File.WriteAllText(Path.Combine(launcher, "ClientDevelopment2.ini"), "[IPA_Server]" & vbCrLf & "sleeptime=321" & vbCrLf)
+        File.WriteAllText(temp & "job1.bat", Path.Combine(launcher, "start.exe"))
+        Dim svc As New Service1() With {.TempPath = temp}
+
+        Dim loaded = GetType(Service1).GetMethod("TryLoadNearestConfig", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(svc, {"job1.pdf"})
+
+        Assert.Equal(321, svc.sleeptime)
+        Assert.True(CBool(loaded))
+    End Sub
+
+    <Fact>
     Public Sub ExchangeVariables_puts_the_values_in_their_placeholders()
         Dim svc As New Service1()
         Dim r = svc.ExchangeVariables("<barcode2>_<Meta1>_<Org_Filename>_<unknown>", "B1", "B2", Meta1:="M1", Org_Filename:="scan.pdf")
