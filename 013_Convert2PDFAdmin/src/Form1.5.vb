@@ -67,7 +67,7 @@ Partial Public Class Form1
             cnf.Fontsize = txbTextfieldFontsize.Text
             cnf.Fontcolor = txbTextfieldFontColor.Text
             cnf.Bordercolor = txbTextfieldBorderColor.Text
-            cnf.Backgroundcolor = txbTextfieldBorderColor.Text
+            cnf.Backgroundcolor = txbTextfieldBackgroundColor.Text
             cnf.DistanceFromBottomLeftMM = txbTextfieldDistanceLeft.Text
             cnf.DistanceFromBottomTopMM = txbTextfieldDistanceBottom.Text
             cnf.TextFieldWidth = txbTextfieldWidth.Text

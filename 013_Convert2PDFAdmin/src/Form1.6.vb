@@ -74,7 +74,7 @@ Partial Public Class Form1
             txbTextfieldFontsize.Text = c.Fontsize
             txbTextfieldFontColor.Text = c.Fontcolor
             txbTextfieldBorderColor.Text = c.Bordercolor
-            txbTextfieldBorderColor.Text = c.Backgroundcolor
+            txbTextfieldBackgroundColor.Text = c.Backgroundcolor
             txbTextfieldDistanceLeft.Text = c.DistanceFromBottomLeftMM
             txbTextfieldDistanceBottom.Text = c.DistanceFromBottomTopMM
             txbTextfieldWidth.Text = c.TextFieldWidth

@@ -25,7 +25,7 @@ Partial Public Class Form1
         Try
 
             Config.Pfad = Foldername
-            RootPathToWatch = Config.WertLesen("AccessData", "RootFolder", "", 1024)
+            RootPathToWatch = Config.WertLesen("AccessData", "txbRootfolder", "", 1024)
 
         Catch ex As Exception
             Exit Sub

@@ -645,7 +645,7 @@ Public Class OMRZonesWindow
 
                     If ZoneNr = 1 Then
                         obj.Add("AnchorRect", rectAnchor.ToString) ' Koord und Maße Anchor
-                        Dim strfileBase64 As String = ConvertFileToBase64(ActualShownFile)
+                        Dim strfileBase64 As String = If(ActualShownFile = "", strTemplatefileBase64, ConvertFileToBase64(ActualShownFile))
                         obj.Add("RotateImageBase64", strfileBase64) ' anchor file
                     End If
                     k.Add(obj)

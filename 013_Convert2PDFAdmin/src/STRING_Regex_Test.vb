@@ -75,7 +75,7 @@ Public Class STRING_Regex_Test
             Dim myRegex As Regex = New Regex(SearchRegEx.Replace("\[txt_Enter_RegExp_Query_Here\]", "").Replace("¸", ""))
             Dim match As Match = myRegex.Match(contents)
             If match.Success Then
-                Dim SearchString As Regex = New Regex(SearchRegEx, RegexOptions.IgnoreCase)
+                Dim SearchString As Regex = myRegex
                 Dim matchData As Match = SearchString.Match(contents)
                 _Meta1 = matchData.Groups.Item(1).Value
                 _Meta2 = matchData.Groups.Item(2).Value

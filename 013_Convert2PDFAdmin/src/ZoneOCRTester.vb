@@ -46,6 +46,7 @@ Public Class ZoneOCRTester
     Public Testresult As String = ""
     Public ActualPage As Single = 1
     Public dpi As Single
+    Public PdfPageCount As Integer = 0 ' pages of a loaded PDF, shown one rendered page at a time
 
     Private Sub ZoneOCRTester_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
@@ -83,6 +84,7 @@ Public Class ZoneOCRTester
                     Exit Sub
                 End If
                 MyFile = OpenFileDialog1.FileName
+                ActualPage = 1
             Else
                 MyFile = MyFilename
             End If
@@ -92,15 +94,16 @@ Public Class ZoneOCRTester
             If gdpicturePDF.LoadFromFile(MyFile, True) = GdPicture14.GdPictureStatus.OK Then
 
                 Dim mypages As Single = gdpicturePDF.GetPageCount
+                PdfPageCount = mypages
 
-                gdpicturePDF.SelectPage(1)
+                gdpicturePDF.SelectPage(ActualPage)
                 Dim mypagetmp As Integer = gdpicturePDF.RenderPageToGdPictureImage(300, True, 0)
                 GdViewer1.DisplayFromGdPictureImage(mypagetmp)
                 gdpicturePDF.CloseDocument()
                 dpi = 300
                 lblDPI.Text = "300 dpi"
             Else
-
+                PdfPageCount = 0
                 GdViewer1.DisplayFromFile(MyFile)
                 dpi = GetDPI()
                 lblDPI.Text = CStr(dpi) & " dpi" & GetDPI2()
@@ -108,6 +111,7 @@ Public Class ZoneOCRTester
             End If
             GdViewer1.Focus()
             GdViewer1.ZoomMode = GdPicture14.ViewerZoomMode.ZoomModeFitToViewer
+            lblPageNumber.Text = ActualPage
             DrawOcrZones(dpi, ActualPage, True)
 
 
@@ -148,6 +152,11 @@ Public Class ZoneOCRTester
 
     Private Sub btnForward_Click(sender As Object, e As EventArgs) Handles btnForward.Click
         Try
+            If PdfPageCount > 0 Then
+                ActualPage = Math.Min(ActualPage + 1, PdfPageCount)
+                btnLoadPDF_Click("", Nothing, MyFile)
+                Exit Sub
+            End If
             GdViewer1.DisplayNextPage()
             ActualPage = GdViewer1.CurrentPage
             lblPageNumber.Text = ActualPage
@@ -159,6 +168,11 @@ Public Class ZoneOCRTester
 
     Private Sub btnBack_Click(sender As Object, e As EventArgs) Handles btnBack.Click
         Try
+            If PdfPageCount > 0 Then
+                ActualPage = Math.Max(ActualPage - 1, 1)
+                btnLoadPDF_Click("", Nothing, MyFile)
+                Exit Sub
+            End If
             GdViewer1.DisplayPreviousPage()
             ActualPage = GdViewer1.CurrentPage
             lblPageNumber.Text = ActualPage

@@ -97,7 +97,7 @@ Partial Public Class Form1
     ''' </summary>
     ''' <param name="c"></param>
     ''' <param name="e"></param>
-    Private Async Sub ExecuteAsyncHandler(c As Object, e As EventArgs) Handles ddlGetEmailsInProcessSelectedImapFolder.Enter
+    Private Async Sub ExecuteAsyncHandler(c As Object, e As EventArgs) Handles MyBase.Shown
         Try
             Dim response As String = ""
             Dim doppelpunkt As String = ""

@@ -2,6 +2,7 @@
 ' and filled into the main window (Form1.LoadConfigToForm), as a click on the folder does.
 ' Saving (ConfigWriteDB → AddConfigAlt) is T-SQL in 020 and does not run on MariaDB (README).
 ' Exporting a folder's configuration (folder menu) stops when the folder choice is cancelled.
+' The root folder is written to and read from config.ini; the mail-in settings are not read again when the IMAP folder list is entered.
 ' Needs the MariaDB of 020's schema (database ipadb, user ipatoken) and a display (Xvfb).
 Imports System.Reflection
 Imports Convert2PDF_Admin
@@ -82,6 +83,55 @@ Public Class ConfigurationTests
             Assert.Equal("archive013", File.ReadAllText(target))
         Finally
             File.Delete(target)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheTextfieldBorderAndBackgroundColoursKeepTheirOwnFields()
+        Dim config As New Global.ipa_api.sellenex.ipadbconnect.objects.C2PDF_Konfig_AltObject With {.Bordercolor = "0,0,255", .Backgroundcolor = "255,255,0"}
+        Using f As New Form1()
+            GetType(Form1).GetMethod("LoadConfigToForm", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {config})
+            Assert.Equal("0,0,255", f.txbTextfieldBorderColor.Text)
+            Assert.Equal("255,255,0", f.txbTextfieldBackgroundColor.Text)
+            f.selectedConfiguration = config
+            f.ConfigWriteDB("")    ' fills the configuration from the window (the database write itself is T-SQL)
+            Assert.Equal("0,0,255", config.Bordercolor)
+            Assert.Equal("255,255,0", config.Backgroundcolor)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheRootFolderWrittenToConfigIniIsReadBack()
+        Dim ini = Path.Combine(Path.GetTempPath(), "c2pdf013_" & Guid.NewGuid().ToString("N") & ".ini")
+        Try
+            Using f As New Form1()
+                f.txbRootfolder.Text = "D:\Scans\Eingang"
+                f.ConfigWriteRootFolderToIni_v6(ini)
+                f.ConfigLoadRootFolder(ini)
+                Assert.Equal("D:\Scans\Eingang", f.RootPathToWatch)
+            End Using
+        Finally
+            File.Delete(ini)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClickingIntoTheImapFolderListKeepsTheTypedMailSettings()
+        Dim name = "c2pdf013_" & Guid.NewGuid().ToString("N")
+        Dim account = Sql("INSERT INTO accounts (accountname, password) VALUES (@p0, @p1)", name, Sha512("pw013"))
+        Sql("INSERT INTO settings_key_value_store (accountID, keyname, valuecontent) VALUES (@p0, 'GetEmailsInProcessSelectedImapFolder', 'INBOX')", account.ToString())
+        Try
+            Using f As New Form1(), answers As New DialogAnswers()
+                Assert.True(Connected(f).Authenticate(name, "pw013"))
+                f.ddlGetEmailsInProcessSelectedImapFolder.Text = "INBOX/Rechnungen"
+                f.txbGetEmailsInProcessFrom.Text = "scanner@example.test"
+                GetType(Windows.Forms.Control).GetMethod("OnEnter", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.ddlGetEmailsInProcessSelectedImapFolder, {EventArgs.Empty})
+                Assert.Equal("INBOX/Rechnungen", f.ddlGetEmailsInProcessSelectedImapFolder.Text)
+                Assert.Equal("scanner@example.test", f.txbGetEmailsInProcessFrom.Text)
+            End Using
+        Finally
+            Sql("DELETE FROM settings_key_value_store WHERE accountID = @p0", account.ToString())
+            Sql("DELETE FROM accounts WHERE id = @p0", account)
         End Try
     End Sub
 

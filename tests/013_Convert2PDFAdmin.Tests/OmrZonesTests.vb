@@ -97,4 +97,20 @@ Public Class OmrZonesTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ConfirmingAStoredConfigurationWithoutLoadingAnImageKeepsTheAnchorImage()
+        Dim stored = Convert.ToBase64String(File.ReadAllBytes(ScannedForm()))
+        Dim main = DefaultForm1()
+        main.OmrKonfig = New JArray(New JObject From {{"Nr", "1"}, {"ZoneName", "Zone 1"}, {"isSquare", "TRUE"}, {"isOval", "FALSE"}, {"isNumber", "FALSE"},
+            {"ValueIfSelected", "True"}, {"ValueIfNOTSelected", "False"}, {"Rects", "{X=300,Y=200,Width=40,Height=40}"},
+            {"AnchorRect", "{X=35,Y=35,Width=40,Height=40}"}, {"RotateImageBase64", stored}}).ToString()
+        Using w As New OMRZonesWindow()
+            w.Show()
+            Assert.Equal(1, w.lstZones.Items.Count)
+            w.btnOk.PerformClick()
+        End Using
+        Assert.Equal(stored, CStr(JArray.Parse(main.OmrKonfig)(0)("RotateImageBase64")))
+        main.OmrKonfig = ""
+    End Sub
+
 End Class

@@ -45,6 +45,16 @@ Public Class RegexTesterTests
     End Sub
 
     <Fact>
+    Public Sub StringTesterTakesTheGroupsFromThePatternThatMatched()
+        Dim file = Sample("Rechnung Nr. 4711 vom 12.03.2024", ".txt")
+        Using f As New STRING_Regex_Test()
+            f.InterpretASCII(file, "\[txt_Enter_RegExp_Query_Here\]Nr\. (\d+)")
+            Assert.Equal("4711", f._Meta1)
+            Assert.Equal("Meta 1:4711", f.Label1.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub XmlTesterTakesOneValuePerMatchingLine()
         Dim file = Sample("<?xml version=""1.0"" encoding=""utf-8""?>" & vbLf & "<doc>" & vbLf & "<kunde>10023</kunde>" & vbLf & "<name>Meier</name>" & vbLf & "<kunde>10024</kunde>" & vbLf & "</doc>", ".xml")
         Using f As New XML_Regex_Test()

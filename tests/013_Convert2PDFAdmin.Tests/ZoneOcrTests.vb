@@ -1,6 +1,7 @@
 ' Zone OCR of the zone selector (ZoneOCRSelector's test button → OCR_functions.OCR_Zone_PicturePDF):
 ' the text inside a rectangle (inches) on page 1 of a PDF. The PDF is made here; OCR runs on tesseract.
 ' Form1's "OCR zone n" button opens the selector on the zone's settings; its Save Zone writes them back.
+' The zone tester pages through a PDF one rendered page at a time.
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Convert2PDF_Admin
@@ -75,6 +76,40 @@ Public Class ZoneOcrTests
         Dim r = OCR_functions.OCR_Zone_PicturePDF(Path.Combine(Path.GetTempPath(), "c2pdf013_missing.pdf"), Path.GetTempPath(), "eng", "Zone", "", 1, 200, 0.8, 0.8, 6.0, 1.2, "")
         Assert.True(r.HasError)
         Assert.Null(r.Result)
+    End Sub
+
+    <Fact>
+    Public Sub TheZoneTesterPagesThroughAPdfAndShowsEachPagesZones()
+        Dim file = Path.Combine(Path.GetTempPath(), "c2pdf013_" & Guid.NewGuid().ToString("N") & ".pdf")
+        Using pdf As New GdPicturePDF()
+            pdf.NewPDF()
+            pdf.NewPage(612.0F, 792.0F)
+            pdf.NewPage(612.0F, 792.0F)
+            pdf.SaveToFile(file)
+            pdf.CloseDocument()
+        End Using
+        Dim main = DefaultForm1()
+        main.OCRZoneChosenFile = file
+        main.txbOCRZone1Coordinates.Text = "1|1|2|1|1|0"
+        main.txbOCRZone2Coordinates.Text = "1|3|2|1|2|0"
+        Try
+            Using t As New ZoneOCRTester()
+                t.Show()
+                Assert.Equal(1, t.GdViewer1.RegionCount)
+                t.btnForward.PerformClick()
+                Assert.Equal(2, CInt(t.ActualPage))
+                Assert.Equal("2", t.lblPageNumber.Text)
+                t.btnForward.PerformClick()
+                Assert.Equal(2, CInt(t.ActualPage))
+                t.btnBack.PerformClick()
+                Assert.Equal(1, CInt(t.ActualPage))
+            End Using
+        Finally
+            main.OCRZoneChosenFile = ""
+            main.txbOCRZone1Coordinates.Text = ""
+            main.txbOCRZone2Coordinates.Text = ""
+            IO.File.Delete(file)
+        End Try
     End Sub
 
 End Class
