@@ -39,7 +39,7 @@ Partial Public Class Service1
 
                     Logging("Search for Tokens: " + SearchRegEx.Replace("§§BEGIN Search§§", "").Replace("§§END Search§§", ""), "", System.Reflection.MethodBase.GetCurrentMethod.Name)
 
-                    rToken2 = New Regex(SearchRegEx, RegexOptions.IgnoreCase)
+                    rToken2 = rToken
                     Dim myMatch2 As System.Text.RegularExpressions.Match = rToken2.Match(_fileContent)
 
                     Logging("Found Token: " + myMatch2.Groups(1).Value + " " + myMatch2.Groups(2).Value + " " + myMatch2.Groups(3).Value + " " + myMatch2.Groups(4).Value + " " + myMatch2.Groups(5).Value + " " + myMatch2.Groups(6).Value + " " + myMatch2.Groups(7).Value + " " + myMatch2.Groups(8).Value + " " + myMatch2.Groups(9).Value + " " + myMatch2.Groups(10).Value + " " + myMatch2.Groups(11).Value + " " + myMatch2.Groups(12).Value + " " + myMatch2.Groups(13).Value + " " + myMatch2.Groups(14).Value + " " + myMatch2.Groups(15).Value, "", System.Reflection.MethodBase.GetCurrentMethod.Name)

@@ -72,6 +72,18 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
+    Public Sub A_text_search_between_its_markers_fills_the_meta_fields()
+        Dim order = Path.Combine(NewFolder(), "order.txt")
+        File.WriteAllText(order, "Auftrag 4711 vom 01.02.2026")
+        Dim svc As New Service1() With {.ReadSTRING = True}
+
+        svc.InterpretSTRING(order, "§§BEGIN Search§§Auftrag (\d+) vom ([0-9.]+)§§END Search§§")
+
+        Assert.Equal("4711", svc._Meta1)
+        Assert.Equal("01.02.2026", svc._Meta2)
+    End Sub
+
+    <Fact>
     Public Sub ExchangeVariables_puts_the_values_in_their_placeholders()
         Dim svc As New Service1()
         Dim r = svc.ExchangeVariables("<barcode2>_<Meta1>_<Org_Filename>_<unknown>", "B1", "B2", Meta1:="M1", Org_Filename:="scan.pdf")
