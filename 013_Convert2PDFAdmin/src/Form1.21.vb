@@ -8,9 +8,9 @@ Partial Public Class Form1
     Private Sub BrowseRootFolder(sender As Object, e As EventArgs) Handles btnRootFolder.Click
 
         Try
+            If fbdRoot.ShowDialog() <> DialogResult.OK Then Exit Sub
             tvwFolder.Nodes.Clear()
 
-            fbdRoot.ShowDialog()
             txbRootfolder.Text = fbdRoot.SelectedPath.ToString
             tvwFolder.Nodes.Add(fbdRoot.SelectedPath.ToString)
 

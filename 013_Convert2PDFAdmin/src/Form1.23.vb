@@ -228,7 +228,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub BrowseBackupFolder(c As Object, e As EventArgs) Handles btnBackupSelectPath.Click
-        fbdBackup.ShowDialog()
+        If fbdBackup.ShowDialog() <> DialogResult.OK Then Exit Sub
         txbBackup.Text = fbdBackup.SelectedPath
     End Sub
 
@@ -251,7 +251,7 @@ Partial Public Class Form1
 
 
     Private Sub BrowseScanlogFolder(c As Object, e As EventArgs) Handles btnScanlog.Click
-        fbdScanlog.ShowDialog()
+        If fbdScanlog.ShowDialog() <> DialogResult.OK Then Exit Sub
         txbScanlogPfad.Text = fbdScanlog.SelectedPath
 
     End Sub
@@ -265,17 +265,17 @@ Partial Public Class Form1
             '2024-03-08 changed to int32.tryparse not ToInt32 (Error when not a number is entered)
             If txbFolderCounterDigits.Text = String_empty Then
                 'Do nothing
-            ElseIf Int32.TryParse(txbFolderCounterDigits.Text, folderCounterDigits) = False Then
+            ElseIf Int32.TryParse(txbFolderCounterDigits.Text, folderCounterDigits) = False OrElse CInt(folderCounterDigits) < 0 Then
                 folderCounterDigits = 1
             End If
             If txbMainCounterDigits.Text = String_empty Then
                 'Do nothing
-            ElseIf Int32.TryParse(txbMainCounterDigits.Text, mainCounterDigits) = False Then
+            ElseIf Int32.TryParse(txbMainCounterDigits.Text, mainCounterDigits) = False OrElse CInt(mainCounterDigits) < 0 Then
                 mainCounterDigits = 1
             End If
             If txbTotalpageCounterDigits.Text = String_empty Then
                 'Do nothing
-            ElseIf Int32.TryParse(txbTotalpageCounterDigits.Text, totalpageCounterDigits) = False Then
+            ElseIf Int32.TryParse(txbTotalpageCounterDigits.Text, totalpageCounterDigits) = False OrElse CInt(totalpageCounterDigits) < 0 Then
                 totalpageCounterDigits = 1
             End If
 

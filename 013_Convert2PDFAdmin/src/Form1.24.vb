@@ -105,11 +105,11 @@ Partial Public Class Form1
     Private Sub ChooseFinalStorePath(c As Object, e As EventArgs) Handles btnSetChosenFolderStorePath.Click
         fbdSetChosenPathStorePath.SelectedPath = SelectedFolder
         fbdSetChosenPathStorePath.ShowNewFolderButton = True
-        fbdSetChosenPathStorePath.ShowDialog()
+        If fbdSetChosenPathStorePath.ShowDialog() <> DialogResult.OK Then Exit Sub
         txbFinalStorePath.Text = fbdSetChosenPathStorePath.SelectedPath.ToString
     End Sub
     Private Sub ChooseSecondStoreLocation(c As Object, e As EventArgs) Handles btnStoreFileSecondLocation.Click
-        fbdStoreFileSecondLocation.ShowDialog()
+        If fbdStoreFileSecondLocation.ShowDialog() <> DialogResult.OK Then Exit Sub
         StoreFileSecondLocation = fbdStoreFileSecondLocation.SelectedPath.ToString
         txbStoreFileSecondLocation.Text = fbdStoreFileSecondLocation.SelectedPath.ToString
     End Sub
@@ -272,7 +272,7 @@ Partial Public Class Form1
         ofdImageStamp.FilterIndex = 2
         ofdImageStamp.RestoreDirectory = True
         ofdImageStamp.FileName = ""
-        ofdImageStamp.ShowDialog()
+        If ofdImageStamp.ShowDialog() <> DialogResult.OK Then Exit Sub
         txbImageStampFile.Text = ofdImageStamp.FileName
     End Sub
 

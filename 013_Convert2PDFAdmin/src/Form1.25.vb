@@ -51,7 +51,7 @@ Partial Public Class Form1
 
     Private Sub EnsureServiceRunning(sender As Object, e As EventArgs)
         Try
-            If Not ServiceStatus() = "Running" Then
+            If ServiceStatus() = "Running" Then
                 ServiceStop()
             End If
             Thread.Sleep(2000)

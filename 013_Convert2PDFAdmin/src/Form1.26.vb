@@ -39,11 +39,12 @@ Partial Public Class Form1
                 Exit Sub
             End If
 
-            If _ipaApi.SetLocalDB(ip, port, True) = False Then
+            Dim connected As Boolean = _ipaApi.SetLocalDB(ip, port, True)
+            If connected = False Then
                 _ipaApi.SetLocalDB(DB_IP, DB_Port, False)
             End If
 
-            If _ipaApi.Authenticate(username, password) Then
+            If connected AndAlso _ipaApi.Authenticate(username, password) Then
                 My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ipa-server", "db_ip", ip)
                 My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ipa-server", "db_port", port)
                 ThisIsAMasterServerToolStripMenuItem.Text = "Master Server " + ip + ":" + port

@@ -204,7 +204,7 @@ Partial Public Class Form1
 
     Private Sub SelectMoveFolder(ByVal c As Object, ByVal e As EventArgs) Handles btnInputMoveFileAfterProcessSelectFolder.Click
         Try
-            fbdchbInputMoveFileAfterProcessSelectFolder.ShowDialog()
+            If fbdchbInputMoveFileAfterProcessSelectFolder.ShowDialog() <> DialogResult.OK Then Exit Sub
             txbInputMoveFileAfterProcessFoldername.Text = fbdchbInputMoveFileAfterProcessSelectFolder.SelectedPath
         Catch ex As Exception
 
@@ -233,7 +233,7 @@ Partial Public Class Form1
                     Dim startTemplateManager As ProcessStartInfo
                     startTemplateManager = New ProcessStartInfo
                     startTemplateManager.FileName = "sellenex_Template.exe"
-                    startTemplateManager.Arguments = """" + txbTemplateManagerTemplateDB.Text + """ """ + txbTemplateManagerDoctypeDB.Text + """ """ + txbTemplateManagerImageDB.Text + """ """ + Path.GetDirectoryName(txbTemplateManagerTemplateDB.Text) + "\"""
+                    startTemplateManager.Arguments = """" + txbTemplateManagerTemplateDB.Text + """ """ + txbTemplateManagerDoctypeDB.Text + """ """ + txbTemplateManagerImageDB.Text + """ """ + txbTemplateManagerTrainingspfad.Text + "\\"""
                     startTemplateManager.UseShellExecute = True
                     startTemplateManager.WindowStyle = ProcessWindowStyle.Normal
                     Process.Start(startTemplateManager)

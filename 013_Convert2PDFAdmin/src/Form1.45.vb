@@ -9,7 +9,7 @@ Partial Public Class Form1
             Dim ofd = New OpenFileDialog()
             ofd.DefaultExt = ""
             ofd.FileName = ""
-            ofd.Filter = "*.trnz"
+            ofd.Filter = "*.trnz|*.trnz"
             If ofd.ShowDialog() = DialogResult.OK Then
                 txbTemplateManagerImageDB.Text = ofd.FileName
             End If

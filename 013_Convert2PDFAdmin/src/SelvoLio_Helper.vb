@@ -90,7 +90,7 @@ Public Class SelvoLio_Helper
     End Sub
 
     Private Sub btnSetSelvoLioImportFolder_Click(sender As Object, e As EventArgs) Handles btnSetSelvoLioImportFolder.Click
-        fbdSelvoLioImportFolder.ShowDialog()
+        If fbdSelvoLioImportFolder.ShowDialog() <> DialogResult.OK Then Exit Sub
         txbSelvoLioImportFolder.Text = fbdSelvoLioImportFolder.SelectedPath.ToString
     End Sub
 
