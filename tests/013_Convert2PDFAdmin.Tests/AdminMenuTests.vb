@@ -5,7 +5,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Convert2PDF_Admin
 Imports Microsoft.Win32
-Imports MySqlConnector
 
 Public Class AdminMenuTests
 
@@ -93,27 +92,10 @@ Public Class AdminMenuTests
         End Try
     End Sub
 
-    Private Shared Function Sql(text As String, ParamArray values() As Object) As Long
-        Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipatoken;Password=ipatoken;Database=ipadb")
-            con.Open()
-            Using cmd As New MySqlCommand(text, con)
-                For i = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                cmd.ExecuteNonQuery()
-                Return cmd.LastInsertedId
-            End Using
-        End Using
-    End Function
-
     <Fact>
     Public Sub AnUnreachableMasterServerIsNeitherStoredNorReportedAsChanged()
         Dim name = "c2pdf013_" & Guid.NewGuid().ToString("N")
-        Dim hash As String
-        Using h = Security.Cryptography.SHA512.Create()
-            hash = String.Concat(h.ComputeHash(System.Text.Encoding.UTF8.GetBytes("pw013")).Select(Function(b) b.ToString("x2")))
-        End Using
-        Dim account = Sql("INSERT INTO accounts (accountname, password) VALUES (@p0, @p1)", name, hash)
+        Dim account = ConfigurationTests.Sql("INSERT INTO accounts (accountname, password) VALUES (@p0, @p1)", name, ConfigurationTests.Sha512("pw013"))
         Const key = "HKEY_LOCAL_MACHINE\SOFTWARE\ipa-server"
         Dim storedPort = Registry.GetValue(key, "db_port", Nothing)
         Try
@@ -131,7 +113,7 @@ Public Class AdminMenuTests
                 Assert.Equal(storedPort, Registry.GetValue(key, "db_port", Nothing))
             End Using
         Finally
-            Sql("DELETE FROM accounts WHERE id = @p0", account)
+            ConfigurationTests.Sql("DELETE FROM accounts WHERE id = @p0", account)
             If CStr(Registry.GetValue(key, "db_port", Nothing)) = "1" Then
                 Registry.LocalMachine.OpenSubKey("SOFTWARE\ipa-server", True).DeleteValue("db_port")
                 Registry.LocalMachine.OpenSubKey("SOFTWARE\ipa-server", True).DeleteValue("db_ip")

@@ -16,7 +16,7 @@ Public Class ConfigurationTests
         Return api
     End Function
 
-    Private Shared Function Sql(text As String, ParamArray values() As Object) As Long
+    Friend Shared Function Sql(text As String, ParamArray values() As Object) As Long
         Using con As New MySqlConnection("Server=127.0.0.1;Port=3306;User ID=ipatoken;Password=ipatoken;Database=ipadb")
             con.Open()
             Using cmd As New MySqlCommand(text, con)
@@ -29,7 +29,7 @@ Public Class ConfigurationTests
         End Using
     End Function
 
-    Private Shared Function Sha512(text As String) As String
+    Friend Shared Function Sha512(text As String) As String
         Using h = Security.Cryptography.SHA512.Create()
             Return String.Concat(h.ComputeHash(System.Text.Encoding.UTF8.GetBytes(text)).Select(Function(b) b.ToString("x2")))
         End Using

@@ -59,22 +59,11 @@ Public Class ConversionTests
         Assert.True(File.Exists(folder & "note.txt"))
     End Sub
 
-    Private Shared Sub WritePdf(file As String, pages As Integer)
-        Using doc As New PdfSharp.Pdf.PdfDocument()
-            For i = 1 To pages
-                Using g = PdfSharp.Drawing.XGraphics.FromPdfPage(doc.AddPage())
-                    g.DrawRectangle(PdfSharp.Drawing.XBrushes.Black, 100, 100 + i * 40, 300, 30)
-                End Using
-            Next
-            doc.Save(file)
-        End Using
-    End Sub
-
     <Fact>
     Public Sub A_pdfa_standard_that_matches_no_case_keeps_the_converted_file()
         Dim folder = NewFolder()
-        WritePdf(folder & "doc.pdf", 1)
-        WritePdf(folder & "doc_converted.pdf", 2)
+        SplittingTests.WritePdf(folder & "doc.pdf", 1)
+        SplittingTests.WritePdf(folder & "doc_converted.pdf", 2)
         Dim good = File.ReadAllBytes(folder & "doc_converted.pdf")
         Dim svc As New Service1() With {.TempPath = folder, .PDF_A_Standard = "PDF_A_4"}
 
@@ -88,7 +77,7 @@ Public Class ConversionTests
         Dim folder = NewFolder()
         Directory.CreateDirectory(folder & "in")
         Dim temp = NewFolder()
-        WritePdf(folder & "in/scan.pdf", 3)
+        SplittingTests.WritePdf(folder & "in/scan.pdf", 3)
         Dim svc As New Service1() With {.TempPath = temp, .DPIConvert2TIF = 100}
 
         svc.ConvertUPFRONTToTiff_v8(folder & "in/scan.pdf", "scan.pdf")

@@ -11,7 +11,7 @@ Public Class SplittingTests
         Return d & Path.DirectorySeparatorChar
     End Function
 
-    Private Shared Sub WritePdf(file As String, pages As Integer)
+    Friend Shared Sub WritePdf(file As String, pages As Integer)
         Using doc As New PdfDocument()
             For i = 1 To pages
                 doc.AddPage()
