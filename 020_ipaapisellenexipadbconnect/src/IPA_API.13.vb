@@ -140,6 +140,7 @@ Partial Public Class IPA_API
                 Next
             Next
             returnvalue.ResultList = resultliste
+            returnvalue.Success = True
 
         Catch ex As Exception
             returnvalue.HasError = True
@@ -197,6 +198,7 @@ Partial Public Class IPA_API
             End If
 
             returnvalue.ResultList = resultliste.Distinct.ToList()
+            returnvalue.Success = True
 
         Catch ex As Exception
             returnvalue.HasError = True

@@ -15,7 +15,7 @@ Partial Public Class IPA_API
             If Convert.ToInt32(maxdocfolder) > 1000 Then
                 'increase folder
                 usercode = (Convert.ToInt32(usercode) + 1).ToString
-                docfolders = Query("update Account set usercode = '" & usercode & "' where ID = " & AccountID & "", 2)
+                docfolders = Query("update Account set usercode = '" & usercode & "', maxdocfolder = 1 where ID = " & AccountID & "", 2)
             Else
                 docfolders = Query("update Account set maxdocfolder = " & maxdocfolder + 1 & " where ID = " & AccountID & "", 2)
             End If

@@ -30,7 +30,7 @@ Partial Public Class IPA_API
             lst = executereader("Select ID, ConfigID, OriginalFile, Hash, Processname, ScanDateTime, Tries, NextTry, ReservedByServer, Errors, Status, Priority from files_alt Where status = 'new' AND AccountID = " & AccountID & " AND ReservedByServer = '-' AND (nexttry <= CURDATE() OR (nexttry = CURDATE() AND Hour(current_timestamp) >= 7))", 1)
             ' Lösen der Probleme mit Multithreading
             If lst.Count > 0 Then
-                Dim length As Integer = 9
+                Dim length As Integer = 12
 
                 Dim counts As Integer
                 counts = CInt(lst.Count / length)
@@ -41,12 +41,12 @@ Partial Public Class IPA_API
                     Dim ifile As New objects.File_AltObject
                     ifile.ID = CInt(lst(0 + length * a))
                     ifile.OriginalFile = lst(2 + length * a)
-                    ifile.Processname = lst(3 + length * a)
-                    ifile.ScanDateTime = CDate(lst(4 + length * a))
-                    ifile.Tries = CInt(lst(5 + length * a))
-                    ifile.NextTry = CDate(lst(6 + length * a))
-                    ifile.ReservedByServer = lst(7 + length * a)
-                    ifile.Priority = CInt(lst(8 + length * a))
+                    ifile.Processname = lst(4 + length * a)
+                    ifile.ScanDateTime = CDate(lst(5 + length * a))
+                    ifile.Tries = CInt(lst(6 + length * a))
+                    ifile.NextTry = CDate(lst(7 + length * a))
+                    ifile.ReservedByServer = lst(8 + length * a)
+                    ifile.Priority = CInt(lst(11 + length * a))
                     lst2.Add(ifile)
                     a += 1
                 Next
@@ -75,12 +75,12 @@ Partial Public Class IPA_API
                 If lst.Count > 0 Then
                     returnvalue.ID = CInt(lst(0))
                     returnvalue.OriginalFile = lst(2)
-                    returnvalue.Processname = lst(3)
-                    returnvalue.ScanDateTime = CDate(lst(4))
-                    returnvalue.Tries = CInt(lst(5))
-                    returnvalue.NextTry = CDate(lst(6))
-                    returnvalue.ReservedByServer = lst(7)
-                    returnvalue.Priority = CInt(lst(8))
+                    returnvalue.Processname = lst(4)
+                    returnvalue.ScanDateTime = CDate(lst(5))
+                    returnvalue.Tries = CInt(lst(6))
+                    returnvalue.NextTry = CDate(lst(7))
+                    returnvalue.ReservedByServer = lst(8)
+                    returnvalue.Priority = CInt(lst(11))
                 End If
             End If
         End If
@@ -113,7 +113,7 @@ Partial Public Class IPA_API
                 lst = executereader("Select ID, ConfigID, OriginalFile, Hash, Processname, ScanDateTime, Tries, NextTry, ReservedByServer, Errors, Status, Priority from files_alt Where status = 'new' AND AccountID = " & AccountID & " AND ReservedByServer = '-' AND (nexttry <= CURDATE() OR (nexttry = CURDATE() AND Hour(current_timestamp) >= 7)) order by OriginalFile", 1)
                 ' Lösen der Probleme mit Multithreading
                 If lst.Count > 0 Then
-                    Dim length As Integer = 9
+                    Dim length As Integer = 12
 
                     Dim counts As Integer
                     counts = CInt(lst.Count / length)
@@ -124,12 +124,12 @@ Partial Public Class IPA_API
                         Dim ifile As New objects.File_AltObject
                         ifile.ID = CInt(lst(0 + length * a))
                         ifile.OriginalFile = lst(2 + length * a)
-                        ifile.Processname = lst(3 + length * a)
-                        ifile.ScanDateTime = CDate(lst(4 + length * a))
-                        ifile.Tries = CInt(lst(5 + length * a))
-                        ifile.NextTry = CDate(lst(6 + length * a))
-                        ifile.ReservedByServer = lst(7 + length * a)
-                        ifile.Priority = CInt(lst(8 + length * a))
+                        ifile.Processname = lst(4 + length * a)
+                        ifile.ScanDateTime = CDate(lst(5 + length * a))
+                        ifile.Tries = CInt(lst(6 + length * a))
+                        ifile.NextTry = CDate(lst(7 + length * a))
+                        ifile.ReservedByServer = lst(8 + length * a)
+                        ifile.Priority = CInt(lst(11 + length * a))
                         lst2.Add(ifile)
                         a += 1
                     Next
@@ -158,12 +158,12 @@ Partial Public Class IPA_API
                     If lst.Count > 0 Then
                         returnvalue.ID = CInt(lst(0))
                         returnvalue.OriginalFile = lst(2)
-                        returnvalue.Processname = lst(3)
-                        returnvalue.ScanDateTime = CDate(lst(4))
-                        returnvalue.Tries = CInt(lst(5))
-                        returnvalue.NextTry = CDate(lst(6))
-                        returnvalue.ReservedByServer = lst(7)
-                        returnvalue.Priority = CInt(lst(8))
+                        returnvalue.Processname = lst(4)
+                        returnvalue.ScanDateTime = CDate(lst(5))
+                        returnvalue.Tries = CInt(lst(6))
+                        returnvalue.NextTry = CDate(lst(7))
+                        returnvalue.ReservedByServer = lst(8)
+                        returnvalue.Priority = CInt(lst(11))
                     End If
                 End If
             End If

@@ -39,6 +39,7 @@ Public Function SearchInDocTextAndFilenameAktenAsResult(ByVal Suchtext As String
 
             'Textblöcke in allen erlaubten Ordners suchen!
             returnvalues.ResultList = result.Distinct.ToList
+            returnvalues.Success = True
         Catch ex As Exception
             returnvalues.HasError = True
             returnvalues.HasException = True
@@ -87,6 +88,7 @@ Public Function SearchInDocTextAndFilenameRoomAsResult(ByVal Suchtext As String)
 
             'Textblöcke in allen erlaubten Ordners suchen!
             returnvalues.ResultList = result.Distinct.ToList
+            returnvalues.Success = True
         Catch ex As Exception
             returnvalues.HasError = True
             returnvalues.HasException = True
@@ -133,6 +135,7 @@ Public Function SearchInDocTextAndFilenameBoxAsResult(ByVal Suchtext As String) 
             Next
             'Textblöcke in allen erlaubten Ordners suchen!
             returnvalues.ResultList = result.Distinct.ToList
+            returnvalues.Success = True
         Catch ex As Exception
             returnvalues.HasError = True
             returnvalues.HasException = True

@@ -347,4 +347,73 @@ Public Class IpaApiTests
         api.SetMetadataForTemplate(New TemplateMetadata_Object With {.ID = foreignRow, .TemplateID = ownTemplate, .Name = "Kunde", .Wert = "neu", .Typ = "Text"})
         Assert.Equal("fremd", CStr(db.Scalar("SELECT wert FROM templatemetadata WHERE ID = @p0", foreignRow)))
     End Sub
+
+    <Fact>
+    Public Sub SearchInDocTextAndFilenameAsResult_ReportsSuccessWithWhatItFinds()
+        Dim accountID As Integer
+        Dim api = LoggedIn(accountID)
+        ' one leaf of the user (-1) that the Akten (7), room (17) and box (11) searches all take as the account's
+        db.Run("INSERT INTO LeafData (UserId) VALUES (-1)")
+        Dim leafID = CInt(db.Scalar("SELECT MAX(Id) FROM LeafData"))
+        db.Run("INSERT INTO LeafPropertyLookup (LeafId, PropertyId, Value) VALUES (@p0, 7, @p1), (@p0, 17, @p1), (@p0, 11, @p1)", leafID, "acc:" & accountID)
+        db.Run("INSERT INTO TreeData (AccountId) VALUES (@p0)", accountID)
+        Dim treeID = CStr(db.Scalar("SELECT MAX(Id) FROM TreeData WHERE AccountId = @p0", accountID))
+        db.Run("INSERT INTO DocTreeLookup (TreeId, LeafId, Filename) VALUES (@p0, @p1, 'Pachtvertrag.pdf')", treeID, leafID)
+
+        For Each found In {api.SearchInDocTextAndFilenameAktenAsResult("Pachtvertrag"), api.SearchInDocTextAndFilenameRoomAsResult("Pachtvertrag"), api.SearchInDocTextAndFilenameBoxAsResult("Pachtvertrag")}
+            Assert.True(found.Success)
+            Assert.Equal({treeID}, found.ResultList.ToArray())
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AddFileToDocStore_AFullFolderMovesOnToTheNextFolderOnce()
+        Dim accountID As Integer
+        Dim api = LoggedIn(accountID)
+        Dim store = Path.Combine(Path.GetTempPath(), "t020store" & Guid.NewGuid().ToString("N"))
+        For Each folder In {"5", "6", "7"}
+            Directory.CreateDirectory(Path.Combine(store, folder))
+        Next
+        db.Run("INSERT INTO Account (ID, usercode, maxdocfolder, maxindocfolder) VALUES (@p0, '5', 1001, @p1)", accountID, store)
+        Dim source = Path.Combine(Path.GetTempPath(), "t020 Scan " & Guid.NewGuid().ToString("N") & ".jpg")
+        Using scan As New System.Drawing.Bitmap(40, 60)
+            scan.Save(source, System.Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        Try
+            For Each upload In {1, 2}
+                Dim stored = api.AddFileToDocStore(source, -1, -1, -1, 100, "", "Scan")
+                Assert.True(stored.Success, stored.ResultMessage & stored.ExceptionMessage)
+                Assert.Equal("6", CStr(db.Scalar("SELECT usercode FROM Doc WHERE ID = @p0", CInt(stored.ResultMessage))))
+            Next
+            Assert.Equal("6", CStr(db.Scalar("SELECT usercode FROM Account WHERE ID = @p0", accountID)))
+            Assert.Equal(2, CInt(db.Scalar("SELECT maxdocfolder FROM Account WHERE ID = @p0", accountID)))
+        Finally
+            File.Delete(source)
+            Directory.Delete(store, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GetUniqueFileForSlave_ReservesANewJobAndReadsItsColumns()
+        Dim accountID As Integer
+        Dim api = LoggedIn(accountID)
+        db.Run("INSERT INTO files_alt (ConfigID, OriginalFile, Hash, Processname, ScanDateTime, Tries, NextTry, Priority, AccountID) VALUES " &
+               "(3, '/scan/b.pdf', 'h1', 'OCR', '2024-05-06 07:08:09', 2, NOW() - INTERVAL 1 DAY, 4, @p0), " &
+               "(3, '/scan/a.pdf', 'h2', 'Split', '2024-05-07 07:08:09', 1, NOW() - INTERVAL 1 DAY, 6, @p0)", accountID)
+
+        Dim job = api.GetUniqueFileForSlave("srv-one")
+        Assert.Equal("/scan/b.pdf", job.OriginalFile)
+        Assert.Equal("OCR", job.Processname)
+        Assert.Equal(New Date(2024, 5, 6, 7, 8, 9), job.ScanDateTime)
+        Assert.Equal(2, job.Tries)
+        Assert.Equal("srv-one", job.ReservedByServer)
+        Assert.Equal(4, job.Priority)
+
+        Dim sorted = api.GetUniqueFileForSlaveSortedByName("srv-two")
+        Assert.Equal("/scan/a.pdf", sorted.OriginalFile)
+        Assert.Equal("Split", sorted.Processname)
+        Assert.Equal(1, sorted.Tries)
+        Assert.Equal("srv-two", sorted.ReservedByServer)
+        Assert.Equal(6, sorted.Priority)
+    End Sub
 End Class
