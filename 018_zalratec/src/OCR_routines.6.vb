@@ -52,7 +52,9 @@ Partial Public Class OCR_routines
                 End If
                 gdpdf.CloseDocument()
 
-                If DeleteOrgFile = True Then
+                If status <> GdPictureStatus.OK Then
+                    olsm.HasError = True
+                ElseIf DeleteOrgFile = True Then
                     File.Delete(FileToProcess)
                     File.Copy(FileToProcess & ".t", FileToProcess)
                     File.Delete(FileToProcess & ".t")

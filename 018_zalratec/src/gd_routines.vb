@@ -1302,13 +1302,15 @@ _Exit:
                 result.ResultMessages.Add("Oldfile " & sourceFile & " replaced by ")
                 result.ResultMessages.Add("Newfile " & targetFile)
                 'Die extrahierten Seiten sollen nun aus dem Quellfile gelöscht werden -> sonst Dopplung
-                Dim result2 = DeletePagesFromTif(FileToProcess, pageList)
-                If result2.HasError Or result2.HasException Then
-                    result.ResultMessages.Add("Extracted pages could not be deleted from FileToProcess - this leads to doubles of Pages. Message of deletion " & result2.ResultMessage & ", Exception information : " & result2.ExceptionMessage)
-                ElseIf result2.Success Then
-                    result.ResultMessages.Add("Extracted pages deleted from FileToProcess to avoid Doubled Pages")
+                If result.Success Then
+                    Dim result2 = DeletePagesFromTif(FileToProcess, pageList)
+                    If result2.HasError Or result2.HasException Then
+                        result.ResultMessages.Add("Extracted pages could not be deleted from FileToProcess - this leads to doubles of Pages. Message of deletion " & result2.ResultMessage & ", Exception information : " & result2.ExceptionMessage)
+                    ElseIf result2.Success Then
+                        result.ResultMessages.Add("Extracted pages deleted from FileToProcess to avoid Doubled Pages")
+                    End If
+                    result.ResultMessages.Add("Extracted Newfile now contains just the selected pages")
                 End If
-                result.ResultMessages.Add("Extracted Newfile now contains just the selected pages")
             End If
         Catch ex As Exception
             result.HasException = True

@@ -211,11 +211,12 @@ Partial Public Class OCR_routines
         'GET THE DOCUMENT RESOLUTION AND CONVERT IF NEEDED
         Try
 
-            If System.IO.Path.GetExtension(FileToProcess).ToLower = ".tiff" Then
+            If System.IO.Path.GetExtension(FileToProcess).ToLower = ".pdf" Then
 
-                Dim targetTiff = System.IO.Path.GetTempPath
-                System.IO.File.Copy(FileToProcess, targetTiff)
+                Dim targetTiff = System.IO.Path.GetTempFileName
+                System.IO.File.Copy(FileToProcess, targetTiff, True)
                 If gd_routines.ConvertPdfToTif(targetTiff, "").Success = True Then
+                    System.IO.File.Delete(targetTiff)
                     FileToProcess = System.IO.Path.ChangeExtension(targetTiff, ".tif")
                     _procGdpi = True
                 Else

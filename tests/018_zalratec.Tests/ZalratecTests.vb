@@ -132,4 +132,55 @@ Public Class ZalratecTests
         Assert.Contains("HELLO WORLD 2024", r.Result)
         Assert.Contains("Sehr geehrte Damen", r.Result)
     End Sub
+
+    <Fact>
+    Public Sub OcrOfPdf_WhoseResultCannotBeSaved_KeepsTheOriginal()
+        Dim pdf = TextPdf("scan", "already searchable")
+        Directory.CreateDirectory(pdf & ".t")   ' a folder where the temporary result would go
+
+        Dim r = OCR_routines.OcrImagePDF(pdf, "", "eng", "", 300, True)
+
+        Assert.False(r.Success)
+        Assert.True(File.Exists(pdf))
+    End Sub
+
+    <Fact>
+    Public Sub PageExtraction_ThatFails_LeavesTheSourceWhole()
+        Dim pdf = TextPdf("twopages", New String("x"c, 162 * 75))
+        Assert.True(gd_routines.ConvertPdfToTif(pdf).Success)
+        Dim tif = Path.ChangeExtension(pdf, ".tif")
+
+        Dim r = gd_routines.ExtractPagesFromTifToNewTif(tif, New List(Of Integer) From {0, 5})   ' there is no sixth page
+
+        Assert.False(r.Success)
+        Using im As New GdPicture14.GdPictureImaging
+            Dim id = im.CreateGdPictureImageFromFile(tif)
+            Assert.Equal(2, im.GetPageCount(id))
+            im.ReleaseGdPictureImage(id)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlankCheck_OfPdfAndTiff_TellsBlankFromWrittenArea()
+        Dim pdf = TextPdf("written", New String("W"c, 162 * 20))   ' 20 full lines
+        Dim tiff = Path.Combine(_dir, "blank.tiff")
+        File.Copy(Page("blank", 1200, 900, 60), tiff)
+
+        Assert.Equal("IMAGE IN TARGET AREA NOT BLANK", OCR_routines.CheckIfRoiOfImageIsBlank(pdf, 1, 0, 0, 8, 3, 99).Result)
+        Assert.Equal("IMAGE IN TARGET AREA BLANK", OCR_routines.CheckIfRoiOfImageIsBlank(tiff, 1, 0, 0, 3, 1, 99).Result)
+    End Sub
+
+    <Fact>
+    Public Sub Fingerprint_OfAFileThatGivesNoImage_IsNotReportedAsAdded()
+        Dim db = Path.Combine(_dir, "fingerprints.db")
+        Dim png = Path.Combine(_dir, "scan.png")
+        Using b As New Bitmap(200, 200)
+            b.Save(png, ImageFormat.Png)
+        End Using
+
+        Dim r = zalratec.TemplateMananger.TemplateManagerRoutines.CreateNewFingerprint(db, png, "Rechnung")
+
+        Assert.False(r.Success)
+        Assert.False(File.Exists(db))
+    End Sub
 End Class

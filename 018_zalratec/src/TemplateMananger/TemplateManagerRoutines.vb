@@ -79,6 +79,7 @@ Public Class TemplateManagerRoutines
         End If
 
         oGdPictureImaging.Dispose()
+        oGdPictureImaging = New GdPicture14.GdPictureImaging()
 
         Return output
     End Function
@@ -123,17 +124,20 @@ Public Class TemplateManagerRoutines
 
             oGdPictureImaging.TiffCloseMultiPageFile(tmpImage)
             oGdPictureImaging.ReleaseGdPictureImage(tmpImage)
-            oGdPictureImaging.ADRSaveTemplateConfig(_db)
+            If output.HasError = False Then
+                oGdPictureImaging.ADRSaveTemplateConfig(_db)
 
-            output.Success = True
-            output.HasError = False
-            output.ResultMessage = "Add new Fingerprint Template to DB done"
+                output.Success = True
+                output.HasError = False
+                output.ResultMessage = "Add new Fingerprint Template to DB done"
+            End If
         Catch ex As Exception
             output.HasException = True
             output.ExceptionMessage = ex.Message
         End Try
 
         oGdPictureImaging.Dispose()
+        oGdPictureImaging = New GdPicture14.GdPictureImaging()
 
         Return output
     End Function
@@ -218,17 +222,20 @@ Public Class TemplateManagerRoutines
 
             oGdPictureImaging.TiffCloseMultiPageFile(tmpImage)
             oGdPictureImaging.ReleaseGdPictureImage(tmpImage)
-            oGdPictureImaging.ADRSaveTemplateConfig(_db)
+            If output.HasError = False Then
+                oGdPictureImaging.ADRSaveTemplateConfig(_db)
 
-            output.Success = True
-            output.HasError = False
-            output.ResultMessage = "Adding TS Template to Image DB done"
+                output.Success = True
+                output.HasError = False
+                output.ResultMessage = "Adding TS Template to Image DB done"
+            End If
         Catch ex As Exception
             output.HasException = True
             output.ExceptionMessage = ex.Message
         End Try
 
         oGdPictureImaging.Dispose()
+        oGdPictureImaging = New GdPicture14.GdPictureImaging()
 
         Return output
     End Function
@@ -336,17 +343,20 @@ Public Class TemplateManagerRoutines
             oGdPictureImaging.ReleaseGdPictureImage(tmpImage)
             oGdPictureImaging.ReleaseGdPictureImage(tmpImageArea)
 
-            oGdPictureImaging.ADRSaveTemplateConfig(_db)
+            If output.HasError = False Then
+                oGdPictureImaging.ADRSaveTemplateConfig(_db)
 
-            output.Success = True
-            output.HasError = False
-            output.ResultMessage = "Image added to Fingerprint"
+                output.Success = True
+                output.HasError = False
+                output.ResultMessage = "Image added to Fingerprint"
+            End If
         Catch ex As Exception
             output.HasException = True
             output.ExceptionMessage = ex.Message
         End Try
 
         oGdPictureImaging.Dispose()
+        oGdPictureImaging = New GdPicture14.GdPictureImaging()
 
         Return output
     End Function
