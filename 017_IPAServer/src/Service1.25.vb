@@ -49,7 +49,8 @@ Partial Public Class Service1
                             FilenameToStoreBack = Path.ChangeExtension(FilenameToStoreBack, StringDecoder.DecodeString("", 60706))
 
                         Else
-                            Logging("Nothing done, since pdf has been placed into same folder and overwrite original is enabled; can't rename to: " & Path.GetFileNameWithoutExtension(FilenameToStoreBack) & StringDecoder.DecodeString("", 60706), StringDecoder.DecodeString("ȼȹȿȺȳȧǸȻȸȳȿȼȶȥǵȳȼȿȥȰȸȰǸȷȿȸȦȱȥȻǸȺȼȼȧȹȺȵȰȵȰȿȺǸȰȹȿȥȰȹȷȶȥȸȰȼȺȾȸȼȾȦȺȵȹȸȦ", 57801), System.Reflection.MethodBase.GetCurrentMethod().Name)
+                            Logging("Nothing done, since pdf has been placed into same folder and overwrite original is enabled; can't rename to: " & Path.GetFileNameWithoutExtension(SourceFile) & StringDecoder.DecodeString("", 60706), StringDecoder.DecodeString("ȼȹȿȺȳȧǸȻȸȳȿȼȶȥǵȳȼȿȥȰȸȰǸȷȿȸȦȱȥȻǸȺȼȼȧȹȺȵȰȵȰȿȺǸȰȹȿȥȰȹȷȶȥȸȰȼȺȾȸȼȾȦȺȵȹȸȦ", 57801), System.Reflection.MethodBase.GetCurrentMethod().Name)
+                            FilenameToStoreBack = ""
                         End If
 
                     Case "GIF", "JPG"

@@ -135,7 +135,7 @@ Partial Public Class Service1
                 If OU = Nothing Then OU = Array.Find(stmy, Function(s) s.StartsWith("CN"))
 
                 'Test, ob der Benutzeraccount deaktiviert wurde:
-                result = GetObject("LDAP://ldap.example/OU=" & OU.Substring(3) & "," & strAccount & ",DC=example,DC=local", Nothing).IsAccountDisabled
+                result = GetObject("LDAP://ldap.example/CN=" & strAccount & "," & OU & ",DC=example,DC=local", Nothing).IsAccountDisabled
                 Logging("IsAccountDisabled: strDomain= " & strDomain & " strAccount=" & strAccount & " Result is: " & result, "Information", System.Reflection.MethodBase.GetCurrentMethod().Name)
                 Exit While
             End While

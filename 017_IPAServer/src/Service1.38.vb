@@ -49,8 +49,6 @@ Partial Public Class Service1
                                         ZE7IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone7left, OCRZone7top, OCRZone7width, OCRZone7height, OCRZone7Language, IPDFPageNumber, OCRZone7DeleteBlanks, OCRZone7CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE7IsJobSplitterText, ZE7IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
                                     If Zone6IsJobSplitter Then
@@ -58,8 +56,6 @@ Partial Public Class Service1
                                         ZE6IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone6left, OCRZone6top, OCRZone6width, OCRZone6height, OCRZone6Language, IPDFPageNumber, OCRZone6DeleteBlanks, OCRZone6CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE6IsJobSplitterText, ZE6IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
                                     If Zone5IsJobSplitter Then
@@ -67,8 +63,6 @@ Partial Public Class Service1
                                         ZE5IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone5left, OCRZone5top, OCRZone5width, OCRZone5height, OCRZone5Language, IPDFPageNumber, OCRZone5DeleteBlanks, OCRZone5CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE5IsJobSplitterText, ZE5IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
                                     If Zone4IsJobSplitter Then
@@ -76,8 +70,6 @@ Partial Public Class Service1
                                         ZE4IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone4left, OCRZone4top, OCRZone4width, OCRZone4height, OCRZone4Language, IPDFPageNumber, OCRZone4DeleteBlanks, OCRZone4CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE4IsJobSplitterText, ZE4IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
                                     If Zone3IsJobSplitter Then
@@ -85,8 +77,6 @@ Partial Public Class Service1
                                         ZE3IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone3left, OCRZone3top, OCRZone3width, OCRZone3height, OCRZone3Language, IPDFPageNumber, OCRZone3DeleteBlanks, OCRZone3CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE3IsJobSplitterText, ZE3IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
                                     If Zone2IsJobSplitter Then
@@ -94,8 +84,6 @@ Partial Public Class Service1
                                         ZE2IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone2left, OCRZone2top, OCRZone2width, OCRZone2height, OCRZone2Language, IPDFPageNumber, OCRZone2DeleteBlanks, OCRZone2CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE2IsJobSplitterText, ZE2IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
                                     If Zone1IsJobSplitter Then
@@ -103,8 +91,6 @@ Partial Public Class Service1
                                         ZE1IsJobSplitterText = GetOCRZoneText(Importfilename, OCRZone1left, OCRZone1top, OCRZone1width, OCRZone1height, OCRZone1Language, IPDFPageNumber, OCRZone1DeleteBlanks, OCRZone1CharacterReplace, "").Replace(" ", "")
                                         If RegexMatch(ZE1IsJobSplitterText, ZE1IsJobSplitterValue, True) = True Then
                                             bPageExceeded = True
-                                        Else
-                                            bPageExceeded = False
                                         End If
                                     End If
 
@@ -204,6 +190,9 @@ Partial Public Class Service1
                         End If
                     Else
                         Logging("gdImportPdfreader.LoadFromFile Failed", conErrorsOnly, System.Reflection.MethodBase.GetCurrentMethod.Name)
+                        gdImportPdfreader.Dispose()
+                        gdPdfWriter.Dispose()
+                        Return
                     End If
                     gdImportPdfreader.Dispose()
                     gdPdfWriter.Dispose()

@@ -81,8 +81,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult7, ZE7IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
                                 If Zone6IsJobSplitter Then
@@ -93,8 +91,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult6, ZE6IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
                                 If Zone5IsJobSplitter Then
@@ -105,8 +101,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult5, ZE5IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
                                 If Zone4IsJobSplitter Then
@@ -117,8 +111,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult4, ZE4IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
                                 If Zone3IsJobSplitter Then
@@ -129,8 +121,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult3, ZE3IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
                                 If Zone2IsJobSplitter Then
@@ -141,8 +131,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult2, ZE2IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
 
@@ -154,8 +142,6 @@ Partial Public Class Service1
                                     End If
                                     If RegexMatch(ocrresult1, ZE1IsJobSplitterValue, True) = True Then
                                         JobSplitter = True
-                                    Else
-                                        JobSplitter = False
                                     End If
                                 End If
                                 If JobSplitter Then

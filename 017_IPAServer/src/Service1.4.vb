@@ -75,7 +75,7 @@ Partial Public Class Service1
             End If
 
             If File.Exists(AppPath & "\ipa.dbc") Then
-                Dim tmp() As String = File.ReadAllText(AppPath & "\ipa.dbc").Split(vbCrLf)
+                Dim tmp() As String = File.ReadAllText(AppPath & "\ipa.dbc").Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
                 If tmp.Length = 2 Then
                     My.Computer.Registry.LocalMachine.CreateSubKey("SOFTWARE\dorvirio")
                     My.Computer.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\dorvirio", "Key1", tmp(0))

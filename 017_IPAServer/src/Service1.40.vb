@@ -47,16 +47,16 @@ Partial Public Class Service1
                                             GdPicCloneID = myGdPictureImaging.CreateClonedGdPictureImage(imageID)
                                             GdPicst = myGdPictureImaging.TiffSaveAsMultiPageFile(GdPicCloneID, ExportFilename, tifCompression)
                                             Logging("Created: " & Path.GetDirectoryName(Importfilename) & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tif", CurrentStatusName, System.Reflection.MethodBase.GetCurrentMethod().Name)
-                                            My.Computer.FileSystem.CopyFile(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & ".tif", TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tif", True)
-                                            Logging("Copied " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & ".tif to " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tif", CurrentStatusName, System.Reflection.MethodBase.GetCurrentMethod().Name)
+                                            My.Computer.FileSystem.CopyFile(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & ".tmp", TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tmp", True)
+                                            Logging("Copied " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & ".tmp to " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tmp", CurrentStatusName, System.Reflection.MethodBase.GetCurrentMethod().Name)
                                             If File.Exists(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename.ToLower) & ".pdf") Then
                                                 My.Computer.FileSystem.CopyFile(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & ".pdf", TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".pdf", True)
                                                 Logging("Copied " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & ".pdf to " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".pdf", CurrentStatusName, System.Reflection.MethodBase.GetCurrentMethod().Name)
                                             End If
-                                            Dim A1 As String = My.Computer.FileSystem.ReadAllText(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tif")
+                                            Dim A1 As String = My.Computer.FileSystem.ReadAllText(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tmp")
                                             A1 = Path.GetDirectoryName(A1) & "\" & Path.GetFileNameWithoutExtension(A1) & "_c_" & Split & Path.GetExtension(A1)
                                             Logging("Content: " & A1, CurrentStatusName, System.Reflection.MethodBase.GetCurrentMethod().Name)
-                                            My.Computer.FileSystem.WriteAllText(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tif", A1, False)
+                                            My.Computer.FileSystem.WriteAllText(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & ".tmp", A1, False)
                                             If File.Exists(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_r.tsd") Then
                                                 My.Computer.FileSystem.CopyFile(TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_r.tsd", TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & "_r.tsd", True)
                                                 Logging("Copied " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_r.tsd to " & TempPath & "\" & Path.GetFileNameWithoutExtension(Importfilename) & "_c_" & Split & "_r.tsd", CurrentStatusName, System.Reflection.MethodBase.GetCurrentMethod().Name)
@@ -79,7 +79,11 @@ Partial Public Class Service1
                             Exit Sub
                         End If
                         myGdPictureImaging.ReleaseGdPictureImage(imageID)
+                    Else
+                        Exit Sub
                     End If
+                Else
+                    Exit Sub
                 End If
 
                 If DeleteSource = True Then

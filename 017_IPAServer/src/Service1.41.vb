@@ -86,13 +86,16 @@ Partial Public Class Service1
                             _gdPicturePDF.CloseDocument()
                         Else
                             Logging("Could not load PDF file Step 2.5: " + Importfilename, GlobalVars.Application_Name, System.Reflection.MethodBase.GetCurrentMethod().Name)
+                            Exit Sub
                         End If
                     Else
                         Logging("CurrentNumberOfPages is less than '0'", GlobalVars.Application_Name, System.Reflection.MethodBase.GetCurrentMethod().Name)
+                        Exit Sub
                     End If
 
                 Else
                     Logging("FixedPageSplittingValue:", GlobalVars.Application_Name, System.Reflection.MethodBase.GetCurrentMethod().Name)
+                    Exit Sub
                 End If
 
                 If DeleteSource = True Then

@@ -5,7 +5,7 @@ Imports System.Drawing
 Public Class BlankPageTests
 
     ' A TIFF of the pages of a PDF: "" is a blank page, any other entry a page with a black bar.
-    Private Shared Sub ScannedTiff(file As String, ParamArray pages As String())
+    Friend Shared Sub ScannedTiff(file As String, ParamArray pages As String())
         Dim pdf = file & ".pdf"
         Using doc As New PdfSharp.Pdf.PdfDocument()
             For Each p In pages

@@ -138,4 +138,19 @@ Public Class ServiceTests
         Assert.Equal("%PDF-1.4 one", File.ReadAllText(saved(0)))
         Assert.Equal("%PDF-1.4 two", File.ReadAllText(saved(1)))
     End Sub
+
+    <Fact>
+    Public Sub A_png_result_of_a_file_in_the_watched_folder_leaves_the_previous_files_name_alone()
+        Dim watch = NewFolder()
+        Dim temp = NewFolder() & Path.DirectorySeparatorChar
+        File.WriteAllText(Path.Combine(watch, "earlier.png"), "earlier result")
+        File.WriteAllText(temp & "scan.tmp", Path.Combine(watch, "scan.tif"))
+        File.WriteAllText(temp & "scan", "png of scan")
+        Dim svc As New Service1() With {.TempPath = temp, .FilenameToStoreBack = "earlier.png", .OverwriteExisting = True}
+        GetType(Service1).GetField("FolderToWatch", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(svc, watch)
+
+        svc.WriteBack("scan", "PNG")
+
+        Assert.Equal("earlier result", File.ReadAllText(Path.Combine(watch, "earlier.png")))
+    End Sub
 End Class

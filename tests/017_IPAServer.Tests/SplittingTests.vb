@@ -52,4 +52,78 @@ Public Class SplittingTests
 
         Assert.False(File.Exists(temp & "single_p0001.pdf"))
     End Sub
+
+    <Fact>
+    Public Sub A_pdf_that_cannot_be_loaded_is_not_deleted()
+        Dim temp = NewTemp()
+        File.WriteAllText(temp & "broken.pdf", "not a pdf")
+        File.WriteAllText(temp & "pdf/broken.xml", "/in/box/broken.pdf")
+        Dim svc As New Service1() With {.TempPath = temp, .FixedPageSplittingValue = 2, .DeleteSource = True}
+
+        svc.FixedPageSplittingPDFSub("broken.pdf")
+
+        Assert.True(File.Exists(temp & "broken.pdf"))
+        Assert.True(File.Exists(temp & "pdf/broken.xml"))
+    End Sub
+
+    Private Shared Function FrameCount(tif As String) As Integer
+        Using img = System.Drawing.Image.FromFile(tif)
+            Return img.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub A_three_page_tiff_is_split_into_two_parts_with_their_pointer_files()
+        Dim temp = NewTemp()
+        BlankPageTests.ScannedTiff(temp & "scan.tif", "page 1", "page 2", "page 3")
+        File.WriteAllText(temp & "scan.tmp", "/in/box/scan.tif")
+        Dim svc As New Service1() With {.TempPath = temp, .FixedPageSplittingValue = 2}
+
+        svc.FixedPageSplittingSub("scan.tif")
+
+        Assert.True(FrameCount(temp & "scan_c_0002.tif") > 0)
+        Assert.Equal("/in/box/scan_c_0001.tif", File.ReadAllText(temp & "scan_c_0001.tmp").Replace("\", "/"))
+        Assert.Equal("/in/box/scan_c_0002.tif", File.ReadAllText(temp & "scan_c_0002.tmp").Replace("\", "/"))
+    End Sub
+
+    <Fact>
+    Public Sub A_tiff_that_cannot_be_loaded_is_not_deleted()
+        Dim temp = NewTemp()
+        File.WriteAllText(temp & "broken.tif", "not a tiff")
+        Dim svc As New Service1() With {.TempPath = temp, .FixedPageSplittingValue = 2, .DeleteSource = True}
+
+        svc.FixedPageSplittingSub("broken.tif")
+
+        Assert.True(File.Exists(temp & "broken.tif"))
+    End Sub
+
+    ' Zone 2 splits on any text, zone 1 only on "NEVER": zone 1 is checked after zone 2.
+    <Fact>
+    Public Sub A_pdf_that_cannot_be_loaded_is_not_deleted_by_the_text_splitting()
+        Dim temp = NewTemp()
+        Directory.CreateDirectory(temp & "task")
+        File.WriteAllText(temp & "broken.pdf", "not a pdf")
+        File.WriteAllText(temp & "task/broken.txt", "/in/box/broken.pdf")
+        Dim svc As New Service1() With {.TempPath = temp, .DeleteSource = True}
+
+        svc.TextPageSplittingPDFSub("broken.pdf")
+
+        Assert.True(File.Exists(temp & "broken.pdf"))
+        Assert.True(File.Exists(temp & "task/broken.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub A_pdf_is_split_where_an_earlier_zone_matches_and_a_later_one_does_not()
+        Dim temp = NewTemp()
+        Directory.CreateDirectory(temp & "task")
+        WritePdf(temp & "doc.pdf", 2)
+        File.WriteAllText(temp & "task/doc.txt", "/in/box/doc.pdf")
+        Dim svc As New Service1() With {.TempPath = temp,
+            .Zone2IsJobSplitter = True, .ZE2IsJobSplitterValue = ".*", .Zone1IsJobSplitter = True, .ZE1IsJobSplitterValue = "NEVER"}
+
+        svc.TextPageSplittingPDFSub("doc.pdf")
+
+        Assert.Equal(1, PageCount(temp & "doc_skip0002.pdf"))
+        Assert.Equal(1, PageCount(temp & "doc_skip0003.pdf"))
+    End Sub
 End Class
