@@ -102,8 +102,9 @@ Partial Class Service1
                     OutputDirectoryForAttachments = c.folder
 
                     If SaveAttachmentsInSeperateFolder = True Then
-                        If SaveAttachmentsInSeperateFolderName = "" Then SaveAttachmentsInSeperateFolderName = Subject
-                        OutputDirectoryForAttachments = OutputDirectoryForAttachments & "\" & DeleteForbiddenChars(ExchangeVariables(SaveAttachmentsInSeperateFolderName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", From, Empfaenger, Subject, ""))
+                        Dim SubfolderName As String = SaveAttachmentsInSeperateFolderName
+                        If SubfolderName = "" Then SubfolderName = Subject
+                        OutputDirectoryForAttachments = OutputDirectoryForAttachments & "\" & DeleteForbiddenChars(ExchangeVariables(SubfolderName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", From, Empfaenger, Subject, ""))
                         If Not Directory.Exists(OutputDirectoryForAttachments) Then Directory.CreateDirectory(OutputDirectoryForAttachments)
                     End If
 

@@ -48,8 +48,8 @@ Partial Public Class Service1
                 Logging("Checking against: " + strvar, "CTRmRKQEQ4QQn", System.Reflection.MethodBase.GetCurrentMethod().Name)
                 While (Not DBSweeperReader.EndOfStream)
                     Dim dbrowelements() As String = DBSweeperReader.ReadLine().Split(",")
-                    Logging("Splitting [" + dbrowelements(0) + "] and [" + dbrowelements(1), "CTRmRKQEQ4QQn", System.Reflection.MethodBase.GetCurrentMethod().Name)
                     Try
+                        Logging("Splitting [" + dbrowelements(0) + "] and [" + dbrowelements(1), "CTRmRKQEQ4QQn", System.Reflection.MethodBase.GetCurrentMethod().Name)
                         If String.Equals(dbrowelements(0), strvar) Then
                             strValueToReturn = dbrowelements(1)
                             Logging("Match Found as: " + strValueToReturn, "CTRmRKQEQ4QQn", System.Reflection.MethodBase.GetCurrentMethod().Name)
@@ -63,7 +63,7 @@ Partial Public Class Service1
             Logging("Ending with exchanged value as: " + strValueToReturn, "CTRmRKQEQ4QQn", System.Reflection.MethodBase.GetCurrentMethod().Name)
         Catch ex As Exception
             Logging("ERROR WHILE RETRIEVING DATA FROM EXCHANGER DB --> " + ex.Message, "nQFNIIqMR0QPJE1R15CQVCSMPL1KKMCREU1Q4Q1EQ0UIUX1", System.Reflection.MethodBase.GetCurrentMethod().Name)
-            Return strvar
+            Return strValueToReturn
         End Try
         If strValueToReturn <> "" Then
             Return strValueToReturn

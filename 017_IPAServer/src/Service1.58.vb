@@ -29,13 +29,13 @@ Partial Public Class Service1
                     Dim sftp_result_folders As logging.OperationalResult(Of String) = FTPs.CreateFoldersWithChildren(destination_file_path)
                     function_result.ResultMessages.Add("UploadFile sftp_result_folders Success: " & sftp_result_folders.Success & " | HasError: " & sftp_result_folders.HasError & " | HasException: " & sftp_result_folders.HasException & " | ExceptionMessage : " & sftp_result_folders.ExceptionMessage)
                     Dim b_result_folders As New logging.OperationalResult(Of String)
-                    If Not sftp_result_folders.Result Then
+                    If Not sftp_result_folders.Success Then
                         b_result_folders = FTPs.CreateFoldersWithChildren(destination_file_path)
                         function_result.ResultMessages.Add("UploadFilesToFTP - sftp_result_folders: = " & b_result_folders.Success & " | HasError: " & b_result_folders.HasError & " | HasException: " & b_result_folders.HasException & " | ExceptionMessage : " & b_result_folders.ExceptionMessage)
                         If b_result_folders.HasException Then
                             FTPs = New garnodex.FtpServer.FtpServer(ftp_username, ftp_UserEncrypted, ftp_ServerAddress)
                             sftp_result_folders = FTPs.CreateFoldersWithChildren(destination_file_path)
-                            If Not sftp_result_folders.Result Then
+                            If Not sftp_result_folders.Success Then
                                 b_result_folders = FTPs.CreateFoldersWithChildren(destination_file_path)
                                 function_result.ResultMessages.Add("UploadFilesToFTP - sftp_result_folders = " & b_result_folders.Success & " | HasError: " & b_result_folders.HasError & " | HasException: " & b_result_folders.HasException & " | ExceptionMessage : " & b_result_folders.ExceptionMessage)
                             End If
@@ -44,7 +44,7 @@ Partial Public Class Service1
 
                     Dim b_result_file_exists As logging.OperationalResult(Of String) = FTPs.FileExist(file_name, destination_file_path)
                     function_result.ResultMessages.Add("UploadFilesToFTP - target file exists= " & b_result_file_exists.Success & " | HasError: " & b_result_file_exists.HasError & " | HasException: " & b_result_file_exists.HasException & " | ExceptionMessage : " & b_result_file_exists.ExceptionMessage)
-                    If Not b_result_file_exists.Result Then
+                    If Not CBool(b_result_file_exists.Result) Then
                         ftp_result = FTPs.UploadFile(source_file_path, destination_file_path & "\" & file_name)
                         function_result.ResultMessages.Add("UploadFilesToFTP ftp_result = " & ftp_result.Success & " | HasError: " & ftp_result.HasError & " | HasException: " & ftp_result.HasException & " | ExceptionMessage : " & ftp_result.ExceptionMessage)
                         If System.IO.File.Exists(Path.GetDirectoryName(source_file_path) & "\" & Path.GetFileNameWithoutExtension(source_file_path) & MetafileExtension) Then

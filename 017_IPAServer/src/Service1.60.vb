@@ -149,6 +149,7 @@ Partial Public Class Service1
                     Catch ex As Exception
                         Logging("Fehler beim Speichern des temporären XML: " & ex.Message, ptLogLevel.ll_error, MethodBase.GetCurrentMethod.Name)
                     End Try
+                    metadatenNode.RemoveChild(dokumentenArt)
                 Else
                     Logging("Kein 'Metadaten'-Knoten im XML gefunden!", ptLogLevel.ll_error, MethodBase.GetCurrentMethod.Name)
                 End If

@@ -173,11 +173,11 @@ Partial Public Class Service1
                 Case Else : Return Nothing
             End Select
 
-            ' 4. ProfileID suchen
+            ' 4. CustomizationID suchen
             Dim profileID As String = Nothing
             If targetSyntax.StartsWith("BT-DE-") Then
                 profileID = doc.Descendants().
-                        Where(Function(e) e.Name.LocalName = "ProfileID").
+                        Where(Function(e) e.Name.LocalName = "CustomizationID").
                         Select(Function(e) e.Value).
                         FirstOrDefault()
             ElseIf targetSyntax = "BT-CII-" Then

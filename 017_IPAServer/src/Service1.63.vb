@@ -401,16 +401,16 @@ Partial Public Class Service1
                             Else
                                 If Not String.IsNullOrEmpty(aktuellerKunde) Then
                                     File.Copy(emlPathname, aktuellerKunde & "\" & originalFileName)
-                                End If
 
-                                If System.IO.File.Exists(emlPathname) = True Then
-                                    System.IO.File.Delete(emlPathname)
-                                End If
-                                If System.IO.File.Exists(fullMSGpathname) = True Then System.IO.File.Delete(fullMSGpathname)
+                                    If System.IO.File.Exists(emlPathname) = True Then
+                                        System.IO.File.Delete(emlPathname)
+                                    End If
+                                    If System.IO.File.Exists(fullMSGpathname) = True Then System.IO.File.Delete(fullMSGpathname)
 
-                                For Each f In EmbeddedEMLFiles
-                                    If System.IO.File.Exists(f) = True Then System.IO.File.Delete(f)
-                                Next
+                                    For Each f In EmbeddedEMLFiles
+                                        If System.IO.File.Exists(f) = True Then System.IO.File.Delete(f)
+                                    Next
+                                End If
                             End If
 
                             If sendDMSdokuDA.Success Then

@@ -398,11 +398,12 @@ Partial Public Class Service1
                             Try
                                 If HasAttachments = True Then
 
-                                    If AttachmentName = "" Then
-                                        AttachmentName = AttachmentType
+                                    Dim subfolderName As String = AttachmentName
+                                    If subfolderName = "" Then
+                                        subfolderName = AttachmentType
                                     End If
-                                    Dim filenameLogic_In_AS_EMM As String = ExchangeVariables(AttachmentName, , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , Cc, empfänger_emm, AttachmentType)
-                                    filenamein = filenamein & "\" & DeleteForbiddenChars(filenameLogic_In_AS_EMM).Get(">", "")
+                                    Dim filenameLogic_In_AS_EMM As String = ExchangeVariables(subfolderName, , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , , Cc, empfänger_emm, AttachmentType)
+                                    filenamein = filenamein & "\" & DeleteForbiddenChars(filenameLogic_In_AS_EMM).Replace(">", "")
 
                                     If filenamein.Length > 254 Then filenamein = filenamein.Substring(0, 254)
                                     If IO.Directory.Exists(filenamein) = False Then

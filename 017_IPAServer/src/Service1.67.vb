@@ -80,7 +80,7 @@ Partial Public Class Service1
             If Not Directory.Exists(AppPath & StringDecoder.DecodeString("", 63685)) Then
                 Directory.CreateDirectory(AppPath & StringDecoder.DecodeString("", 63685))
             End If
-            Move(FilePath, AppPath & StringDecoder.DecodeString("", 62908) & GetFileName(FilePath)) 'XML wieder ins Verzeichnis schieben um es spaeter zu senden
+            If Exists(FilePath) Then My.Computer.FileSystem.MoveFile(FilePath, AppPath & StringDecoder.DecodeString("", 62908) & GetFileName(FilePath), True) 'XML wieder ins Verzeichnis schieben um es spaeter zu senden
             WriteAllText(AppPath & StringDecoder.DecodeString("", 63336) & GetFileNameWithoutExtension(FilePath) & StringDecoder.DecodeString("", 60130), FileContent)
         End Try
 

@@ -11,7 +11,7 @@ Public Class ConnectorTests
         End Using
     End Function
 
-    Private Shared Function UploadedBy(overwrite As Boolean) As String
+    Private Shared Function UploadedBy(overwrite As Boolean, Optional server As String = "127.0.0.1") As String
         Dim temp = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
         Directory.CreateDirectory(temp)
         Using doc As New PdfDocument()
@@ -20,7 +20,7 @@ Public Class ConnectorTests
         End Using
         Dim folder = "ipa017_" & Guid.NewGuid().ToString("N")
         Dim svc As New Service1() With {.TempPath = temp, .SourceFileWhenProcessStarts = "/in/box/Rechnung.pdf", .Org_Filename = "Rechnung.pdf", .ocrActive = False,
-            .ftp_enabled = True, .ftp_ServerAddress = "127.0.0.1", .ftp_username = "garnodex", .ftp_UserEncrypted = "garnodex_test",
+            .ftp_enabled = True, .ftp_ServerAddress = server, .ftp_username = "garnodex", .ftp_UserEncrypted = "garnodex_test",
             .ftp_foldername = folder, .ftp_filename = "<TheFilename>_<barcode1>", .BC1Value = "4711", .ftp_OverwriteIfExists = overwrite}
         Dim expected = File.ReadAllBytes(temp & "q1.pdf")
 
@@ -39,5 +39,16 @@ Public Class ConnectorTests
     <Fact>
     Public Sub With_overwrite_a_new_file_keeps_its_name_on_the_server()
         UploadedBy(overwrite:=True)
+    End Sub
+
+    ' An address with its scheme goes over FTPS (the mounted-drive branch); the local vsftpd has a self-signed certificate.
+    <Fact>
+    Public Sub A_finished_pdf_is_uploaded_over_ftps()
+        ServicePointManager.ServerCertificateValidationCallback = Function(sender, cert, chain, errors) True
+        Try
+            UploadedBy(overwrite:=False, server:="ftp://127.0.0.1/")
+        Finally
+            ServicePointManager.ServerCertificateValidationCallback = Nothing
+        End Try
     End Sub
 End Class

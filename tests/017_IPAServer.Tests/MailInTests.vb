@@ -39,11 +39,11 @@ Public Class MailInTests
         Return CType(m.Invoke(svc, {mailbox}), Threading.Tasks.Task(Of pelvozo.logging.OperationalResult(Of String))).Result
     End Function
 
-    Private Shared Sub Deliver(user As String)
+    Private Shared Sub Deliver(user As String, Optional subject As String = "Rechnung")
         Dim msg As New MimeKit.MimeMessage()
         msg.From.Add(New MimeKit.MailboxAddress("Scanner", "scanner@example.org"))
         msg.To.Add(New MimeKit.MailboxAddress("In", user & "@example.org"))
-        msg.Subject = "Rechnung"
+        msg.Subject = subject
         Dim body As New MimeKit.BodyBuilder() With {.TextBody = "Anbei"}
         body.Attachments.Add("rechnung.pdf", Text.Encoding.ASCII.GetBytes("%PDF-1.4 rechnung " & New String("x"c, 200)))
         body.Attachments.Add("notiz.exe", Text.Encoding.ASCII.GetBytes("MZ not watched"))
@@ -147,5 +147,45 @@ Public Class MailInTests
         Assert.True(r.HasError)
         Assert.Contains("E-Mailserveradresse", r.ResultMessages(0))
         Assert.Empty(Directory.GetFiles(folder))
+    End Sub
+
+    ' Attachments kept in a folder per mail, named after its subject where no folder name is set.
+    <Fact>
+    Public Sub Without_a_subfolder_name_each_mail_gets_the_folder_of_its_own_subject()
+        Dim user = "in" & Guid.NewGuid().ToString("N")
+        Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & user)
+        Directory.CreateDirectory(folder)
+        Deliver(user, "Rechnung1")
+        Deliver(user, "Rechnung2")
+        Dim mailbox As Email_AltObject = Nothing
+        Dim svc = Setup(user, folder, mailbox)
+        svc.ConfigListe(0).EmailSaveAttachmentsInSeperateFolder = True
+        svc.ConfigListe(0).EmailSaveAttachmentsInSeperateFolderName = ""
+
+        ReadMailbox(svc, mailbox)
+
+        Assert.Single(Directory.GetFiles(Path.Combine(folder, "Rechnung1"), "rechnung*.pdf"))
+        Assert.Single(Directory.GetFiles(Path.Combine(folder, "Rechnung2"), "rechnung*.pdf"))
+    End Sub
+
+    ' A mail file in a watch folder without direct attach and without a final store path stays on disk.
+    <Fact>
+    Public Sub A_mail_file_with_nowhere_to_go_is_kept()
+        Dim folder = Path.Combine(Path.GetTempPath(), "ipa017_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim name = "ipa017_" & Guid.NewGuid().ToString("N") & ".eml"
+        Dim msg As New MimeKit.MimeMessage()
+        msg.From.Add(New MimeKit.MailboxAddress("Scanner", "scanner@example.org"))
+        msg.To.Add(New MimeKit.MailboxAddress("In", "in@example.org"))
+        msg.Subject = "Rechnung"
+        msg.Body = New MimeKit.TextPart("plain") With {.Text = "Anbei"}
+        msg.WriteTo(Path.Combine(folder, name))
+        Dim svc As New Service1() With {.sleeptime = 0}
+        svc.ConfigListe = New List(Of C2PDF_Konfig_AltObject) From {
+            New C2PDF_Konfig_AltObject With {.ID = 1, .FolderToWatch = folder, .fileFilterOCR = ".eml", .DAenabled = False, .FinalStorePath = "", .DATags = ""}}
+
+        GetType(Service1).GetMethod("ProcessWatchfolderFile", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(svc, {Nothing, Path.Combine(folder, name)})
+
+        Assert.True(File.Exists(Path.Combine(folder, name)) OrElse File.Exists(Path.Combine(Path.GetTempPath(), "IPA_Helpers", name)), "the mail is gone")
     End Sub
 End Class

@@ -120,4 +120,46 @@ Public Class PipelineTests
             Unconfigure(account)
         End Try
     End Sub
+
+    ' The exchanger file of "Run_process": a line without a comma (a heading, a blank line) is skipped.
+    <Fact>
+    Public Sub The_exchanger_file_finds_the_value_past_a_line_without_comma()
+        Dim db = Path.Combine(NewFolder("exchanger"), "kunden.csv")
+        File.WriteAllText(db, "Rechnungen" & vbLf & vbLf & "RE-47,Kunde A" & vbLf)
+
+        Assert.Equal("Kunde A", CStr(New Service1().ExchangeASCI(db, "RE-4711", 5, 0)))
+        Assert.Equal("XY-4711", CStr(New Service1().ExchangeASCI(db, "XY-4711", 5, 0)))
+    End Sub
+
+    ' AI splitting: each part's XML carries the metadata and its own document type only.
+    <Fact>
+    Public Sub Each_part_of_an_ai_split_gets_its_own_document_type()
+        Dim folder = NewFolder("split")
+        Dim pdf = Path.Combine(folder, "scan.pdf")
+        SplittingTests.WritePdf(pdf, 2)
+        Dim xml = "<segments><segment><doctype>Rechnung</doctype><start_page>1</start_page><end_page>1</end_page></segment>" &
+                  "<segment><doctype>Lieferschein</doctype><start_page>2</start_page><end_page>2</end_page></segment>" &
+                  "<Metadaten><feld name=""Kunde"" inhalt=""4711""/></Metadaten></segments>"
+
+        Dim svc As New Service1()
+
+        svc.SplitPdfByXml(xml, pdf, Path.Combine(folder, "out"), 2)
+
+        Dim second = System.Xml.Linq.XDocument.Load(Path.Combine(folder, "out", "page_2_Lieferschein.xml"))
+        Dim types = second.Descendants("feld").Where(Function(f) f.Attribute("name").Value = "Dokumentenart").Select(Function(f) f.Attribute("inhalt").Value)
+        Assert.Equal({"Lieferschein"}, types.ToArray())
+        Assert.Single(second.Descendants("feld").Where(Function(f) f.Attribute("name").Value = "Kunde"))
+    End Sub
+
+    ' An XRechnung in UBL syntax names its standard and version in cbc:CustomizationID.
+    <Fact>
+    Public Sub A_ubl_xrechnung_is_recognised()
+        Dim file = Path.Combine(NewFolder("xrechnung"), "rechnung.xml")
+        System.IO.File.WriteAllText(file,
+            "<Invoice xmlns=""urn:oasis:names:specification:ubl:schema:xsd:Invoice-2"" xmlns:cbc=""urn:oasis:names:specification:ubl:schema:xsd:CommonBasicComponents-2"">" &
+            "<cbc:CustomizationID>urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0</cbc:CustomizationID>" &
+            "<cbc:ProfileID>urn:fdc:peppol.eu:2017:poacc:billing:01:1.0</cbc:ProfileID><cbc:ID>RE-4711</cbc:ID></Invoice>")
+
+        Assert.Equal("BT-DE-", New Service1().GetXRechnungTyp(file))
+    End Sub
 End Class
